@@ -1,0 +1,48 @@
+Option Strict Off
+Option Explicit On
+
+Imports LngSelect.cLngStrings
+
+Public Class CMPublicSegments : Inherits ConditionMaker
+
+	Public Overrides Sub CreateXML(ByRef prs As Common.Parse, ByVal pos As Long)
+		Dim db As New IxsaLix.Data.Database.Connector
+		Dim rs As IxsaLix.Data.Database.RecordSet
+		Dim qs As String
+		Dim invLst As String
+		Dim invLstName As String
+		Dim inv As String
+		
+		invLst = ""
+		invLstName = ""
+		inv = ""
+		If db.Connect(dbPath) = False Then Return
+		
+		qs = "select * from SrchFld11 where idx = " & srchId.ToString
+		rs = db.GetRecordSet(qs)
+		If rs IsNot Nothing Then
+			rs.ReadNext()
+			SetOperator(rs)
+			
+			' sgtlst joins the ids with no separator, while sgtnamelist holds "id#term##" per row.
+			' For example, ids 5 and 7 with terms A and B give "5#A##7#B##".
+			rs.Reset()
+			While rs.ReadNext
+				inv = rs.ValStr("sgtid")
+				invLst = invLst & inv
+				invLstName = invLstName & inv & "#" & rs.ValStr("sgtterm") & "##"
+			End While
+			' The bracket is written even when there are no rows, and both lists are then empty.
+			prs.xmlSrch.AddBrk(pos, "sgt")
+			prs.xmlSrch.AddCol("insgt", 0, xmlSearch.compareType.xsIn)
+			prs.xmlSrch.AddMoreAttribute("sgtlst", invLst)
+			prs.xmlSrch.AddMoreAttribute("sgtnamelist", invLstName)
+			prs.xmlSrch.CloseCol()
+			prs.xmlSrch.CloseBrk()
+			
+			rs.Close()
+		End If
+		
+		db.Close()
+	End Sub
+End Class

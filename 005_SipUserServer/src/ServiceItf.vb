@@ -1,0 +1,9 @@
+Public Class ServiceItf
+    Public Sub Start()
+        StartService()
+    End Sub
+
+    Public Sub Close()
+        CloseService()
+    End Sub
+End Class

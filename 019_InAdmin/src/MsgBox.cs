@@ -1,0 +1,17 @@
+using System.Runtime.InteropServices;
+namespace InAdmin
+{
+	class MsgBox
+	{
+		[DllImport("User32.dll",EntryPoint="MessageBox")]
+		public static extern int MessageBox(int h,string m,string c,int type);
+
+		/// <summary>
+		/// Takes the title before the message, the reverse of MessageBox's argument order.
+		/// </summary>
+		public static void Show(string title, string msg)
+        {
+            MessageBox(0, msg, title, 0);
+        }
+    }
+}

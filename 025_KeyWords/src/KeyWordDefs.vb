@@ -1,0 +1,3 @@
+Option Explicit On
+
+Imports BELTETO.TextHighlighting

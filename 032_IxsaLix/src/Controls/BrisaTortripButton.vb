@@ -1,0 +1,147 @@
+Imports System.Security.Permissions
+Imports System.Drawing.Design
+Imports IxsaLix.Constants.Colors
+
+Namespace Controls
+Public Class BrisaTortripButton
+    Inherits ToolStripControlHost
+
+    Public Event Click(sender As Object, e As EventArgs)
+
+    Sub New()
+        MyBase.New(New BrisaTortripButtonControl)
+    End Sub
+
+
+    Private WithEvents orgCtrl As BrisaTortripButtonControl
+
+    ''' <summary>
+    ''' Storing the hosted control in the WithEvents field here is what wires orgCtrl_Click.
+    ''' ButtonImage depends on orgCtrl being set.
+    ''' </summary>
+    Protected Overrides Sub OnSubscribeControlEvents(ByVal control As Control)
+        orgCtrl = DirectCast(control, BrisaTortripButtonControl)
+    End Sub
+
+    Public Property ButtonImage As Image
+        Get
+            Return orgCtrl.Image
+        End Get
+        Set(value As Image)
+            orgCtrl.Image = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The click is re-raised with the host item as sender rather than the inner control.
+    ''' </summary>
+    Private Sub orgCtrl_Click(sender As Object, e As EventArgs) Handles orgCtrl.Click
+        RaiseEvent Click(Me, e)
+    End Sub
+
+    ''' <summary>
+    ''' Each new parent toolstrip gets a Paint handler, so the hosted control repaints whenever the
+    ''' strip itself repaints.
+    ''' </summary>
+    Protected Overrides Sub OnParentChanged(ByVal oldParent As ToolStrip, ByVal newParent As ToolStrip)
+        MyBase.OnParentChanged(oldParent, newParent)
+        If newParent IsNot Nothing Then
+            AddHandler newParent.Paint, AddressOf Me.MeParent_Paint
+        End If
+
+    End Sub
+
+    Private Sub MeParent_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+
+        If Not orgCtrl Is Nothing Then
+            orgCtrl.Refresh()
+        End If
+    End Sub
+
+End Class
+
+Public Class BrisaTortripButtonControl
+    Inherits SipSimpleButton
+
+    Private meIsForToolStrip As Boolean = True
+
+    ''' <summary>
+    ''' Repainting on leave clears the hover border.
+    ''' </summary>
+    Protected Overrides Sub MouseLeft()
+        Me.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' The border argument is always replaced with 0, so the base background never draws its own
+    ''' border.
+    ''' </summary>
+    Protected Overrides Sub DrawBackGround(ByVal g As System.Drawing.Graphics, Optional ByVal border As Integer = 1)
+        MyBase.DrawBackGround(g, 0)
+    End Sub
+
+    Property IsForToolStrip As Boolean
+        Get
+            Return meIsForToolStrip
+        End Get
+        Set(value As Boolean)
+            meIsForToolStrip = value
+        End Set
+    End Property
+
+    Protected Overrides Sub DrawBorder(g As Graphics)
+        DrawToolStripBorder(Me, g, mDown, mHover, meIsForToolStrip)
+    End Sub
+
+    ''' <summary>
+    ''' This is shared with the drop-down control so both draw the same borders. Pressed draws an
+    ''' outer frame plus an inner frame inset by 1. Hover draws only the outer frame. Colour styles
+    ''' other than blue, red and green draw nothing in those states. When idle, only a control not
+    ''' on a toolstrip gets a gray frame.
+    ''' </summary>
+    Public Shared Sub DrawToolStripBorder(ctrl As SipSimpleButton, g As Graphics, isDown As Boolean, isHover As Boolean, isForToolStrip As Boolean)
+        If isDown Then
+            If ctrl.ColorStyle = ColorStyle.blue Then
+                g.DrawRectangle(New Pen(Color.FromArgb(132, 163, 187)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                g.DrawRectangle(New Pen(Color.FromArgb(170, 206, 225)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+            ElseIf ctrl.ColorStyle = ColorStyle.red Then
+                g.DrawRectangle(New Pen(Color.FromArgb(255, 140, 80)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                g.DrawRectangle(New Pen(Color.FromArgb(255, 157, 120)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+            ElseIf ctrl.ColorStyle = ColorStyle.green Then
+                g.DrawRectangle(New Pen(Color.FromArgb(0, 191, 20)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                g.DrawRectangle(New Pen(Color.FromArgb(0, 255, 60)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+            End If
+
+        ElseIf isHover Then
+            If ctrl.ColorStyle = ColorStyle.blue Then
+                g.DrawRectangle(New Pen(Color.FromArgb(72, 215, 251)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+            ElseIf ctrl.ColorStyle = ColorStyle.red Then
+                g.DrawRectangle(New Pen(Color.FromArgb(255, 140, 80)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+            ElseIf ctrl.ColorStyle = ColorStyle.green Then
+                g.DrawRectangle(New Pen(Color.FromArgb(0, 191, 20)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+            End If
+
+        ElseIf Not isForToolStrip Then
+
+            g.DrawRectangle(New Pen(Color.Gray), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+
+        End If
+    End Sub
+
+    Protected Overrides Sub DrawForeground(g As Graphics)
+        If Not meImage Is Nothing Then
+            DrawImage(g)
+            ' Left-aligned images push the text right by the image width plus a 2-pixel gap.
+            If ImageAlign = SipButtonImageAlign.left Then
+                DrawText(g, meImage.Width + 2)
+            Else
+                DrawText(g, 0)
+            End If
+
+        Else
+            MyBase.DrawForeground(g)
+        End If
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,60 @@
+Imports System.Xml
+Imports IxsaLix.Data
+Imports WcfClient
+Imports Microsoft.VisualBasic
+Imports System.Collections.Generic
+Imports System.Data.Odbc
+
+''' <summary>
+''' Helpers for import: mapping ids from a result to patent numbers, and building a patent-number
+''' search condition.
+''' </summary>
+Public Class SipImport
+#Region "Public Functions"
+    ''' <summary>
+    ''' Both dictionaries must already exist. Dictionary.Add throws on a repeated memId or docId,
+    ''' and Convert.ToInt64 throws on a non-numeric id. Each value is "cc docno kd" joined by single
+    ''' spaces.
+    ''' </summary>
+    Public Function GetMemIdDocIds(ByRef memids As Dictionary(Of Long, String), ByRef docids As Dictionary(Of Long, String), ByVal res As String) As Boolean
+        Dim men As New IxsaLix.Data.XML.Manager(res)
+
+        GetMemIdDocIds = False
+        If men.IsValid Then
+            If men.SetTable("Result") Then
+                While Not men.EOF
+                    memids.Add(Convert.ToInt64(men.get_ValStr("memId")), men.get_ValStr("cc") & " " & men.get_ValStr("docno") & " " & men.get_ValStr("kd"))
+                    docids.Add(Convert.ToInt64(men.get_ValStr("docId")), men.get_ValStr("cc") & " " & men.get_ValStr("docno") & " " & men.get_ValStr("kd"))
+                    men.MoveNext()
+                End While
+            End If
+        End If
+    End Function
+    ''' <summary>
+    ''' Elements are read late-bound, so each one must expose cc, docno and kd. If one does not, a
+    ''' MissingMemberException is raised at runtime.
+    ''' </summary>
+    Public Function CreatePatNoCondition(ByVal inPatNoList As ArrayList, ByVal searchOptions As Integer) As String
+        Dim xMan As New IxsaLix.Data.XML.Manager
+        Dim oPatNo As Object
+
+        xMan.AddTable("patSearchinfo")
+        xMan.AddField("searchOptions")
+        xMan.AddNew()
+        xMan.set_ValNum("searchOptions", searchOptions)
+
+        xMan.AddTable("patlist")
+        xMan.AddField("cc")
+        xMan.AddField("dn")
+        xMan.AddField("kd")
+
+        For Each oPatNo In inPatNoList
+            xMan.AddNew()
+            xMan.set_Value("cc", oPatNo.cc)
+            xMan.set_Value("dn", oPatNo.docno)
+            xMan.set_Value("kd", oPatNo.kd)
+        Next
+        Return xMan.Source
+    End Function
+#End Region
+End Class

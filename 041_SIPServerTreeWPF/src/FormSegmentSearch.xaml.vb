@@ -1,0 +1,5 @@
+''' <summary>
+''' Window for choosing a search. ShowSearchList sets its DataContext.
+''' </summary>
+Public Class FormSegmentSearch
+End Class
