@@ -3,6 +3,7 @@ Imports System.IO
 
 Imports IxsaLix.Diagnostics
 
+Namespace Imaging
 Public Class Graphics
   ''' <summary>
   ''' The OLE colour is laid out as 0x00BBGGRR, with red in the low byte and the high byte
@@ -145,3 +146,4 @@ Public Class Graphics
     End Try
   End Function
 End Class
+End Namespace

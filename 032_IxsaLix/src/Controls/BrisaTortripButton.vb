@@ -1,6 +1,6 @@
 Imports System.Security.Permissions
 Imports System.Drawing.Design
-Imports IxsaLix.Constants.Colors
+Imports IxsaLix.Controls.Constants.Colors
 
 Namespace Controls
 Public Class BrisaTortripButton

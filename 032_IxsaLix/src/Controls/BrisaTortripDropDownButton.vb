@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Security.Permissions
 Imports System.Drawing.Design
-Imports IxsaLix.Constants.Colors
+Imports IxsaLix.Controls.Constants.Colors
 
 Namespace Controls
 Public Class BrisaTortripDropDownButton

@@ -53,11 +53,11 @@ Partial Class MosaicView
         Me.btnMinus.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnMinus.ButtonText = "-"
         Me.btnMinus.Checked = False
-        Me.btnMinus.ColorStyle = IxsaLix.Constants.Colors.ColorStyle.blue
+        Me.btnMinus.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.blue
         Me.btnMinus.Dock = System.Windows.Forms.DockStyle.Left
         Me.btnMinus.DrawEdge = True
         Me.btnMinus.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.btnMinus.FixedMStat = IxsaLix.Constants.MouseState.none
+        Me.btnMinus.FixedMStat = IxsaLix.Controls.Constants.MouseState.none
         Me.btnMinus.Font = New System.Drawing.Font("Verdana", 8.0!)
         Me.btnMinus.GlowEnabled = False
         Me.btnMinus.Image = Nothing
@@ -90,11 +90,11 @@ Partial Class MosaicView
         Me.btnPlus.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
         Me.btnPlus.ButtonText = "+"
         Me.btnPlus.Checked = False
-        Me.btnPlus.ColorStyle = IxsaLix.Constants.Colors.ColorStyle.blue
+        Me.btnPlus.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.blue
         Me.btnPlus.Dock = System.Windows.Forms.DockStyle.Left
         Me.btnPlus.DrawEdge = True
         Me.btnPlus.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
-        Me.btnPlus.FixedMStat = IxsaLix.Constants.MouseState.none
+        Me.btnPlus.FixedMStat = IxsaLix.Controls.Constants.MouseState.none
         Me.btnPlus.Font = New System.Drawing.Font("Verdana", 8.0!)
         Me.btnPlus.GlowEnabled = False
         Me.btnPlus.Image = Nothing

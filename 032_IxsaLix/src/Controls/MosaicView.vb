@@ -1,4 +1,4 @@
-Imports IxsaLix.Constants.Colors
+Imports IxsaLix.Controls.Constants.Colors
 Imports IxsaLix.Threading
 Imports IxsaLix.Handlers
 

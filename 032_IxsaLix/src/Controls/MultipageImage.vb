@@ -162,7 +162,7 @@ Public Class MultipageImage
                     End If
                 End If
             Next
-            IxsaLix.Imaging.SipMultipageTiffCreator.SaveToFile(myList.ToArray(), filePath)
+            IxsaLix.Imaging.BeltetoMultipageTiffCreator.SaveToFile(myList.ToArray(), filePath)
         Catch ex As Exception
             IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
         End Try

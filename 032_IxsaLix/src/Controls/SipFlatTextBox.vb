@@ -1033,7 +1033,7 @@ Namespace Controls
 
                     Dim outM As AddMarker = Nothing
                     Dim isAdd As Boolean = Me.IsAdditionalMarker(rtfText.Text, outM)
-                    Dim isOk As Boolean = Me.IsHighlightOk(rtfText.Highlight.Color)
+                    Dim isOk As Boolean = Me.IsHighlightOk(rtfText.Highlight.sdColor)
 
                     If isOk Or isAdd Then
                         If isAdd Then
@@ -1075,7 +1075,7 @@ Namespace Controls
 
                 ' Markers that fall on the same pixel row keep the first colour found.
                 If Not meSipScrollBar.MarkerList.ContainsKey(pos) Then
-                    meSipScrollBar.MarkerList.Add(pos, m.Value.Highlight.Color)
+                    meSipScrollBar.MarkerList.Add(pos, m.Value.Highlight.sdColor)
                 End If
             Next
 

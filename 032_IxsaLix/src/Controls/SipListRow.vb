@@ -1,4 +1,4 @@
-Imports IxsaLix.Constants
+Imports IxsaLix.Controls.Constants
 
 Namespace Controls
     ''' <summary>

@@ -1,4 +1,4 @@
-Imports IxsaLix.Constants.Colors
+Imports IxsaLix.Controls.Constants.Colors
 Imports System.Drawing.Drawing2D
 Imports System.Runtime.InteropServices
 

@@ -1,5 +1,5 @@
 Imports System.Threading
-Imports IxsaLix.Constants
+Imports IxsaLix.Controls.Constants
 
 Namespace Controls
     ''' <summary>

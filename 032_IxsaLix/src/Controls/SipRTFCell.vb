@@ -15,8 +15,8 @@ Public Class SipRTFCell
     Private meRTF As String = ""
     Private meMultiline As Boolean = False
     Private meFont As Font = Nothing
-    Private meReadOnlyForeColor As Color = Color.Gray
-    Private meForeColor As Color, meSelForeColor As Color
+    Private meReadOnlyForeColor As Drawing.Color = Drawing.Color.Gray
+    Private meForeColor As Drawing.Color, meSelForeColor As Drawing.Color
     Private meRTFDoc As New Document()
     Private meDesignModeTester As New DesignModeTester()
     Private meRTFPainter As New RTFCellPainter
@@ -125,7 +125,7 @@ Public Class SipRTFCell
                 'Must use RowBackColor instead of CellBackColor
                 '   when maxed because of Bold row stuff - otherwise cells in bold rows render with
                 '   wrong backColor
-                Dim backClr As Color = maxedView.RowBackColor(Me.RowIndex)
+                Dim backClr As Drawing.Color = maxedView.RowBackColor(Me.RowIndex)
                 Dim bolRowIsSel As Boolean = Me.OwningRow.Selected
 
                 Dim s As String = CStr(Me.Value)
@@ -170,7 +170,7 @@ Public Class SipRTFCell
     End Function
 
     Private Sub DrawText(ByVal g As Graphics, ByVal isSel As Boolean)
-        Dim bClr As Color = Color.White
+        Dim bClr As Drawing.Color = Drawing.Color.White
         Dim fnt As Font = meFont
 
         Dim sb As New System.Text.StringBuilder, cellText As String
@@ -204,10 +204,10 @@ Public Class SipRTFCell
 
                         ' A highlight with the same RGB as the grid background (alpha ignored) is
                         ' drawn transparent.
-                        bClr = GetBackColor(t.Highlight.Value)
+                        bClr = GetBackColor(t.Highlight.sdColor)
                         cellText = Text.ConvertToNonRTF(t.Text)
 
-                        meRTFPainter.DrawText(cellText, fnt, t.Color.Value, bClr)
+                        meRTFPainter.DrawText(cellText, fnt, t.Color.sdColor, bClr)
 
                         sb.Append(cellText)
                     End If
@@ -254,12 +254,12 @@ Public Class SipRTFCell
         Return outText
     End Function
 
-    Private Function GetBackColor(ByVal inClr As Color) As Color
-        Dim outClr As Color = inClr
+    Private Function GetBackColor(ByVal inClr As Drawing.Color) As Drawing.Color
+        Dim outClr As Drawing.Color = inClr
         If inClr.R = DataGridView.BackgroundColor.R And _
                 inClr.G = DataGridView.BackgroundColor.G And _
                 inClr.B = DataGridView.BackgroundColor.B Then
-            outClr = Color.Transparent
+            outClr = Drawing.Color.Transparent
         End If
         Return outClr
     End Function
@@ -276,8 +276,8 @@ Public Class SipRTFCell
         Private cellY As Integer = 0, cellX As Integer = 0, cellW As Integer = 0, cellH As Integer = 0
         Private g As Graphics
         Private f As Font
-        Private fClr As Color
-        Private bClr As Color
+        Private fClr As Drawing.Color
+        Private bClr As Drawing.Color
         Private meMultiline As Boolean = False
 
         Public Sub NewCell(ByVal inX As Integer, ByVal inY As Integer, ByVal inW As Integer, ByVal inH As Integer, ByVal inG As Graphics, inMultiline As Boolean)
@@ -295,7 +295,7 @@ Public Class SipRTFCell
         ''' Draws one run from the current pen position. x and y carry over from run to run within
         ''' the same cell until NewCell resets them.
         ''' </summary>
-        Public Sub DrawText(ByVal inText As String, ByVal inFont As Font, ByVal inFClr As Color, ByVal inBClr As Color)
+        Public Sub DrawText(ByVal inText As String, ByVal inFont As Font, ByVal inFClr As Drawing.Color, ByVal inBClr As Drawing.Color)
             f = inFont
             fClr = inFClr
             bClr = inBClr

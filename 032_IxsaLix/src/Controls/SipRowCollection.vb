@@ -211,7 +211,7 @@ Namespace Controls
     End Class
 
     Public Class SipRowEnumerator
-        Implements Collections.IEnumerator
+        Implements System.Collections.IEnumerator
 
         Private rowList As SipRowCollection
         Private currentRow As SipViewRow
@@ -225,7 +225,7 @@ Namespace Controls
         ''' Walks from the last row down to index 0. Reset sets the index to Count, so the first
         ''' call reads Count - 1. Reading index -1 returns Nothing, which ends the walk.
         ''' </summary>
-        Public Function MoveNext() As Boolean Implements Collections.IEnumerator.MoveNext
+        Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
 
             Dim ret As Boolean = True
             currentIndex -= 1
@@ -238,11 +238,11 @@ Namespace Controls
             Return ret
         End Function
 
-        Public Sub Reset() Implements Collections.IEnumerator.Reset
+        Public Sub Reset() Implements System.Collections.IEnumerator.Reset
             currentIndex = rowList.Count
         End Sub
 
-        Public ReadOnly Property Current() As Object Implements Collections.IEnumerator.Current
+        Public ReadOnly Property Current() As Object Implements System.Collections.IEnumerator.Current
             Get
                 Return currentRow
             End Get

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports IxsaLix.Constants.Colors
+Imports IxsaLix.Controls.Constants.Colors
 Imports IxsaLix.Diagnostics
 
 Namespace Controls

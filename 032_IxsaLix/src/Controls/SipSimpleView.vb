@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports System.Drawing
 Imports IxsaLix.Diagnostics
-Imports IxsaLix.Constants
+Imports IxsaLix.Controls.Constants
 
 Namespace Controls
 Partial Public Class SipSimpleView
@@ -18,7 +18,7 @@ Partial Public Class SipSimpleView
     ' Property name and Event name were the same so I followed the same way
     Public AutomaticCheck As Boolean = True
     ' ---- Keep Column Header MouseState according to MouseClick and MouseHover ----
-    Private headerMouseStateList As Collections.Hashtable = New Hashtable() ' Row Highlight control
+    Private headerMouseStateList As System.Collections.Hashtable = New Hashtable() ' Row Highlight control
     ''' <summary>
     ''' Cleared on mouse up and as soon as drag feedback starts, so one press starts at most one
     ''' drag even though CellMouseMove keeps firing during the drag.
@@ -609,10 +609,10 @@ Protected Overrides Sub OnCellMouseLeave(ByVal e As System.Windows.Forms.DataGri
         Dim lrColor As Color = Color.Transparent
         ' The True call supplies the upper corners and the False call the lower ones, giving a
         ' four-corner gradient that follows the header's mouse state.
-        ulColor = IxsaLix.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, True).Color1
-        urColor = IxsaLix.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, True).Color2
-        llColor = IxsaLix.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, False).Color1
-        lrColor = IxsaLix.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, False).Color2
+        ulColor = IxsaLix.Controls.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, True).Color1
+        urColor = IxsaLix.Controls.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, True).Color2
+        llColor = IxsaLix.Controls.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, False).Color1
+        lrColor = IxsaLix.Controls.Constants.Colors.GetColor(Colors.ColorStyle.blue, ms, False).Color2
         RectangleFiller.FillRectangle(g, cellBounds, ulColor, urColor, llColor, lrColor)
     End Sub
     Protected Overridable Sub DrawHeaderBorder(ByVal g As Graphics, ByVal colIdx As Integer, _

@@ -351,7 +351,7 @@ Namespace Controls
     ''' are rounded, and non-numeric text throws. With SortOrder.None, every pair compares as equal.
     ''' </summary>
     Public Class SipViewNumberComaprer
-        Implements Collections.IComparer
+        Implements System.Collections.IComparer
         Private sortDirection As SortOrder = SortOrder.Ascending
         Private sortCol As System.Windows.Forms.DataGridViewColumn
         Private sortColIndex As Integer = 0

@@ -70,7 +70,7 @@ Partial Public Class RTF
                     Case "cf"
                         ' \cf0 or an index that is not in the table gives Black.
                         If colTable.ContainsIndex(opValue) And opValue <> 0 Then
-                            clr = colTable.Item(opValue)
+                            clr = colTable.Color(opValue)
                         End If
                         txt.Color = clr
                     Case "fs"
@@ -78,7 +78,7 @@ Partial Public Class RTF
                         txt.FontSize = CSng(opValue * 1/2)
                     Case "highlight"
                         If colTable.ContainsIndex(opValue) And opValue <> 0 Then
-                            clr = colTable.Item(opValue)
+                            clr = colTable.Color(opValue)
                         Else
                             ' \highlight0 or an unknown index gives White.
                             clr = Color.White

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 
 Namespace Diagnostics
 
-Public Class ErrorReporting
+Partial Public Class ErrorReporting
     Private Shared meErrorLogFilePath As String = ""
 
 

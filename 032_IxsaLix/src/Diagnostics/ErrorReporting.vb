@@ -71,7 +71,7 @@ Public Class Log
 
 End Class
 
-Public Class ErrorReporting
+Partial Public Class ErrorReporting
     Private Shared g_fileName As String
     Private Shared g_sw As StreamWriter
 

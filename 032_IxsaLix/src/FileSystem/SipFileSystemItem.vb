@@ -87,7 +87,7 @@ Public Class SipFileSystemItem
             Dim bm As System.Drawing.Bitmap = New System.Drawing.Bitmap(tempbitmap.Width, tempbitmap.Height)                   'new bitmap with background
             Dim g As Graphics = Graphics.FromImage(bm)                                                      'graphic of bm
             g.Clear(Color.White)                                                                            'white background
-            g.DrawImage(tempbitmap, New Point(0, 0))                                                        'overdraw
+            g.DrawImage(tempbitmap, New Drawing.Point(0, 0))                                                        'overdraw
             g.Dispose()                                                                                     'release
             Me.Icon = Image.FromHbitmap(bm.GetHbitmap())                                                  'apply bitmap
 

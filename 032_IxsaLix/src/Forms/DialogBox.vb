@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 Imports IxsaLix.Controls
-Imports IxsaLix.Tools
+Imports Tools = IxsaLix.Tools
 
 
 Namespace Forms
@@ -417,12 +417,12 @@ Public Class DialogBox
 	Private Sub SetFirstControlFocus()
 		' A background thread waits 300 ms after Load and then sets focus through Invoke, because
 		' controls may only be touched on the UI thread.
-		Dim trASync As New Threading.Thread(AddressOf THREAD_SetFirstControlFocus)
+		Dim trASync As New System.Threading.Thread(AddressOf THREAD_SetFirstControlFocus)
 		trASync.Start()
     End Sub
 
     Private Sub THREAD_SetFirstControlFocus()
-		Threading.Thread.Sleep(300)
+		System.Threading.Thread.Sleep(300)
 		Try
 			If Me.InvokeRequired Then
                 Me.Invoke(New Handlers.NoParameterHandler(AddressOf INVOKE_SetFirstControlFocus))

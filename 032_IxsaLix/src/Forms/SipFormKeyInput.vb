@@ -139,7 +139,7 @@ Public Class SipFormKeyInput
                     HandleKey = True
                     ' The event is raised on a new thread, so handlers run off the UI thread and
                     ' must use Invoke to touch controls.
-                    Dim th As New Threading.Thread(AddressOf RaiseCombinataonEvent)
+                    Dim th As New System.Threading.Thread(AddressOf RaiseCombinataonEvent)
                     th.Start(keyComb)
                     Exit For
                 End If

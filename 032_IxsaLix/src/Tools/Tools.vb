@@ -161,7 +161,7 @@ Namespace Tools
         ''' </summary>
         Public Shared Function GetTextSize(ByRef inText As String, ByVal inFont As Font) As Size
             Dim g As System.Drawing.Graphics
-            Dim ctrl As New Control()
+            Dim ctrl As New System.Windows.Forms.Control()
 
             g = ctrl.CreateGraphics
             Return GetTextSize(g, inText, inFont)

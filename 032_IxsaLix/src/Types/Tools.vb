@@ -36,6 +36,13 @@ Namespace Types
         Public OnDemandTranslationActive As Boolean
         Public LightHouseTranslationActive As Boolean
 
+        Sub New()
+
+        End Sub
+        Sub New(ByVal _Id As Long, ByVal _Name As String)
+            MyBase.New(_Id, _Name)
+        End Sub
+
         Public Overrides Function ToString() As String
             Return Name & " (" & Id.ToString & ")"
         End Function

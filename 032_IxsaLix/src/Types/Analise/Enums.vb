@@ -1,4 +1,4 @@
-Namespace Types.Analise
+Namespace Types.Analyse
 Public Enum ApplicantAnalise
     AutomaticClassification
     UserClassification

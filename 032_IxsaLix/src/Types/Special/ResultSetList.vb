@@ -44,7 +44,7 @@ Namespace Types.Special
                 ' Creates the handle before the already running timer can call Invoke, which needs
                 ' one.
                 meWaitWindow.CreateHandle()
-                meWaitWindow.ShowDialog("Please wait till result list is loaded . . .", "SIP", meWaitWindow.Buttons.Cancel)
+                meWaitWindow.ShowDialog("Please wait till result list is loaded . . .", "SIP", New Control() {meWaitWindow.Buttons.Cancel})
                 meWaitWindow = Nothing
             End If
         End Sub
