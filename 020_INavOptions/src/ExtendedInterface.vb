@@ -546,7 +546,7 @@ Public Class ExtendedInterface
         Dim PathIsSet As Boolean = False
         ' Trailing separators are removed so "\Paths.ini" can be appended, for example "C:\App\"
         ' becomes "C:\App".
-        Dim Ordner As String = AppDomain.CurrentDomain.BaseDirectory.Trim.Trim("\"c).Trim("/"c)
+        Dim Ordner As String = AppDomain.CurrentDomain.BaseDirectory.Trim.TrimEnd("\"c).TrimEnd("/"c)
         Dim IniFile As New IxsaLix.IniFile()
         If IniFile.TryLoad(Ordner & "\Paths.ini") Then
             ' A missing key yields ".\", which resolves to the application base folder itself.

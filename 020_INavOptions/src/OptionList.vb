@@ -13,6 +13,7 @@ Public Class OptionList
         InavInit = 3
         Specific = 4
         Login = 5
+        SQLite3 = 6
     End Enum
 
     Private meDB As Database.Connector = Nothing

@@ -42,7 +42,7 @@ Public Class SimpleInterface
     ''' <param name="dbPw">password</param>
     ''' <remarks></remarks>
     Public Sub New(ByVal dbPath As String, ByVal dbPw As String, ByVal t As OptionList.DatabaseType)
-        If t = OptionList.DatabaseType.Options Then
+        If t = OptionList.DatabaseType.Options Or t = OptionList.DatabaseType.SQLite3 Then
             optLst.SetDatabase(dbPath, dbPw)
         ElseIf t = OptionList.DatabaseType.Init Then
             initLst.SetDatabase(dbPath, dbPw)

@@ -75,6 +75,12 @@ Public Class Cryption
         End SyncLock
     End Function
     ''' <summary>
+    ''' Init for the WCF client, which holds no session of its own: the session string is Shared.
+    ''' </summary>
+    Public Function Init(ByVal remObj As MsgCompRemObj.Itf, ByRef errMsg As String) As String
+        Return Init(New Session, remObj, errMsg)
+    End Function
+    ''' <summary>
     ''' Tries up to the configured count, sleeping the configured seconds before every try but the
     ''' first. With 3 tries and 5 seconds, the total wait is at most 10 seconds. pubKeySvr and
     ''' pubKeySvrTme are filled through the call. Server error text stops the loop at once with 0.
@@ -306,5 +312,49 @@ Public Class Cryption
             Return Nothing
         End Try
 
+    End Function
+    ''' <summary>
+    ''' Encrypts to the given base64 public key, as Encrypt does to the server key, but without
+    ''' Init. Returns Nothing on an exception.
+    ''' </summary>
+    Public Function EncryptByKey(ByVal inputStrng As String, ByVal pubKeyStrng As String) As String
+        SBUtils.__Global.SetLicenseKey("YOUR_SECUREBLACKBOX_LICENSE_KEY")
+        Try
+            Dim enc As New TElPGPWriter()
+            Dim byts() As Byte = System.Text.Encoding.Default.GetBytes(inputStrng)
+            Dim memstrm As New MemoryStream(byts)
+            Dim scrtmemstrm As New MemoryStream
+            enc.Armor = False
+            enc.Compress = False
+            enc.EncryptionType = TSBPGPEncryptionType.etPublicKey
+            enc.Protection = TSBPGPProtectionType.ptLow
+            enc.SymmetricKeyAlgorithm = 3
+            enc.Timestamp = DateTime.Now
+            enc.UseNewFeatures = False
+            enc.UseOldPackets = False
+            enc.EncryptingKeys = GetPubKeyring(pubKeyStrng)
+            enc.Encrypt(memstrm, scrtmemstrm, 0)
+            Return Convert.ToBase64String(scrtmemstrm.ToArray())
+        Catch e As Exception
+            Return Nothing
+        End Try
+    End Function
+    ''' <summary>
+    ''' Decrypts with the given base64 secret key, as Decrypt does with the client key, but without
+    ''' Init. Returns Nothing on an exception, such as a message for another key.
+    ''' </summary>
+    Public Function DecryptByKey(ByVal encStrng As String, ByVal pvtKeyStrng As String) As String
+        SBUtils.__Global.SetLicenseKey("YOUR_SECUREBLACKBOX_LICENSE_KEY")
+        Try
+            Dim dec As New TElPGPReader()
+            Dim memstrm As New MemoryStream(Convert.FromBase64String(encStrng))
+            Dim scrtmemstrm As New MemoryStream
+            dec.DecryptingKeys = GetPvtKeyring(pvtKeyStrng)
+            dec.OutputStream = scrtmemstrm
+            dec.DecryptAndVerify(memstrm, 0)
+            Return System.Text.Encoding.Default.GetString(scrtmemstrm.ToArray())
+        Catch e As Exception
+            Return Nothing
+        End Try
     End Function
 End Class

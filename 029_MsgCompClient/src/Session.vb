@@ -5,7 +5,7 @@ Imports System.Threading
 ''' </summary>
 <System.Runtime.InteropServices.ComVisible(False)> _
 Public Class Session
-    Public snStr As String
+    Public Shared snStr As String
     ''' <summary>
     ''' A string already in user settings wins, so a new request is made only after EmptySnStr or
     ''' ClearSettings. On server error text, Nothing is returned and nothing is saved.

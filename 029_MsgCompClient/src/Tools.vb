@@ -120,8 +120,10 @@ Imports IxsaLix.Types
                 CreateIniFile(path)
             End If
 
-            Dim reader As New Org.Mentalis.Files.IniReader(path)
-            Dim tmp As String = reader.ReadString(section, keyword)
+            Dim reader As IxsaLix.IniSection = IxsaLix.IniFile.Open(path).CreateSection(section)
+            Dim numVal As IxsaLix.IniValueLong = Nothing
+            Dim tmp As String = reader.ValStr(keyword)
+            If reader.TryGetValObj(keyword, numVal) Then tmp = numVal.Value.ToString
 
             ' Values that are empty or only whitespace count as missing and give defaultVal.
             If tmp.Trim() = "" Or tmp = vbNullString Then
@@ -154,9 +156,11 @@ Imports IxsaLix.Types
                 CreateIniFile(path)
             End If
 
-            Dim reader As New Org.Mentalis.Files.IniReader(path)
+            Dim reader As IxsaLix.IniFile = IxsaLix.IniFile.Open(path)
 
-            Return reader.Write(section, keyword, val)
+            reader.DeleteValue(section, keyword)
+            reader.CreateValue(section, keyword, val)
+            Return reader.Save()
 
         Catch ex As Exception
             Return False
@@ -175,9 +179,11 @@ Imports IxsaLix.Types
                 CreateIniFile(path)
             End If
 
-            Dim reader As New Org.Mentalis.Files.IniReader(path)
+            Dim reader As IxsaLix.IniFile = IxsaLix.IniFile.Open(path)
 
-            Return reader.Write(section, keyword, val)
+            reader.DeleteValue(section, keyword)
+            reader.CreateValue(section, keyword, CLng(val))
+            Return reader.Save()
 
         Catch ex As Exception
             Return False

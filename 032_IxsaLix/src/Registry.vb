@@ -7,6 +7,7 @@ Public Class Registry
         LOCAL_MACHINE = 3
         USERS = 4
         CURRENT_CONFIG = 5
+        HKEY_CURRENT_USER = CURRENT_USER
     End Enum
 
     Private meClass As RegistryKey

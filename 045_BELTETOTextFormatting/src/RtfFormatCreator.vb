@@ -447,9 +447,9 @@ Public Class RtfFormatCreator
   ''' <returns>The font index.</returns>
   ''' <remarks></remarks>
   Protected Function GetFontIdx(ByVal font As String) As Long
-    ' This is the 1-based position in m_fontTbl, and an unknown font is appended. Example: with
-    ' two fonts listed, a new font gets 3.
-    Dim tmp As Long = 1
+    ' This is the 0-based position in m_fontTbl, as the header numbers the fonts from \f0, and an
+    ' unknown font is appended. Example: with two fonts listed, a new font gets 2.
+    Dim tmp As Long = 0
     For Each tmpStr As String In m_fontTbl
       If tmpStr = font Then
         Return CLng(tmp)
@@ -457,6 +457,6 @@ Public Class RtfFormatCreator
       tmp += 1
     Next
     m_fontTbl.Add(font)
-    Return CLng(m_fontTbl.Count)
+    Return CLng(m_fontTbl.Count - 1)
   End Function
 End Class

@@ -3,7 +3,7 @@ Imports LngSelect.LocalisedControls
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SynonymImportDialog
-    Inherits IxsaLix.Forms.BeltetoSimpleForm
+    Inherits IxsaLix.Forms.SipSimpleForm
 
     Friend WithEvents cmdCancel As LngSelect.LocalisedControls.Button
     Friend WithEvents cmdOk As LngSelect.LocalisedControls.Button

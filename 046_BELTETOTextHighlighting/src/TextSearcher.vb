@@ -1,6 +1,6 @@
 Imports IxsaLix.Diagnostics
 Imports System.Text.RegularExpressions
-Imports BeltetoTextSearch
+Imports SipTextSearch
 
 ''' <summary>
 ''' Call order: InitText, Search, then Next until it returns False. FoundStart, FoundLenght,
@@ -187,7 +187,7 @@ Public Class TextWCSearcher
     Protected m_foundLen As Integer
     Protected m_expr As ISearchExpr
     Protected m_TextSearch As TextSearch
-    Protected m_matchList() As BeltetoTextSearch.Match
+    Protected m_matchList() As SipTextSearch.Match
     ''' <summary>
     ''' Shared by all instances, and copied onto TextSearch at each Search.
     ''' </summary>
@@ -219,7 +219,7 @@ Public Class TextWCSearcher
 
 
     Public Overrides Sub Search(ByVal expressions() As ISearchExpr)
-        m_TextSearch.TryUseBeltetoQParser = TryUseBeltetoQParser
+        m_TextSearch.TryUseSipQParser = TryUseBeltetoQParser
         m_matchList = m_TextSearch.Search(m_text, expressions)
         m_currentMatchIdx = 0
     End Sub

@@ -241,8 +241,8 @@ Public Class SymmetricClientInterface
 
 
                     Dim pathStr As String = toolBox.GetConfigPath()
-                    If Not downLdData.DownloadStringData("http://www.msgserver-one.example/download/inav/downMsg.txt", ProxyManager.proxy, Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
-                        If Not downLdData.DownloadStringData("http://www.msgserver-two.example/download/inav/downMsg.txt", ProxyManager.proxy, Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
+                    If Not downLdData.DownloadStringData("http://www.msgserver-one.example/download/inav/downMsg.txt", ProxyManager.proxy, System.Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
+                        If Not downLdData.DownloadStringData("http://www.msgserver-two.example/download/inav/downMsg.txt", ProxyManager.proxy, System.Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
                             'test connection failed
                             showerrorwindow = True
                             retErrMsg = "Internet connection failed: " & msgStr
@@ -444,8 +444,8 @@ Public Class SymmetricClientInterface
 
 
                     Dim pathStr As String = toolBox.GetConfigPath()
-                    If Not downLdData.DownloadStringData("http://www.msgserver-one.example/download/inav/downMsg.txt", ProxyManager.proxy, Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
-                        If Not downLdData.DownloadStringData("http://www.msgserver-two.example/download/inav/downMsg.txt", ProxyManager.proxy, Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
+                    If Not downLdData.DownloadStringData("http://www.msgserver-one.example/download/inav/downMsg.txt", ProxyManager.proxy, System.Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
+                        If Not downLdData.DownloadStringData("http://www.msgserver-two.example/download/inav/downMsg.txt", ProxyManager.proxy, System.Convert.ToInt32(toolBox.GetIniVal("config.ini", "Client", "TestConTimeout", ini.GetTestConTimeout, pathStr)), msgStr) Then
                             'test connection failed
                             showerrorwindow = True
                             retErrMsg = "Internet connection failed: " & msgStr

@@ -21,7 +21,7 @@ Public Class SymmetricCryption
             AES.Mode = Security.Cryptography.CipherMode.ECB
             Dim DESEncrypter As ICryptoTransform = AES.CreateEncryptor
             Dim Buffer As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(input)
-            secret = Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+            secret = System.Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Output = secret
 
         Catch ex As Exception
@@ -48,7 +48,7 @@ Public Class SymmetricCryption
             AES.Key = bytes
             AES.Mode = Security.Cryptography.CipherMode.ECB
             Dim DESDecrypter As ICryptoTransform = AES.CreateDecryptor
-            Dim Buffer As Byte() = Convert.FromBase64String(input)
+            Dim Buffer As Byte() = System.Convert.FromBase64String(input)
             retStr = System.Text.ASCIIEncoding.ASCII.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
 
             ret = True

@@ -1,5 +1,7 @@
 using System;
 
+namespace MsgCompWCFSvc {
+
 
 [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "3.0.0.0")]
 [System.ServiceModel.ServiceContractAttribute(ConfigurationName="Itf")]
@@ -121,4 +123,5 @@ public class ItfClient : System.ServiceModel.ClientBase<Itf>, Itf {
     public int SymmSyncEncLogin(string typstr, string pubKeyClient, ref string xmlStr, long procNo, ref long retCode, ref string errMsg, ref string snStr, ref string symmKey) {
         return base.Channel.SymmSyncEncLogin(typstr, pubKeyClient, ref xmlStr, procNo, ref retCode, ref errMsg, ref snStr, ref symmKey);
     }
+}
 }

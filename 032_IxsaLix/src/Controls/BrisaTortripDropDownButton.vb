@@ -148,6 +148,10 @@ Public Class BrisaTortripDropDownButtonControl
     Enum SipToolButtonBGStyle
         flat = 1
         style = 2
+        ' Other parts' names: style draws the background without a border, flat only on hover.
+        WithoutBorder = style
+        ReportLight = style
+        TransparentOnMouseEnter = flat
     End Enum
 
     Private meBGStyle As SipToolButtonBGStyle = SipToolButtonBGStyle.style

@@ -15,11 +15,27 @@ Public Class Constants
         ''' Numbering starts at 1, so an unset ColorStyle (0) matches no style in GetColor.
         ''' </summary>
         Public Enum ColorStyle
-            blue = 1
+            Blue = 1
             red = 2
             green = 3
             progressGray = 4
             progressDimGray = 5
+            ' Other parts' names for these styles; each draws as the style it equals.
+            SipRoyal = Blue
+            LightGreen = green
+            Orange = red
+            pink = red
+            BtnDefault = Blue
+            Normal = Blue
+            [Default] = Blue
+            System = Blue
+            Auto17 = Blue
+            Generic = Blue
+            grey = Blue
+            GreyOrBlueSelected = Blue
+            LighterBlue = Blue
+            BlueReverse = Blue
+            Blue_Colors = Blue
         End Enum
 
         ''' <summary>
@@ -277,9 +293,17 @@ Public Class Constants
     ''' </summary>
     Public Enum MouseState
         none
-        normal
+        Normal
         hover
         down
+        ' Other parts' names for these states.
+        MOUSE_NONE = none
+        Out = Normal
+        Up = Normal
+        MouseState_Normal = Normal
+        SipMSNormal = Normal
+        MOUSE_ENTER = hover
+        MOUSE_OVER = hover
     End Enum
 End Class
 End Namespace

@@ -19,6 +19,11 @@ Partial Public Class SipContextMenu
         Check = 1
         Radio = 2
         Image = 3
+        ' Other parts' names for these check styles.
+        None = NoCheck
+        DownArrow = NoCheck
+        CheckBox = Check
+        RadioButton = Radio
     End Enum
 
     ''' <summary>

@@ -429,6 +429,8 @@ Namespace Controls
             Vertical = RichTextBoxScrollBars.Vertical
             Both = RichTextBoxScrollBars.Both
             SipScrollBar = 1024
+            ' The default, as meScrollBars starts.
+            Def = None
         End Enum
 
         Private meScrollBars As SipScrollBars = SipScrollBars.None

@@ -542,15 +542,38 @@ End Sub
 
     Public Enum SipButtonImageAlign As Integer
         center = 1
-        left = 2
+        Left = 2
         right = 3
+        ' Other parts' names for these alignments.
+        [Default] = Left
+        MiddleLeft = Left
+        ImageLeft = Left
+        ImageAlignLeft = Left
+        LeftTop = Left
+        West = Left
+        CenterVertImageLeft = Left
+        MiddleCenter = center
+        BtnImgAlign_MiddleCenter = center
+        sipCenter = center
+        Only_Image = center
+        MiddleRight = right
+        Image_Right = right
     End Enum
 
     Public Enum SipButtonTextAlign As Integer
-        center = 1
+        Center = 1
         left = 2
         rigthOfImage = 3
         frontOfImage = 4
+        ' Other parts' names for these alignments.
+        Centered = Center
+        CenterText = Center
+        MiddleCenter = Center
+        Middle_Center = Center
+        sipCenter = Center
+        TextAlignCenter = Center
+        MiddleLeft = left
+        BtnTxtAlign_MiddleLeft = left
     End Enum
 
     ''' <summary>
@@ -576,6 +599,28 @@ End Sub
         radio = 17
         clear = 18
         normal = 1024
+        ' Other parts' names for button styles; each draws as the style it equals.
+        CheckBox = check
+        EmailBtn = normal
+        Flat = normal
+        UserDefined = normal
+        Grad_Rect_normal = normal
+        Office12 = normal
+        SipDefaultButton = normal
+        ButtonStyle_UsePaintColor = normal
+        ButtonX = normal
+        BUTTON_CUSTOM_STYLE = normal
+        BUTTON_RECT = normal
+        ColoredNoFrame = normal
+        LeftRoundedTransparent = normal
+        LeftRoundedTransparentFix = normal
+        lfButtonNoMenu = normal
+        NoEdgeSizeable25 = normal
+        Rectangular = normal
+        ShrinkText = normal
+        SIP2_BUTTONONLY = normal
+        Transparent = normal
+        WhiteRoundRect = normal
     End Enum
 
 #End Region '/Enums

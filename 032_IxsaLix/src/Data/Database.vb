@@ -88,7 +88,7 @@ Namespace Data
 
             Function Connect(ByVal inDatabasePath As String, ByVal inPw As String, ByVal bReadOnly As Boolean, ByRef outEx As Exception) As Boolean
                 Dim bSuccess As Boolean = False
-                inDatabasePath = inDatabasePath.Trim.ToLower
+                inDatabasePath = inDatabasePath.Trim
                 Try
                     If Not meTransaction Is Nothing Then meTransaction.Rollback()
                     If UseOpenedConnections Then
@@ -1277,6 +1277,9 @@ Namespace Data
                 sqlServer = 4
                 mySql = 5
                 sqLite = 6
+                ' Other parts' names for these types.
+                CT_ORACLE = oracle
+                MsAccess2007 = access
             End Enum
 
             Sub New()

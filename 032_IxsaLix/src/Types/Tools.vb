@@ -76,6 +76,7 @@ Namespace Types
             id = 1
             xml = 2
             sObject = 3
+            sbSubSearch = sObject
         End Enum
         Public Class Field
             Public xmlCond As String

@@ -3,6 +3,17 @@
 namespace MellaLor.My
 {
     
+    internal sealed partial class MySettings : global::System.Configuration.ApplicationSettingsBase {
+        
+        private static MySettings defaultInstance = ((MySettings)(global::System.Configuration.ApplicationSettingsBase.Synchronized(new MySettings())));
+        
+        public static MySettings Default {
+            get {
+                return defaultInstance;
+            }
+        }
+    }
+    
     [global::Microsoft.VisualBasic.CompilerServices.StandardModule()]
     [global::Microsoft.VisualBasic.HideModuleName()]
     [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]

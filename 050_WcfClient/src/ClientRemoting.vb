@@ -28,7 +28,7 @@ Public Class ClientRemoting
                 remObj = remObjIntern
                 svrUri = GetSvrUri("HostnameIntern", "PortIntern", "", "")
             Else
-                remObj = MsgCompClient.ClientRemoting.remObj
+                remObj = ClientRemoting.remObj
                 svrUri = GetSvrUri("Hostname", "Port", iniDef.GetSvrAdr, iniDef.GetPortNmbr)
             End If
 
