@@ -16,7 +16,7 @@ Public Class CSearchImporter
         Dim dbCn As New DbConnect()
         dbCn.Connect(m_fileName, True, False)
 
-        Dim rs As BeltetoRecordset = dbCn.GetRs("SELECT id, Name FROM ftSveName", False, 0, False, 0, False, False)
+        Dim rs As SipRecordset = dbCn.GetRs("SELECT id, Name FROM ftSveName", False, 0, False, 0, False, False)
         While Not rs.EOF
             Dim id As Integer = CInt(rs.ValNum("id"))
             Dim name As String = rs.ValStr("Name")
@@ -29,7 +29,7 @@ Public Class CSearchImporter
         rs.Close(False)
 
         Dim sql As String = "SELECT * FROM ftTerms"
-        Dim rsFtTerms As BeltetoRecordset = dbCn.GetRs(sql, False, 0, False, 0, False, False)
+        Dim rsFtTerms As SipRecordset = dbCn.GetRs(sql, False, 0, False, 0, False, False)
 
         While Not rsFtTerms.EOF
             Dim schemaNumber As Integer = CInt(rsFtTerms.ValNum("id"))
