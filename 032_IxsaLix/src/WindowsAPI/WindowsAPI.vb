@@ -8,8 +8,27 @@ Imports System.Runtime.InteropServices
 Namespace WindowsAPI
 
 Public Class User32
-    <DllImport("user32.dll", CharSet:=CharSet.Auto)> _
+    <DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=CharSet.Auto)> _
+    Private Shared Function NativeSendMessage(ByVal hWnd As IntPtr, ByVal msg As Integer, ByVal wParam As IntPtr, ByRef lParam As Structs.POINT) As Integer
+    End Function
+
+    ''' <summary>
+    ''' Mono has no user32, and there the call does nothing. So under Mono the two messages the
+    ''' library sends, EM_GETSCROLLPOS and EM_SETSCROLLPOS, read and set the vertical scroll
+    ''' position (lParam.y, in pixels) on the scroll bar through which Mono's text box scrolls.
+    ''' </summary>
     Public Shared Function SendMessage(ByVal hWnd As IntPtr, ByVal msg As Integer, ByVal wParam As IntPtr, ByRef lParam As Structs.POINT) As Integer
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return NativeSendMessage(hWnd, msg, wParam, lParam)
+
+        Dim textBox As TextBoxBase = CType(Control.FromHandle(hWnd), TextBoxBase)
+        Dim bar As ScrollBar = CType(GetType(TextBoxBase).GetField("vscroll", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(textBox), ScrollBar)
+        If msg = Constants.Misc.EM_GETSCROLLPOS Then
+            lParam.y = bar.Value
+        ElseIf msg = Constants.Misc.EM_SETSCROLLPOS Then
+            ' As on Windows, the position stops where the last page of text is shown.
+            bar.Value = Math.Max(bar.Minimum, Math.Min(lParam.y, bar.Maximum - bar.LargeChange + 1))
+        End If
+        Return 1
     End Function
 
     ''' <summary>
