@@ -71,7 +71,7 @@ Public Class AutoApplicantClassificationDialog
         rsc = dbreplacechar.GetRecordSet("SELECT CharReplace.SpyFind, CharReplace.SpyReplace FROM CharReplace")
         If Not rsc Is Nothing Then
           While rsc.ReadNext
-            RelationManager.ReplaceRules.Add(rsc.get_ValStr("SpyFind"), rsc.get_ValStr("SpyReplace"))
+            RelationManager.ReplaceRules.Add(rsc.ValStr("SpyFind"), rsc.ValStr("SpyReplace"))
           End While
           rsc.Close()
           dbreplacechar.Close()
@@ -89,12 +89,12 @@ Public Class AutoApplicantClassificationDialog
     If Not rsa Is Nothing Then
       Dim curass As String
       While rsa.ReadNext
-        curass = rsa.get_ValStr("Ass")
+        curass = rsa.ValStr("Ass")
         If String.IsNullOrEmpty(curass) Then Continue While
         au = New ClassAssignerUni
-        au.AssId = rsa.get_ValNum("AuId")
+        au.AssId = rsa.ValNum("AuId")
         au.AssName = curass
-        au.AssRelDocuments = rsa.get_ValNum("DocCnt")
+        au.AssRelDocuments = rsa.ValNum("DocCnt")
         au.IsManualRelated = False
         ' Restliche Initialisierung an zentraler Stelle (ClassAssignerUni Me, Byref Item)
         RelationManager.AddAssUni(au)
@@ -112,7 +112,7 @@ Public Class AutoApplicantClassificationDialog
       While rs.ReadNext
         ' Bisherige Zuordnung zu Terms/Org auslesen --> Kann nicht gelöscht werden!
         at = New ClassAssignerTermOrg
-        at.AssTermId = rs.get_ValNum("AtId")
+        at.AssTermId = rs.ValNum("AtId")
         at.IsManualRelated = True
 
         ' Und in die Auflistung übertragen
@@ -120,8 +120,8 @@ Public Class AutoApplicantClassificationDialog
 
         ' Die bisherige Zuordnung als Knoten auch in den Uni eintragen
         au = New ClassAssignerUni
-        au.AssId = rs.get_ValNum("AuId")
-        au.AssName = rs.get_ValStr("Ass")
+        au.AssId = rs.ValNum("AuId")
+        au.AssName = rs.ValStr("Ass")
         au.AssRelDocuments = 0
         ' Zuordnung sperren
         au.IsManualRelated = True
@@ -142,7 +142,7 @@ Public Class AutoApplicantClassificationDialog
     Dim rsx As RecordSet = db.GetRecordSet(sql)
     If Not rsx Is Nothing Then
       rsx.ReadNext()
-      ClassAssignerTermOrg.Max = CInt(rsx.get_ValNum("SeqNo"))
+      ClassAssignerTermOrg.Max = CInt(rsx.ValNum("SeqNo"))
       rsx.Close()
       db.Close()
     End If
@@ -294,7 +294,7 @@ Public Class AutoApplicantClassificationDialog
       rs = db.GetRecordSet("select * from init where Par = '" & If(par, "").Replace("'", "''") & "'")
       If Not rs Is Nothing Then
         rs.ReadNext()
-        result = rs.get_ValStr("value")
+        result = rs.ValStr("value")
       End If
       If Not rs Is Nothing Then rs.Close()
       db.Close()

@@ -174,7 +174,7 @@ Public Class ContentHandlerImpl
         If isOld Then
             If strLocalName.ToLower.Trim.Equals("rn") Or strLocalName.ToLower.Trim.Equals("search") Or strLocalName.ToLower.Trim.Equals("v") Then
             Else
-                dbAcc.CloseTab(strLocalName)
+                dbAcc.CloseTab(QuickXmlGlob.pfx & strLocalName)
             End If
         Else
             ' Clearing isField makes the next element name a table again.

@@ -1,5 +1,5 @@
 Module QuickXmlGlob
-    Public xmlEtyPrs As New Common.XmlEntityParser
+    Public xmlEtyPrs As New IxsaLix.Data.XML.EntityConverter
     ''' <summary>
     ''' Module-wide table prefix, set by each Itf call.
     ''' </summary>
