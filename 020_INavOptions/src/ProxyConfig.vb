@@ -46,7 +46,7 @@ Public Class ProxyConfig
         retVal.Password = ef.Decrypt(conf.GetValue("Client", "password", ""))
         retVal.UseProxy = (Not String.IsNullOrEmpty(retVal.Adress))
 
-        hostname = conf.GetValue("Client", "HostName", "www.messageserver.example")
+        hostname = conf.GetValue("Client", "Hostname", "www.messageserver.example")
         port = Integer.Parse(conf.GetValue("Client", "WcfPort", "443"))
 
         Return retVal

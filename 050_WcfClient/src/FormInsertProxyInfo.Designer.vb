@@ -72,17 +72,17 @@ Partial Class FormInsertProxyInfo
         Me.btnOK.AllowDrag = False
         Me.btnOK.BackColor = System.Drawing.SystemColors.Control
         Me.btnOK.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnOK.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.normal
+        Me.btnOK.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.ButtonX
         Me.btnOK.ButtonText = "Ok"
         Me.btnOK.Checked = False
-        Me.btnOK.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.blue
+        Me.btnOK.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Generic
         Me.btnOK.DrawEdge = True
         Me.btnOK.FixedBackColor = System.Drawing.SystemColors.Control
         Me.btnOK.FixedMStat = IxsaLix.Controls.Constants.MouseState.Normal
         Me.btnOK.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOK.GlowEnabled = False
         Me.btnOK.Image = Nothing
-        Me.btnOK.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.right
+        Me.btnOK.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.MiddleRight
         Me.btnOK.Location = New System.Drawing.Point(99, 137)
         Me.btnOK.Margin = New System.Windows.Forms.Padding(5, 3, 5, 3)
         Me.btnOK.Name = "btnOK"
@@ -91,7 +91,7 @@ Partial Class FormInsertProxyInfo
         Me.btnOK.Size = New System.Drawing.Size(204, 23)
         Me.btnOK.TabIndex = 3
         Me.btnOK.Text = "Ok"
-        Me.btnOK.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.center
+        Me.btnOK.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.MiddleCenter
         Me.btnOK.ToolTip = ""
         Me.btnOK.UseFixedBackColor = False
         '

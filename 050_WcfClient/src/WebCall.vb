@@ -68,6 +68,7 @@ Public Class WebCall
                 Dim reader As StreamReader
                 reader = New StreamReader(e.Result)
                 result = reader.ReadToEnd()
+                reader.Close()
             End If
         Catch ex As Exception
             Try : errMsg = ex.InnerException.Message : Catch ex1 As Exception : End Try
