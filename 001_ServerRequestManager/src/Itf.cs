@@ -2,7 +2,7 @@ using System;
 using System.Collections;
 using IxsaLix.Types;
 using Microsoft.VisualBasic;
-using IxsaLix.Data.XML;
+using static IxsaLix.Data.XML;
 
 namespace ServerRequestManager
 {

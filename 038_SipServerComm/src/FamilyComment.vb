@@ -10,4 +10,9 @@ Public Class FamilyComment
     Public Created As Date
     Public LastModUser As User
     Public CreationUser As User
+
+    Public Sub New(ByVal inFamId As Long, ByVal inComment As String)
+        FamId = inFamId
+        Comment = inComment
+    End Sub
 End Class

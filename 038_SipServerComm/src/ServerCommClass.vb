@@ -5,6 +5,12 @@ Public Class ServerCommClass
     ''' range throws OverflowException.
     ''' </summary>
     Protected m_userId As Int32
+    Protected m_svr As New SimpleInterface
+
+    Public Sub New(ByVal simpleItf As SimpleInterface, ByVal usrId As Int32)
+        m_svr = simpleItf
+        m_userId = usrId
+    End Sub
 
     Public Sub New(ByVal usrId As Int32)
         m_userId = usrId

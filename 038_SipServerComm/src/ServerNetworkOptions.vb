@@ -96,10 +96,13 @@ Public Class ServerNetworkOptions
         End Set
     End Property
 
-    Public Overrides ReadOnly Property ForceUseNtwDistributedData() As Boolean
+    Public Overrides Property ForceUseNtwDistributedData() As Boolean
         Get
             Return DefValBool("ForceUseNtwDistributedData")
         End Get
+        Set(ByVal value As Boolean)
+            ValBool("ForceUseNtwDistributedData") = value
+        End Set
     End Property
 
     Public Overrides Property InternServerServices() As String

@@ -51,10 +51,13 @@ Public Class ServerUserOptions
         End Set
     End Property
 
-    Public Overrides ReadOnly Property DownloadNetworkDistributedData() As Boolean
+    Public Overrides Property DownloadNetworkDistributedData() As Boolean
         Get
             Return DefValBool("DownloadNetworkDistributedData")
         End Get
+        Set(ByVal value As Boolean)
+            ValBool("DownloadNetworkDistributedData") = value
+        End Set
     End Property
 
     Public Overrides Property InternServerOption() As String

@@ -110,7 +110,7 @@ Public Class SimpleInterface
         ' A config-change check runs only on the first request of a portable installation,
         ' before the call.
         If firstReq And LicenceInfo.LicenceInfo.IsPortable Then
-            Dim cfgManager As New SipServerComm.ConfigManager
+            Dim cfgManager As New MsgCompClient.ConfigManager
             cfgManager.Check4ConfigChanges()
         End If
 
@@ -130,7 +130,7 @@ Public Class SimpleInterface
             If ex.Message.Contains("407") Then
                 Log.Write("Error 407, Proxy problem?")
                 Log.Write(ex.Message)
-                Dim formPr As New FormInsertProxyInfo
+                Dim formPr As New WcfClient.FormInsertProxyInfo
                 formPr.ShowDialog()
 
                 Return ExecuteServerProcess(procNo, inXML, outResult, outRetId, forceCall, firstReq)
@@ -139,11 +139,11 @@ Public Class SimpleInterface
                 ' For any other error the exception is logged and rethrown to the caller.
                 If TypeOf l_msgCmp Is RemotingCompUnencrypted Then
                     Log.Write(".Net Remoting call failed")
-                    l_msgCmp = New WcfMsgCompUnencrypted
+                    msgCmp = New WcfMsgCompUnencrypted
                     SetProxy()
                 Else
                     Log.Write("WCF call failed")
-                    l_msgCmp = New RemotingCompUnencrypted
+                    msgCmp = New RemotingCompUnencrypted
                     SetProxy()
                 End If
 
@@ -184,7 +184,7 @@ Public Class SimpleInterface
                 If ex.Message.Contains("407") Then
                     Log.Write("Error 407, Proxy problem?")
                     Log.Write(ex.Message)
-                    Dim formPr As New FormInsertProxyInfo
+                    Dim formPr As New WcfClient.FormInsertProxyInfo
                     formPr.ShowDialog()
                     SetProxy()
                 Else

@@ -24,6 +24,16 @@ Public Class SipServerSegment
     Public IsMyFolder As Boolean
     Public IsMemBased As Boolean
 
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal inId As Long, ByVal inParId As Long, ByVal inName As String, ByVal inDescription As String)
+        Id = inId
+        ParId = inParId
+        Name = inName
+        Description = inDescription
+    End Sub
+
     ''' <summary>
     ''' clone this object
     ''' </summary>

@@ -133,6 +133,17 @@ Public Class SipPatentMember
 
     Private meStat As MemberStatus
 
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal inMemId As Long, ByVal inDocId As Long, ByVal inCC As String, ByVal inDocNo As String, ByVal inKD As String)
+        MemId = inMemId
+        DocId = inDocId
+        CC = inCC
+        DocNo = inDocNo
+        KD = inKD
+    End Sub
+
     Public ReadOnly Property IsRead() As Boolean
         Get
             ' Bit test, so Status 9 (new plus read) counts as read.

@@ -36,8 +36,8 @@ Public Class WordList
                 xml.AddField("srchWord")
                 xml.AddField("limit")
                 xml.AddNew()
-                xml.set_Value("srchWord", sSrchWord.ToLower)
-                xml.set_Value("limit", lLimit.ToString)
+                xml.Value("srchWord") = sSrchWord.ToLower
+                xml.Value("limit") = lLimit.ToString
                 sInXml = xml.Source
             End If
         End If
@@ -72,37 +72,37 @@ Public Class WordList
         xml.AddField("language")
         xml.AddField("isSubSearch")
         xml.AddNew()
-        xml.set_ValNum("usrid", m_userId)
-        xml.set_ValStr("pw", m_pw)
-        xml.set_ValNum("lic", m_lic)
-        xml.set_ValBool("nsts", False)
-        xml.set_ValBool("extrst", True)
-        xml.set_ValBool("content", True)
-        xml.set_ValBool("image", False)
-        xml.set_ValBool("abst", False)
-        xml.set_ValBool("staticresult", True)
-        xml.set_ValBool("issubsearch", isSubSearch)
+        xml.ValNum("usrid") = m_userId
+        xml.ValStr("pw") = m_pw
+        xml.ValNum("lic") = m_lic
+        xml.ValBool("nsts") = False
+        xml.ValBool("extrst") = True
+        xml.ValBool("content") = True
+        xml.ValBool("image") = False
+        xml.ValBool("abst") = False
+        xml.ValBool("staticresult") = True
+        xml.ValBool("issubsearch") = isSubSearch
 
         xml.AddTable("select")
         xml.AddField("val")
         xml.AddNew()
-        xml.set_Value("val", "famid")
+        xml.Value("val") = "famid"
         xml.AddNew()
-        xml.set_Value("val", "memid")
+        xml.Value("val") = "memid"
         xml.AddNew()
-        xml.set_Value("val", "cc")
+        xml.Value("val") = "cc"
         xml.AddNew()
-        xml.set_Value("val", "docno")
+        xml.Value("val") = "docno"
         xml.AddNew()
-        xml.set_Value("val", "mufiled")
+        xml.Value("val") = "mufiled"
         xml.AddNew()
-        xml.set_Value("val", "muvsn")
+        xml.Value("val") = "muvsn"
         xml.AddNew()
-        xml.set_Value("val", "mutitle")
+        xml.Value("val") = "mutitle"
         xml.AddNew()
-        xml.set_Value("val", "muass")
+        xml.Value("val") = "muass"
         xml.AddNew()
-        xml.set_Value("val", "muinv")
+        xml.Value("val") = "muinv"
 
         xml.AddTable("par")
         xml.AddField("cnt")

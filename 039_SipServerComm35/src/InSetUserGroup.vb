@@ -21,7 +21,7 @@ Public Class InSetUserGroup
         Dim res As Long = 0
         Dim resp As String = ""
 
-        If Me.m_svr.ExecuteProcess(SipServerComm35.ServerObject.Type.InSetGroup, CreateNewUserGroupXML(grpTerm), resp) Then
+        If Me.m_svr.ExecuteProcess(SipServerComm.ServerObject.Type.InSetGroup, CreateNewUserGroupXML(grpTerm), resp) Then
             Dim xmlResp As New XML.Manager(resp)
             If xmlResp.IsValid Then
                 If xmlResp.SetTable("result") Then

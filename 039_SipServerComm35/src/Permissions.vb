@@ -1,6 +1,6 @@
 Imports IxsaLix.Data
 Public Class Permissions
-	Inherits SipServerComm35.ServerCommClass
+	Inherits SipServerComm.ServerCommClass
 #Region "FIELDS"
 	Protected m_procno As ServerObject.Type
 	''' <summary>

@@ -156,5 +156,50 @@ Public Class ServerObject
     InMembasedSgt = 155
 
     sbosipassStandard = 153
+
+    ''' <summary>
+    ''' Requests that only the newer client sends; they go on numbering after 155.
+    ''' </summary>
+    SetLeadFamData = 156
+    InErrorReport = 157
+    InGetUseridBySession = 158
+    SipServerObject = 159
+    RequestManagerUtf8Send = 160
+    InDeleteSgtTree = 161
+
+    ''' <summary>
+    ''' Other names that the calling parts use for the requests above.
+    ''' </summary>
+    SBOGETNetComments = SetLeadFamData
+    SBOSetMemberStats = InAdditionalField
+    pms_ApplGrp = UserAss
+    ClassAssGroup = UserAss
+    UserOption = SBOUserOptions
+    comments = InCmt
+    newComments = InCmt
+    lockpatent = InCmtEdit
+    Member = InCmtEdit
+    C_DATADOWNLOAD = SBODownloadDocData
+    C_ADDITIONALFIELD = InAddFldNew
+    C_DOCCOMMENTS = InDocComment
+    S_DOCUMENTARBITRATION = InCmt
+    PATENT_NUMBER_SEARCH = SBOPatNumSearch
+    PATENT_NUMBER_COMMA_SEARCH = SBOSearchPatList
+    GET_PUBSEGMENT = InGetSgtTree
+    SET_MEMID_TO_PUBSEGMENT = InSetFamSgt
+    RESULT_AS_CSV = SBODownloadCSV
+    COMPARE_RESULT_SETS = SBORstCompare
+    UPLOAD_MEM_BY_LIST = SBOUploadPatents
+    GET_MEM_BY_RESULT_SET = SBOGetRstMemLst
+    RETR_DOWN_ALL1 = SBODownloadBibData
+    ORDER_FAMPRE = SBOPreOrder
+  End Enum
+
+  ''' <summary>
+  ''' Action numbers of the analysis options request: 1 reads, 2 writes.
+  ''' </summary>
+  Public Enum Action As Integer
+    GetOptions = 1
+    SetOptions = 2
   End Enum
 End Class

@@ -113,6 +113,14 @@ Public Class ServerOptions
         Return Me.Item(name.Trim.ToLower).ValBool
     End Function
 
+
+    ''' =======================================================================================================
+    ''' <summary>BOOL-Wert aus der Liste holen, False wenn die Eigenschaft nicht vorhanden ist</summary>
+    ''' =======================================================================================================
+    Protected Function DefValBool(ByVal name As String) As Boolean
+        Return GetValBool(name, False)
+    End Function
+
 #End Region
 
 #Region " ValNum "
@@ -504,6 +512,30 @@ Public Class ServerOptions
         Public ValBool As Boolean
         Public ValStr As String
         Public ValDate As Date
+
+        Public Sub New(ByVal inName As String, ByVal inVal As Boolean)
+            Name = inName
+            ValBool = inVal
+            Type = OptionType.BOOL
+        End Sub
+
+        Public Sub New(ByVal inName As String, ByVal inVal As Integer)
+            Name = inName
+            ValNum = inVal
+            Type = OptionType.NUMBER
+        End Sub
+
+        Public Sub New(ByVal inName As String, ByVal inVal As String)
+            Name = inName
+            ValStr = inVal
+            Type = OptionType.STRING
+        End Sub
+
+        Public Sub New(ByVal inName As String, ByVal inVal As Date)
+            Name = inName
+            ValDate = inVal
+            Type = OptionType.DATE
+        End Sub
     End Class
 #End Region
 End Class

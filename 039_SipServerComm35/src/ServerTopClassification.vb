@@ -31,7 +31,7 @@ Public Class ServerTopClassification
                                     ByVal startYear As Short, _
                                     ByVal endYear As Short, _
                                     ByRef resStr As String, _
-                                    ByVal dteType As Analise.AnalyseDate, ByVal range As Long, _
+                                    ByVal dteType As Analyse.AnalyseDate, ByVal range As Long, _
                                     Optional ByVal memLst() As Long = Nothing _
                                     ) As Boolean
         Dim inXml As String = ""
@@ -80,7 +80,7 @@ Public Class ServerTopClassification
                                     ByVal ipcLvl As Short, _
                                     ByVal startYear As Short, _
                                     ByVal endYear As Short, _
-                                    ByVal dteType As Analise.AnalyseDate, ByVal range As Long, _
+                                    ByVal dteType As Analyse.AnalyseDate, ByVal range As Long, _
                                     ByVal memLst() As Long _
                                     ) As String
         Dim res As String = ""
@@ -132,7 +132,7 @@ Public Class ServerTopClassification
             Next
         End If
         ' Date settings for dteType are added last, after both tables are filled.
-        IxsaLix.Analise.AnaliseTools.SetXMLDate(xml, dteType)
+        IxsaLix.Analyse.AnalyseTools.SetXMLDate(xml, dteType)
         res = xml.Source
         Return res
     End Function

@@ -1,8 +1,8 @@
 Imports System.Xml
 Imports IxsaLix.Data
 Imports IxsaLix.Types
-Imports IxsaLix.Types.Analise
-Imports IxsaLix.Analise
+Imports IxsaLix.Types.Analyse
+Imports IxsaLix.Analyse
 
 
 ''' <summary>
@@ -25,7 +25,7 @@ Public Class ServerTopEvaluation
     ''' Returns the ExecuteProcess result, and resStr holds the raw response. The year range and
     ''' dteType are sent together with useYears = True.
     ''' </summary>
-    Public Function GetServerEvaluationsPerYear(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal treeId As Int64, ByVal startYear As Int16, ByVal endYear As Int16, ByRef resStr As String, ByVal dteType As IxsaLix.Types.Analise.AnalyseDate, ByVal memLst As Long()) As Boolean
+    Public Function GetServerEvaluationsPerYear(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal treeId As Int64, ByVal startYear As Int16, ByVal endYear As Int16, ByRef resStr As String, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal memLst As Long()) As Boolean
         Dim reqStr As String = ""
 
         reqStr = CreateEvaluationXml(svrTabId, usrId, treeId, True, dteType, memLst, startYear, endYear)
@@ -69,7 +69,7 @@ Public Class ServerTopEvaluation
     ''' Returns Nothing only when ExecuteProcess fails. A successful call with no "fams" rows
     ''' returns an empty array, so callers can tell failure from an empty result.
     ''' </summary>
-    Public Function GetFamYear(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal startYear As Int16, ByVal endYear As Int16, ByVal dteType As IxsaLix.Types.Analise.AnalyseDate, ByVal memLst As Long()) As IxsaLix.Types.Analise.FamYear()
+    Public Function GetFamYear(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal startYear As Int16, ByVal endYear As Int16, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal memLst As Long()) As IxsaLix.Types.Analyse.FamYear()
         Dim reqStr As String = ""
         Dim resStr As String = ""
 
@@ -98,7 +98,7 @@ Public Class ServerTopEvaluation
     ''' Field order in "par" is fixed here. The single par row is filled completely before the
     ''' selMem table is added.
     ''' </summary>
-    Private Function CreateEvaluationXml(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal treeId As Int64, ByVal evalPerYear As Boolean, ByVal dteType As IxsaLix.Types.Analise.AnalyseDate, ByVal memLst As Long(), Optional ByVal startYear As Int16 = 0, Optional ByVal endYear As Int16 = 0) As String
+    Private Function CreateEvaluationXml(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal treeId As Int64, ByVal evalPerYear As Boolean, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal memLst As Long(), Optional ByVal startYear As Int16 = 0, Optional ByVal endYear As Int16 = 0) As String
         Dim xmlStr As String = ""
         Dim xmlMan As New IxsaLix.Data.XML.Manager
 
@@ -115,22 +115,22 @@ Public Class ServerTopEvaluation
 
         xmlMan.AddNew()
 
-        xmlMan.set_ValNum("usrid", usrId)
-        xmlMan.set_ValNum("svrtabid", svrTabId)
-        xmlMan.set_ValNum("treeId", treeId)
-        xmlMan.set_ValBool("useYears", evalPerYear)
-        xmlMan.set_ValNum("startYear", startYear)
-        xmlMan.set_ValNum("endYear", endYear)
-        xmlMan.set_ValBool("getMemIds", False)
+        xmlMan.ValNum("usrid") = usrId
+        xmlMan.ValNum("svrtabid") = svrTabId
+        xmlMan.ValNum("treeId") = treeId
+        xmlMan.ValBool("useYears") = evalPerYear
+        xmlMan.ValNum("startYear") = startYear
+        xmlMan.ValNum("endYear") = endYear
+        xmlMan.ValBool("getMemIds") = False
 
         ' Nothing sends useSelMem = False with memCnt 0. An empty array sends useSelMem = True,
         ' memCnt 0 and an empty selMem table, which is not the same request.
         If memLst Is Nothing Then
-            xmlMan.set_ValBool("useSelMem", False)
-            xmlMan.set_ValNum("memCnt", 0)
+            xmlMan.ValBool("useSelMem") = False
+            xmlMan.ValNum("memCnt") = 0
         Else
-            xmlMan.set_ValBool("useSelMem", True)
-            xmlMan.set_ValNum("memCnt", memLst.Count)
+            xmlMan.ValBool("useSelMem") = True
+            xmlMan.ValNum("memCnt") = memLst.Count
         End If
 
 
@@ -140,14 +140,14 @@ Public Class ServerTopEvaluation
 
             For i As Integer = 0 To memLst.Count - 1
                 xmlMan.AddNew()
-                xmlMan.set_ValNum("memId", memLst(i))
+                xmlMan.ValNum("memId") = memLst(i)
             Next
         End If
 
         ' The date settings are written only when dteType differs from its default value. The
         ' callers that pass Nothing rely on this.
         If dteType <> Nothing Then
-            AnaliseTools.SetXMLDate(xmlMan, dteType)
+            AnalyseTools.SetXMLDate(xmlMan, dteType)
         End If
 
         xmlStr = xmlMan.Source
@@ -158,7 +158,7 @@ Public Class ServerTopEvaluation
     ''' Same shape as CreateEvaluationXml but without treeId. getMemIds is always True here, so the
     ''' server answers with a "fams" table that BuildFamPrio or BuildFam reads.
     ''' </summary>
-    Private Function CreateFamYearXml(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal startYear As Int16, ByVal endYear As Int16, ByVal dteType As IxsaLix.Types.Analise.AnalyseDate, ByVal memLst As Long(), ByVal isYear As Boolean) As String
+    Private Function CreateFamYearXml(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal startYear As Int16, ByVal endYear As Int16, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal memLst As Long(), ByVal isYear As Boolean) As String
         Dim xmlStr As String = ""
         Dim xmlMan As New IxsaLix.Data.XML.Manager
 
@@ -173,19 +173,19 @@ Public Class ServerTopEvaluation
         xmlMan.AddField("useYears")
 
         xmlMan.AddNew()
-        xmlMan.set_ValNum("usrid", usrId)
-        xmlMan.set_ValNum("svrtabid", svrTabId)
-        xmlMan.set_ValBool("getMemIds", True)
-        xmlMan.set_ValNum("startYear", startYear)
-        xmlMan.set_ValNum("endYear", endYear)
-        xmlMan.set_ValBool("useYears", isYear)
+        xmlMan.ValNum("usrid") = usrId
+        xmlMan.ValNum("svrtabid") = svrTabId
+        xmlMan.ValBool("getMemIds") = True
+        xmlMan.ValNum("startYear") = startYear
+        xmlMan.ValNum("endYear") = endYear
+        xmlMan.ValBool("useYears") = isYear
 
         If memLst Is Nothing Then
-            xmlMan.set_ValBool("useSelMem", False)
-            xmlMan.set_ValNum("memCnt", 0)
+            xmlMan.ValBool("useSelMem") = False
+            xmlMan.ValNum("memCnt") = 0
         Else
-            xmlMan.set_ValBool("useSelMem", True)
-            xmlMan.set_ValNum("memCnt", memLst.Count)
+            xmlMan.ValBool("useSelMem") = True
+            xmlMan.ValNum("memCnt") = memLst.Count
         End If
 
         If memLst IsNot Nothing Then
@@ -194,12 +194,12 @@ Public Class ServerTopEvaluation
 
             For i As Integer = 0 To memLst.Count - 1
                 xmlMan.AddNew()
-                xmlMan.set_ValNum("memId", memLst(i))
+                xmlMan.ValNum("memId") = memLst(i)
             Next
         End If
 
         If dteType <> Nothing Then
-            AnaliseTools.SetXMLDate(xmlMan, dteType)
+            AnalyseTools.SetXMLDate(xmlMan, dteType)
         End If
 
         xmlStr = xmlMan.Source
@@ -218,8 +218,8 @@ Public Class ServerTopEvaluation
         xmlMan.AddField("isYear")
 
         xmlMan.AddNew()
-        xmlMan.set_ValNum("usrid", usrId)
-        xmlMan.set_ValBool("isYear", True)
+        xmlMan.ValNum("usrid") = usrId
+        xmlMan.ValBool("isYear") = True
 
         xmlMan.AddTable("famPrio")
         xmlMan.AddField("famId")
@@ -228,8 +228,8 @@ Public Class ServerTopEvaluation
         ' An empty famPrio array gives a par row followed by an empty famPrio table.
         For i As Integer = 0 To (famPrio.Count - 1)
             xmlMan.AddNew()
-            xmlMan.set_ValNum("famId", famPrio(i).FamId)
-            xmlMan.set_ValNum("prio", famPrio(i).PrioYear)
+            xmlMan.ValNum("famId") = famPrio(i).FamId
+            xmlMan.ValNum("prio") = famPrio(i).PrioYear
         Next
 
         xmlStr = xmlMan.Source
@@ -246,15 +246,15 @@ Public Class ServerTopEvaluation
         xmlMan.AddField("isYear")
 
         xmlMan.AddNew()
-        xmlMan.set_ValNum("usrid", usrId)
-        xmlMan.set_ValBool("isYear", False)
+        xmlMan.ValNum("usrid") = usrId
+        xmlMan.ValBool("isYear") = False
 
         xmlMan.AddTable("fam")
         xmlMan.AddField("famId")
 
         For i As Integer = 0 To (fam.Count - 1)
             xmlMan.AddNew()
-            xmlMan.set_ValNum("famId", fam(i))
+            xmlMan.ValNum("famId") = fam(i)
         Next
 
         xmlStr = xmlMan.Source
@@ -273,8 +273,8 @@ Public Class ServerTopEvaluation
         While Not xmlMan.EOF
             Dim fy As New FamYear
 
-            fy.FamId = xmlMan.get_ValNum("famid")
-            fy.PrioYear = xmlMan.get_ValNum("prio")
+            fy.FamId = xmlMan.ValNum("famid")
+            fy.PrioYear = xmlMan.ValNum("prio")
 
             lst.Add(fy)
 
@@ -293,7 +293,7 @@ Public Class ServerTopEvaluation
 
         xmlMan.SetTable("fams")
         While Not xmlMan.EOF
-            lst.Add(xmlMan.get_ValNum("famid"))
+            lst.Add(xmlMan.ValNum("famid"))
             xmlMan.MoveNext()
         End While
 

@@ -75,7 +75,7 @@ Public Class SipServerTreeSegment
     End Function
     Public Function GetSegmentList(ByVal usrId As Long, ByVal sgtId As Long, ByVal ignorePms As Boolean) As Dictionary(Of Long, SipServerSegment)
 
-        Dim xmlreq As String = SipServerComm35.SipServerTreeAssign.CreateXMLRequest(usrId, sgtId, False, ignorePms)
+        Dim xmlreq As String = SipServerComm.SipServerTreeAssign.CreateXMLRequest(usrId, sgtId, False, ignorePms)
         Dim xmlre As String = meSimpleItf.GetServerResponse(ServerObject.Type.InGetSgtTree, xmlreq)
 
         Return CreateSegmentList(xmlre)

@@ -1,0 +1,119 @@
+' Stands in for the central message server (the maker's, absent): its answers to the numbered
+' requests. The login gets a user made from the request's name, the option requests get empty
+' option lists, a batch (request manager) gets one answer per request, and every other procedure
+' an empty well-formed result. The procedures the client hands to its intern server never come here.
+Imports IxsaLix.Data.XML
+
+Public Class Procedures
+
+    ' The request numbers of ServerObject.Type that get an answer of their own.
+    Private Const SBOLogin As Long = 9
+    Private Const SBORequestManager As Long = 117
+    Private Const SBOPortableLogin As Long = 131
+    Private Const SBOUserOptions As Long = 132
+    Private Const SBONetworkOptions As Long = 133
+    Private Const RequestManagerUtf8Send As Long = 160
+
+    ''' <summary>
+    ''' The answer to one request. retCode stays 0, or is -1 when the request is refused; the answer
+    ''' then holds the message. A number shifted by 2000 (the test server) is answered the same way.
+    ''' </summary>
+    Public Shared Function Answer(ByVal procNo As Long, ByVal xml As String, ByRef retCode As Long) As String
+        retCode = 0
+        Select Case procNo Mod 2000
+            Case SBOLogin, SBOPortableLogin
+                Return Login(xml, retCode)
+            Case SBOUserOptions, SBONetworkOptions
+                Return Options(xml)
+            Case SBORequestManager, RequestManagerUtf8Send
+                Return Batch(xml)
+            Case Else
+                Return New Manager().Source
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The user takes its name from the request's usrnme and its id from that name, so the same
+    ''' name always gets the same id. A request without a name is refused.
+    ''' </summary>
+    Private Shared Function Login(ByVal xml As String, ByRef retCode As Long) As String
+        Dim req As New Manager(xml)
+        Dim name As String = ""
+        If req.IsValid AndAlso req.SetTable("info") Then name = req.ValStr("usrnme")
+        If name.Trim.Length = 0 Then
+            retCode = -1
+            Return "Invalid Login"
+        End If
+
+        Dim res As New Manager()
+        res.AddTable("result")
+        For Each fld As String In New String() {"usrid", "treeid", "prename", "name", "email", "inavtype", "isSuperAdm", "dwnld", "srch", "lsdwnld", "pubKey"}
+            res.AddField(fld)
+        Next
+        res.AddNew()
+        res.ValNum("usrid") = UserId(name)
+        res.ValNum("treeid") = 0
+        res.ValStr("prename") = ""
+        res.ValStr("name") = name
+        res.ValStr("email") = ""
+        res.ValNum("inavtype") = 0
+        res.ValNum("isSuperAdm") = 0
+        res.ValBool("dwnld") = False
+        res.ValBool("srch") = False
+        res.ValBool("lsdwnld") = False
+        res.ValStr("pubKey") = ""
+        Return res.Source
+    End Function
+
+    ''' <summary>
+    ''' A positive id from the lower-cased name.
+    ''' </summary>
+    Public Shared Function UserId(ByVal name As String) As Long
+        Dim id As Long = 0
+        For Each c As Char In name.Trim.ToLower
+            id = (id * 31 + AscW(c)) Mod 1000000007L
+        Next
+        Return id + 1
+    End Function
+
+    ''' <summary>
+    ''' A request (action 16) gets an empty option list; an upload (action 15) an empty result.
+    ''' </summary>
+    Private Shared Function Options(ByVal xml As String) As String
+        Dim req As New Manager(xml)
+        Dim res As New Manager()
+        If req.IsValid AndAlso req.SetTable("info") AndAlso req.ValNum("action") = 16 Then
+            res.AddTable("optionList")
+            res.AddField("name")
+            res.AddField("type")
+            res.AddField("value")
+        End If
+        Return res.Source
+    End Function
+
+    ''' <summary>
+    ''' Each row of RequestList (id, key, xmlReq, procNo) gets a row in ResponseList with its key,
+    ''' the return code and the answer to its own request.
+    ''' </summary>
+    Private Shared Function Batch(ByVal xml As String) As String
+        Dim req As New Manager(xml)
+        Dim res As New Manager()
+        res.AddTable("ResponseList")
+        res.AddField("key")
+        res.AddField("retId")
+        res.AddField("response")
+        If req.IsValid AndAlso req.SetTable("RequestList") Then
+            While Not req.EOF
+                Dim retId As Long = 0
+                Dim response As String = Answer(req.ValNum("procNo"), req.ValStr("xmlReq"), retId)
+                res.AddNew()
+                res.ValNum("key") = req.ValNum("key")
+                res.ValNum("retId") = retId
+                res.ValStr("response") = response
+                req.MoveNext()
+            End While
+        End If
+        Return res.Source
+    End Function
+
+End Class

@@ -1,0 +1,77 @@
+' Stands in for the central message server (the maker's, absent): hosts CentralService at the
+' address the client's config.ini names ([Client] Hostname, WcfPort and Port): over WCF at
+' http://Hostname:WcfPort/MsgCompWCFSvc with the client's binding (WSHttpBinding without security)
+' and over .NET Remoting at http://Hostname:Port/MsgCompServer.
+Imports System.ServiceModel
+Imports System.Runtime.Remoting
+Imports System.Runtime.Remoting.Channels
+
+Public Class Server
+
+    Private meHost As ServiceHost
+    Private meChannel As Http.HttpChannel
+    Private meRemObj As RemotingService
+    Private meAddress As String
+
+    Public ReadOnly Property Address() As String
+        Get
+            Return meAddress
+        End Get
+    End Property
+
+    Public Shared Function Start(ByVal hostname As String, ByVal wcfPort As Integer, ByVal remotingPort As Integer) As Server
+        Dim svr As New Server()
+        Dim service As New CentralService()
+        svr.meAddress = "http://" & hostname & ":" & wcfPort.ToString & "/MsgCompWCFSvc"
+        svr.meHost = New ServiceHost(service, New Uri(svr.meAddress))
+        svr.meHost.AddServiceEndpoint(GetType(ISecureSyncService), CreateBinding(), "")
+        svr.meHost.Open()
+
+        If remotingPort > 0 Then
+            Dim props As New Hashtable()
+            props("name") = "CentralServer" & remotingPort.ToString
+            props("port") = remotingPort
+            props("bindTo") = hostname
+            svr.meChannel = New Http.HttpChannel(props, Nothing, Nothing)
+            ChannelServices.RegisterChannel(svr.meChannel, False)
+            svr.meRemObj = New RemotingService(service)
+            RemotingServices.Marshal(svr.meRemObj, "MsgCompServer")
+        End If
+        Return svr
+    End Function
+
+    ''' <summary>
+    ''' Hostname, WcfPort and Port from the [Client] section of a config.ini.
+    ''' </summary>
+    Public Shared Function Start(ByVal configIni As String) As Server
+        Dim ini As IxsaLix.IniSection = IxsaLix.IniFile.Open(configIni).CreateSection("Client")
+        Return Start(ini.ValStr("Hostname"), CInt(IniNumber(ini, "WcfPort")), CInt(IniNumber(ini, "Port")))
+    End Function
+
+    Private Shared Function IniNumber(ByVal ini As IxsaLix.IniSection, ByVal keyword As String) As String
+        Dim val As String = ini.ValStr(keyword)
+        Dim numVal As IxsaLix.IniValueLong = Nothing
+        If ini.TryGetValObj(keyword, numVal) Then val = numVal.Value.ToString
+        If val.Trim.Length = 0 Then val = "0"
+        Return val
+    End Function
+
+    Private Shared Function CreateBinding() As WSHttpBinding
+        Dim binding As New WSHttpBinding()
+        binding.TransactionFlow = False
+        binding.Security.Mode = SecurityMode.None
+        binding.ReaderQuotas.MaxStringContentLength = Integer.MaxValue
+        binding.MaxReceivedMessageSize = 2147483647
+        Return binding
+    End Function
+
+    Public Sub [Stop]()
+        meHost.Close()
+        If meChannel IsNot Nothing Then
+            RemotingServices.Disconnect(meRemObj)
+            meChannel.StopListening(Nothing)
+            ChannelServices.UnregisterChannel(meChannel)
+        End If
+    End Sub
+
+End Class
