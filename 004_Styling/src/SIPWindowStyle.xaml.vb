@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports Microsoft.Windows.Shell
+Imports System.Windows.Shell
 Imports System.Windows.Interop
 Imports System.Windows.Forms
 Imports System.Xaml

@@ -30,6 +30,17 @@ namespace WPFControls
             remove { RemoveHandler(SelectionCancelledEvent, value); }
         }
 
+        /// <summary>
+        /// Height of one tree row, set in 041's XAML; the tree's style binds its items' Height to it.
+        /// </summary>
+        public static readonly DependencyProperty ItemHeightProperty = DependencyProperty.Register("ItemHeight", typeof(double), typeof(AdvancedTree), new FrameworkPropertyMetadata(double.NaN));
+
+        public double ItemHeight
+        {
+            get { return (double)GetValue(ItemHeightProperty); }
+            set { SetValue(ItemHeightProperty, value); }
+        }
+
         private object selectedItem = null;
 
         protected override void OnSelectedItemChanged(RoutedPropertyChangedEventArgs<Object> e)
