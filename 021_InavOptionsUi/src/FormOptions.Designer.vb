@@ -308,7 +308,7 @@ Partial Class FormOptions
         '
         Me.lblStat.AutoSize = True
         Me.lblStat.Font = New System.Drawing.Font("Verdana", 9.0!)
-        Me.lblStat.LngId = 335
+        Me.lblStat.LngId = 0
         Me.lblStat.Location = New System.Drawing.Point(7, 221)
         Me.lblStat.Name = "lblStat"
         Me.lblStat.Size = New System.Drawing.Size(12, 14)

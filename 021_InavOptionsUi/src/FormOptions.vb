@@ -1,7 +1,7 @@
 Imports INavOptions
 Imports SipServerComm
 Imports IxsaLix.Controls
-Imports IxsaLix.Constants
+Imports IxsaLix.Controls.Constants
 Imports IxsaLix.Handlers
 Imports IxsaLix.Forms.SipFormKeyInput
 Imports IxsaLix.Win32

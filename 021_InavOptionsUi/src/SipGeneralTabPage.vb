@@ -43,7 +43,7 @@ Public Class SipGeneralTabPage
         End If
 
         If chkAutoLogin.IsChanged Then
-            ExtendedInterface.Default.AutoLogin = chkAutoLogin.Checked
+            SimpleInterface.Default.OptionBool("autoLogin") = chkAutoLogin.Checked
         End If
     End Sub
 End Class

@@ -36,6 +36,7 @@ Public Class SipInternServerTabPage
         txtDbFile = optForm.txtDbFile
         txtIntSvrAddress = optForm.txtIntSvrAddress
         mServerNetworkOptions = optForm.ServerNetworkOptions
+        mServerUserOptions = SipServerComm.ServerUserOptions.UserOptions
 
         ' Network settings win if the user chose them or the network forces them.
         If (mServerUserOptions.DownloadNetworkDistributedData) Or (mServerNetworkOptions.ForceUseNtwDistributedData) Then
