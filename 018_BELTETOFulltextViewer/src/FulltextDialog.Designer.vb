@@ -1,12 +1,12 @@
 Partial Class FulltextDialog
-    Inherits IxsaLix.Forms.BeltetoSimpleForm
+    Inherits IxsaLix.Forms.SipSimpleForm
 
     Private Sub InitializeComponent()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer
         Me.cbStayFixed = New LngSelect.LocalisedControls.CheckBox
         Me.lblCurrentHit = New LngSelect.LocalisedControls.Label
-        Me.cmdEditSchema = New LngSelect.LocalisedControls.BeltetoSimpleButton
-        Me.cmdSearch = New LngSelect.LocalisedControls.BeltetoSimpleButton
+        Me.cmdEditSchema = New LngSelect.LocalisedControls.SipSimpleButton
+        Me.cmdSearch = New LngSelect.LocalisedControls.SipSimpleButton
         Me.txtSearch = New System.Windows.Forms.TextBox
         Me.cbEnableSchema = New LngSelect.LocalisedControls.CheckBox
         Me.JumpToDescription = New BELTETO.FulltextViewer.JumpControl
@@ -81,7 +81,7 @@ Partial Class FulltextDialog
         Me.cmdEditSchema.BackColor = System.Drawing.SystemColors.Control
         Me.cmdEditSchema.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
         Me.cmdEditSchema.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
-        Me.cmdEditSchema.ButtonStyle = IxsaLix.Controls.BeltetoSimpleButton.BeltetoSimpleButtonStyle.RoundedRectangle
+        Me.cmdEditSchema.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.RoundedRectangle
         Me.cmdEditSchema.ButtonText = "Highlighting bearbeiten"
         Me.cmdEditSchema.Checked = False
         Me.cmdEditSchema.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Auto17
@@ -91,7 +91,7 @@ Partial Class FulltextDialog
         Me.cmdEditSchema.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.cmdEditSchema.GlowEnabled = False
         Me.cmdEditSchema.Image = Nothing
-        Me.cmdEditSchema.ImageAlign = IxsaLix.Controls.BeltetoSimpleButton.BeltetoButtonImageAlign.Center
+        Me.cmdEditSchema.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Center
         Me.cmdEditSchema.Location = New System.Drawing.Point(642, 10)
         Me.cmdEditSchema.Name = "cmdEditSchema"
         Me.cmdEditSchema.PaintBorder = True
@@ -99,7 +99,7 @@ Partial Class FulltextDialog
         Me.cmdEditSchema.Size = New System.Drawing.Size(173, 26)
         Me.cmdEditSchema.TabIndex = 1
         Me.cmdEditSchema.Text = "Highlighting bearbeiten"
-        Me.cmdEditSchema.TextAlign = IxsaLix.Controls.BeltetoSimpleButton.BeltetoButtonTextAlign.Center
+        Me.cmdEditSchema.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.cmdEditSchema.ToolTip = ""
         Me.cmdEditSchema.UseFixedBackColor = False
         '
@@ -110,7 +110,7 @@ Partial Class FulltextDialog
         Me.cmdSearch.BackColor = System.Drawing.SystemColors.Control
         Me.cmdSearch.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
         Me.cmdSearch.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
-        Me.cmdSearch.ButtonStyle = IxsaLix.Controls.BeltetoSimpleButton.BeltetoSimpleButtonStyle.RoundedRectangle
+        Me.cmdSearch.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.RoundedRectangle
         Me.cmdSearch.ButtonText = "Suchen"
         Me.cmdSearch.Checked = False
         Me.cmdSearch.ColorStyle = IxsaLix.Controls.Constants.Colors.ColorStyle.Auto17
@@ -120,7 +120,7 @@ Partial Class FulltextDialog
         Me.cmdSearch.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
         Me.cmdSearch.GlowEnabled = False
         Me.cmdSearch.Image = Nothing
-        Me.cmdSearch.ImageAlign = IxsaLix.Controls.BeltetoSimpleButton.BeltetoButtonImageAlign.Center
+        Me.cmdSearch.ImageAlign = IxsaLix.Controls.SipSimpleButton.SipButtonImageAlign.Center
         Me.cmdSearch.Location = New System.Drawing.Point(741, 57)
         Me.cmdSearch.Name = "cmdSearch"
         Me.cmdSearch.PaintBorder = True
@@ -128,7 +128,7 @@ Partial Class FulltextDialog
         Me.cmdSearch.Size = New System.Drawing.Size(73, 26)
         Me.cmdSearch.TabIndex = 1
         Me.cmdSearch.Text = "Suchen"
-        Me.cmdSearch.TextAlign = IxsaLix.Controls.BeltetoSimpleButton.BeltetoButtonTextAlign.Center
+        Me.cmdSearch.TextAlign = IxsaLix.Controls.SipSimpleButton.SipButtonTextAlign.Center
         Me.cmdSearch.ToolTip = ""
         Me.cmdSearch.UseFixedBackColor = False
         '
@@ -229,9 +229,9 @@ Partial Class FulltextDialog
     Friend WithEvents JumpToAbstract As BELTETO.FulltextViewer.JumpControl
     Friend WithEvents cbEnableSchema As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents txtSearch As System.Windows.Forms.TextBox
-    Friend WithEvents cmdEditSchema As LngSelect.LocalisedControls.BeltetoSimpleButton
+    Friend WithEvents cmdEditSchema As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents lblCurrentHit As LngSelect.LocalisedControls.Label
     Friend WithEvents cbStayFixed As LngSelect.LocalisedControls.CheckBox
-    Friend WithEvents cmdSearch As LngSelect.LocalisedControls.BeltetoSimpleButton
+    Friend WithEvents cmdSearch As LngSelect.LocalisedControls.SipSimpleButton
 
 End Class

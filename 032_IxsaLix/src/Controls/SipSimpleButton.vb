@@ -617,6 +617,7 @@ End Sub
         lfButtonNoMenu = normal
         NoEdgeSizeable25 = normal
         Rectangular = normal
+        RoundedRectangle = normal
         ShrinkText = normal
         SIP2_BUTTONONLY = normal
         Transparent = normal

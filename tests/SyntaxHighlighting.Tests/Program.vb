@@ -1,0 +1,15 @@
+' Runs one scenario of EditorScenarios by name in this process, for EditorTests.RunInHost; exit
+' code 0 when it passed, 1 with the failure on standard output.
+Module Program
+
+    Function Main(ByVal args() As String) As Integer
+        Try
+            GetType(EditorScenarios).GetMethod(args(0)).Invoke(Nothing, Nothing)
+            Return 0
+        Catch ex As Reflection.TargetInvocationException
+            Console.WriteLine(ex.InnerException.ToString())
+            Return 1
+        End Try
+    End Function
+
+End Module
