@@ -28,7 +28,7 @@ Public Class SelectUserAssGroupDialog
         ' Groups load off the UI thread. All control updates go through Invoke in
         ' loadGroupsThread, because controls may only be touched from the thread that created
         ' them.
-        Dim thread As New Threading.Thread(AddressOf Me.loadGroupsThread)
+        Dim thread As New System.Threading.Thread(AddressOf Me.loadGroupsThread)
         thread.Start()
 
         Text = LngSelect.LocalisationDb.GetLng(4987)

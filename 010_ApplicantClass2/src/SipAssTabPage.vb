@@ -24,7 +24,7 @@ Public Class SipAssTabPage : Inherits Panel
     Public Delegate Sub SelectionChangedEventHandler(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Event SelectionChanged As SelectionChangedEventHandler
 
-    Private WithEvents mBtnSrch As SipSimpleButton
+    Private WithEvents mBtnSrch As LngSelect.LocalisedControls.SipSimpleButton
     Private WithEvents mTxtSrch As SipFlatTextBox = New SipFlatTextBox
 
     Private m_view As SipStandardTreeView

@@ -12,6 +12,7 @@ Public Enum SegmentPermission
     Write = 4
     Admin = 8
     Super = 16
+    Coordinator = Admin
 End Enum
 #End Region
 
@@ -32,5 +33,6 @@ Public Enum NotifyInterval
     Day = 1
     Week = 2
     Month = 4
+    Instantly = 8
 End Enum
 #End Region

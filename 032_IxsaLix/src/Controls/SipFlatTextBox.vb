@@ -666,7 +666,16 @@ Namespace Controls
                 Return TextBox.SelectedRtf
             End Get
             Set(ByVal value As String)
-                TextBox.SelectedRtf = value
+                ' An RTF without text only removes the selection; Mono's RichTextBox fails to insert
+                ' one (the designers' default).
+                Using rtfText As New RichTextBox
+                    rtfText.Rtf = value
+                    If rtfText.TextLength = 0 Then
+                        TextBox.SelectedText = ""
+                    Else
+                        TextBox.SelectedRtf = value
+                    End If
+                End Using
             End Set
         End Property
 
