@@ -6,7 +6,7 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports System.Runtime.InteropServices
 
 Imports QualeVo.common
-Imports QualeVo.Common.INavOptions
+Imports DataBase.Common.INavOptions
 Imports QualeVo.Download
 Imports QualeVo.GUI
 Imports QualeVo.common.PatListParser.eOpMode
@@ -409,8 +409,8 @@ Public Class ComInterface
     End Enum
 
     Private Function GetKd(ByVal cc As String, ByVal docNo As String, opt As kdFindOptions) As String
-        Dim docList As List(Of common.BasicPatentDocument)
-        Dim oParser As New common.PatListParser(eOpMode.Default)
+        Dim docList As List(Of BasicPatentDocument)
+        Dim oParser As New common.PatListParser(KD_EXTEND)
 
         Dim kdResult As String = ""
         Try
@@ -422,13 +422,13 @@ Public Class ComInterface
             If (opt = kdFindOptions.FIRST_FOUND) Then
                 ' doclist contains now full kd info. Just use the first one found.
 
-                For Each doc As common.BasicPatentDocument In docList
+                For Each doc As BasicPatentDocument In docList
                     kdResult = doc.kd
 
                     Exit For
                 Next
             ElseIf (opt = kdFindOptions.FIRST_AVAILABLE) Then
-                For Each doc As common.BasicPatentDocument In docList
+                For Each doc As BasicPatentDocument In docList
                     Dim piCnt As Integer = 0
                     Dim bib As Integer = 0
                     Dim dsc As Integer = 0
@@ -561,7 +561,7 @@ Public Class ComInterface
         Me.m_oEvntMngr.addToRaise(sCc, sDocno, sKd)
         If (Me.m_oCache Is Nothing) Then Return bFound
         bFound = Me.m_oCache.HandlePage(sCc, sDocno, sKd, iPgNo, lTyp, bImageData, lRot, lZoom)
-        bData = CType(VB6.CopyArray(bImageData), Byte())
+        bData = If(bImageData Is Nothing, Nothing, CType(bImageData.Clone(), Byte()))
         Return bFound
     End Function
 

@@ -138,10 +138,10 @@ Friend Class ComInterfaceEvents : Inherits common.BasicImageEvents
 
     Protected Overrides Function raiseNow(ByVal oEventData As Object) As Boolean
 
-        Dim oTypedData As BasicImageEvents.tEventData
+        Dim oTypedData As common.BasicImageEvents.tEventData
         Dim oComData As ComEventData
 
-        oTypedData = CType(oEventData, BasicImageEvents.tEventData)
+        oTypedData = CType(oEventData, common.BasicImageEvents.tEventData)
 
         If oEventData Is Nothing Then
 

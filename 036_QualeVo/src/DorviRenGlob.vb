@@ -57,12 +57,12 @@ Module DorviRenGlob
                     ' Network options are read first. User options are read only when the network
                     ' options do not enable the new image server, so an enabling network setting
                     ' wins.
-                    Dim vt As SipServerComm35.ServerOptions = New SipServerComm35.ServerNetworkOptions(UserId)
+                    Dim vt As SipServerComm.ServerOptions = New SipServerComm.ServerNetworkOptions(UserId)
                     If vt.ValBool("UseNewImageServer") Then
                         mUseNewImageServer = vt.ValBool("UseNewImageServer")
                         mNewImageServerURL = vt.ValStr("PatDownloadURL")
                     Else
-                        vt = New SipServerComm35.ServerUserOptions(UserId)
+                        vt = New SipServerComm.ServerUserOptions(UserId)
                         If vt.ValBool("UseNewImageServer") Then
                             mUseNewImageServer = vt.ValBool("UseNewImageServer")
                             mNewImageServerURL = vt.ValStr("PatDownloadURL")

@@ -4,7 +4,7 @@ Imports QualeVo.Download
 ''' status flags.
 ''' </summary>
 Friend Class DownloadDocument
-    Inherits common.BasicPatentDocument
+    Inherits BasicPatentDocument
     Implements ILoadListItem
 
     '---------------------------------------------------------------------------

@@ -336,7 +336,7 @@ Friend Class DownloadManager
         If bRet = True Then
             sReason = ""
         Else
-            sReason = getTxt(2154)
+            sReason = Language.getTxt(2154)
         End If
         Return bRet
     End Function
@@ -914,11 +914,11 @@ Friend Class DownloadManager
         Next
     End Sub
 
-    Private Sub m_oGuiEvents_RequestAllEndLoad(ByVal lStat As Global.QualeVo.Download.IsDefs.eLdStat) Handles m_oGuiEvents.RequestAllEndLoad
+    Private Sub m_oGuiEvents_RequestAllEndLoad(ByVal lStat As Global.QualeVo.IsDefs.eLdStat) Handles m_oGuiEvents.RequestAllEndLoad
         cancelDownload(lStat)
     End Sub
 
-    Private Sub m_oGuiEvents_RequestEndLoad(ByVal oKeys As System.Collections.Generic.List(Of String), ByVal lStat As Global.QualeVo.Download.IsDefs.eLdStat) Handles m_oGuiEvents.RequestEndLoad
+    Private Sub m_oGuiEvents_RequestEndLoad(ByVal oKeys As System.Collections.Generic.List(Of String), ByVal lStat As Global.QualeVo.IsDefs.eLdStat) Handles m_oGuiEvents.RequestEndLoad
         Dim oDocEty As DownloadDocument
         ' Multi-edit bracketing is used only for more than one key.
         If oKeys.Count > 1 Then
@@ -941,7 +941,7 @@ Friend Class DownloadManager
     Private Sub m_oGuiEvents_RequestExit(ByRef bCancel As Boolean) Handles m_oGuiEvents.RequestExit
         ' Only a No answer refuses the exit through bCancel.
         If dwnldManager.isWorking Then
-            If Common.MessageBox.MBox(getTxt(2098), CType(36, Common.MessageBox.SipmboxStyle), "", "", 0, 0) = Common.MessageBox.SipmboxStyle.vbNo Then
+            If Common.MessageBox.MBox(Language.getTxt(2098), CType(36, Common.MessageBox.SipmboxStyle), "", "", 0, 0) = Common.MessageBox.SipmboxStyle.vbNo Then
                 bCancel = True
                 Exit Sub
             End If

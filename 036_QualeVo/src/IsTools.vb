@@ -88,7 +88,7 @@ L0:
 
   Public Sub SaveToFile(ByRef fName As String, ByRef buf As String)
     Dim i As Short, sName As String
-    Dim fileTools As New Common.FileTools
+    Dim fileTools As New DataBase.Common.FileTools
     ' Errors are ignored from here on, so a failed delete or write is not reported to the caller.
     On Error Resume Next
     sName = fName

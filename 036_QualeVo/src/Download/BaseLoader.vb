@@ -72,19 +72,19 @@ Namespace Download
             Else
                 Select Case oex.num
 
-                    Case LoadException.LD_ERROR_CANCEL
+                    Case LoadException.ERR_NONE
                         ' NOTHING, cancel and go on
                         rc = eExHandleRet.GOOD
 
                     ' A missing document is not retried. It fails at once, provided the exception
                     ' names a document.
-                    Case LoadException.LD_ERROR_NOTFOUND
+                    Case LoadException.ERR_REQUESTEDDOCNOTFOUND
                         ' The data is not found, no retry. - Go on.
                         If oex.pat Is Nothing = False Then
                             m_oDwnld.finalizeDocument(oex.pat, DownloadManager.eLoadFinished.LF_FAILED)
                         End If
                         rc = eExHandleRet.BAD
-                    Case LoadException.LD_ERROR_CRITICAL
+                    Case LoadException.ERR_REQUESTEDPAGENOTFOUND
                         ' Critical Error on data, no retry. - Go on.
                         If oex.pat Is Nothing = False Then
                             If oex.isPageLoad Then
@@ -92,10 +92,10 @@ Namespace Download
                                 ' This branch uses "greater than" where the others use "at least".
                                 ' With 3 retries, a page fails here only when Tries is 4 or more.
                                 ' Below that, the page is released so it can be requested again.
-                                If oex.pat.pages(oex.pgno).Tries > maxRetries Then
+                                If oex.pat.pg(oex.pgno).Tries > maxRetries Then
                                     m_oDwnld.finalizeDocument(oex.pat, DownloadManager.eLoadFinished.LF_FAILED)
                                 Else
-                                    oex.pat.pages(oex.pgno).Loading = False
+                                    oex.pat.pg(oex.pgno).Loading = False
                                 End If
 
 
@@ -118,7 +118,7 @@ Namespace Download
                         If oex.isPageLoad Then
                             ' Retry limits are checked before the prompt. The user is asked only
                             ' while the document or page is still below maxRetries.
-                            If oex.pat.pages(oex.pgno).Tries >= maxRetries Then
+                            If oex.pat.pg(oex.pgno).Tries >= maxRetries Then
                                 m_oDwnld.finalizeDocument(oex.pat, DownloadManager.eLoadFinished.LF_FAILED)
                                 oex.wasReported = True
                                 Return eExHandleRet.BAD
@@ -142,24 +142,24 @@ Namespace Download
                         ' Cancel aborts all loading. No frees only this document or page. Retry
                         ' finalizes the document as failed. Any other answer leaves rc as
                         ' NOTHANDLED.
-                        Select Case SipmBox("", "Decryption fehlgeschlagen", Common.MessageBox.SipmboxStyle.vbYesNoCancel)
-                            Case Common.MessageBox.SipmboxResult.vbCancel
+                        Select Case Common.MessageBox.MBox("Decryption fehlgeschlagen", Common.MessageBox.SipmboxStyle.vbYesNoCancel)
+                            Case Common.MessageBox.SipmboxStyle.vbCancel
                                 ' Break the Load
                                 m_oDwnld.raise_AbortLoading()
                                 oex.wasReported = True
                                 Return eExHandleRet.BAD
                             ' Clearing Loading lets the loader pick the item up again on a later
                             ' pass.
-                            Case Common.MessageBox.SipmboxResult.vbNo
+                            Case Common.MessageBox.SipmboxStyle.vbNo
                                 ' Only cancel the Load, but try another
                                 If oex.isPageLoad Then
-                                    oex.pat.pages(oex.pgno).Loading = False
+                                    oex.pat.pg(oex.pgno).Loading = False
                                 Else
                                     oex.pat.Loading = False
                                 End If
                                 oex.wasReported = True
                                 Return eExHandleRet.BAD
-                            Case Common.MessageBox.SipmboxResult.vbRetry
+                            Case Common.MessageBox.SipmboxStyle.vbRetry
                                 ' Try the actual page again
                                 m_oDwnld.finalizeDocument(oex.pat, DownloadManager.eLoadFinished.LF_FAILED)
                                 oex.wasReported = True
@@ -174,7 +174,7 @@ Namespace Download
 
                         ' Check if MaxTries is reached. If yes, cancel the load.
                         If oex.isPageLoad Then
-                            If oex.pat.pages(oex.pgno).Tries >= maxRetries Then
+                            If oex.pat.pg(oex.pgno).Tries >= maxRetries Then
                                 m_oDwnld.finalizeDocument(oex.pat, DownloadManager.eLoadFinished.LF_FAILED)
                                 oex.wasReported = True
                                 Return eExHandleRet.BAD
@@ -193,7 +193,7 @@ Namespace Download
                         ' Now check if the page has to be loaded again or the 
                         ' entire patent
                         If oex.isPageLoad Then
-                            oex.pat.pages(oex.pgno).Loading = False
+                            oex.pat.pg(oex.pgno).Loading = False
                         Else
                             oex.pat.Loading = False
                         End If

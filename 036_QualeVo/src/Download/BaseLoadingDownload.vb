@@ -381,7 +381,7 @@ Namespace Download
                 ' Pages are indexed from 1 to pgCnt. With a pgCnt of 0 and the info saved, the
                 ' document counts as finished.
                 For lpgCnt As Integer = 1 To opat.pgCnt
-                    Dim oPage As LoadItemPage = opat.pages(lpgCnt)
+                    Dim oPage As LoadItemPage = opat.pg(lpgCnt)
                     If oPage.Done = True Then
                         If oPage.Saved = False Then
                             ' bFinalize is False here so that saving a page does not recurse back
@@ -421,7 +421,7 @@ Namespace Download
         ''' <param name="lpg"></param>
         ''' <remarks></remarks>
         Public Sub savePage(ByRef opat As LoadItem, ByRef lpg As Integer, Optional ByVal bFinalize As Boolean = True)
-            Dim oPage As LoadItemPage = opat.pages(lpg)
+            Dim oPage As LoadItemPage = opat.pg(lpg)
             ' A missing page, or a page without data, is a no-op.
             If oPage Is Nothing Then Exit Sub
             If oPage.hasData = True Then

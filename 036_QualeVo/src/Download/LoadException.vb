@@ -101,6 +101,10 @@ Friend Class LoadException
     Public Const ERR_REQUESTEDDOCNOTFOUND As Integer = 1
     Public Const ERR_REQUESTEDPAGENOTFOUND As Integer = 2
     Public Const ERR_REQUESTFAILED As Integer = 3
+    ''' <summary>
+    ''' Decryption of the loaded data failed. No loader of this version raises it.
+    ''' </summary>
+    Public Const LD_ERROR_CRYPTO As Integer = 4
 
     Public Property pgno() As Integer
         Get

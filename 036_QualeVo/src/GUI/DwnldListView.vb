@@ -240,17 +240,17 @@ Namespace GUI
         ''' with "1" or "2".
         ''' </summary>
         Public Function getTagForDoc(ByVal oDocEty As DownloadDocument) As String
-            If oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_SUCCESS) Then
+            If oDocEty.isSetStat(IsDefs.eLdStat.DONE_SUCCESS) Then
                 Return "8"
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_SUCCESS_LOAD) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_SUCCESS_LOAD) Then
                 Return "4"
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_CANCELED) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_CANCELED) Then
                 Return "6"
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_FAILED) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_FAILED) Then
                 Return "7"
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_PAUSED) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_PAUSED) Then
                 Return "5"
-            ElseIf oDocEty.isPartlySetStat(Download.[Is].IsDefs.eLdStat.LOADING_ANY) Then
+            ElseIf oDocEty.isPartlySetStat(IsDefs.eLdStat.LOADING_ANY) Then
                 Return "-1"
             Else
                 Return "3"
@@ -260,25 +260,25 @@ Namespace GUI
         ''' <summary>
         ''' Reverse of getTagForDoc. "1", "2", "-1" and any unknown tag give LOADING_ANY.
         ''' </summary>
-        Public Function getTypForTag(ByVal sTag As String) As Download.[Is].IsDefs.eLdStat
+        Public Function getTypForTag(ByVal sTag As String) As IsDefs.eLdStat
             Select Case sTag
                 Case "8"
-                    Return Download.[Is].IsDefs.eLdStat.DONE_SUCCESS
+                    Return IsDefs.eLdStat.DONE_SUCCESS
                 Case "4"
-                    Return Download.[Is].IsDefs.eLdStat.DONE_SUCCESS_LOAD
+                    Return IsDefs.eLdStat.DONE_SUCCESS_LOAD
                 Case "6"
-                    Return Download.[Is].IsDefs.eLdStat.DONE_CANCELED
+                    Return IsDefs.eLdStat.DONE_CANCELED
 
                 Case "7"
-                    Return Download.[Is].IsDefs.eLdStat.DONE_FAILED
+                    Return IsDefs.eLdStat.DONE_FAILED
 
                 Case "5"
-                    Return Download.[Is].IsDefs.eLdStat.DONE_PAUSED
+                    Return IsDefs.eLdStat.DONE_PAUSED
 
                 Case "3"
-                    Return Download.[Is].IsDefs.eLdStat.UNHANDLED
+                    Return IsDefs.eLdStat.UNHANDLED
                 Case Else
-                    Return Download.[Is].IsDefs.eLdStat.LOADING_ANY
+                    Return IsDefs.eLdStat.LOADING_ANY
             End Select
         End Function
 
@@ -292,29 +292,29 @@ Namespace GUI
             sTag = "-1"
             bInLoad = False
             sTag = getTagForDoc(oDocEty)
-            If oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_SUCCESS) Then
+            If oDocEty.isSetStat(IsDefs.eLdStat.DONE_SUCCESS) Then
                 oColor = Color.DarkGreen
                 sText = Language.getTxt(2099)
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_SUCCESS_LOAD) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_SUCCESS_LOAD) Then
                 oColor = Color.Green
                 sText = Language.getTxt(2100)
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_CANCELED) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_CANCELED) Then
                 oColor = Color.Red
                 sText = Language.getTxt(2081)
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_FAILED) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_FAILED) Then
                 oColor = Color.OrangeRed
                 sText = Language.getTxt(2080)
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.DONE_PAUSED) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.DONE_PAUSED) Then
                 sText = Language.getTxt(2101)
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.LOADING_OPS) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.LOADING_OPS) Then
                 oColor = Color.Blue
                 sText = Language.getTxt(2068)
                 bInLoad = True
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.LOADING_DE) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.LOADING_DE) Then
                 oColor = Color.Blue
                 sText = Language.getTxt(2069)
                 bInLoad = True
-            ElseIf oDocEty.isSetStat(Download.[Is].IsDefs.eLdStat.LOADING_IS) Then
+            ElseIf oDocEty.isSetStat(IsDefs.eLdStat.LOADING_IS) Then
                 oColor = Color.Blue
                 sText = Language.getTxt(2070)
                 bInLoad = True

@@ -440,7 +440,7 @@ Namespace GUI
 
             Try
 
-                Dim sNewTxt As String = getTxt(2056) & " " & iPgLoad.ToString
+                Dim sNewTxt As String = Language.getTxt(2056) & " " & iPgLoad.ToString
                 ' Unchanged text needs no work, and the mutex is not yet held on this path.
                 If m_oFrm.lblPgs.Text = sNewTxt Then Exit Try
 
@@ -491,9 +491,9 @@ Namespace GUI
 
                 ' The label shows the raw count, 0 included; e.g. 2 of 0 reads "2/0" while the bar
                 ' uses 1 as the total.
-                m_oFrm.lblDcs.Text = getTxt(2057) & " " & lLoadCount.ToString & "/" & lMaxDocCount.ToString
+                m_oFrm.lblDcs.Text = Language.getTxt(2057) & " " & lLoadCount.ToString & "/" & lMaxDocCount.ToString
                 If lMaxDocCount = 0 Then lMaxDocCount = 1 'avoid division by zero
-                setDocProgress(docLoad, lMaxDocCount, getTxt(2104))
+                setDocProgress(docLoad, lMaxDocCount, Language.getTxt(2104))
             Finally
                 m_oInUpdateSection.ReleaseMutex()
                 unlockForm()

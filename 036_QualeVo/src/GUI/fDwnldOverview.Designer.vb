@@ -54,7 +54,7 @@ Partial Class fDwnldOverview
         Me.ToolStripSeparator3 = New System.Windows.Forms.ToolStripSeparator
         Me.ToolStripButtonExit = New System.Windows.Forms.ToolStripButton
         Me.cmList = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.prgAllDocs = New QualeVo.common.BeltetoProgressBarExt
+        Me.prgAllDocs = New QualeVo.common.SipProgressBarExt
         Me.lvPatents = New DwnldListView
         Me.StatusStrip1.SuspendLayout()
         Me.ToolStrip1.SuspendLayout()
@@ -351,7 +351,7 @@ Partial Class fDwnldOverview
     Friend WithEvents lblOpsResponse As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents lblPgs As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents lvPatents As DwnldListView
-    Friend WithEvents prgAllDocs As QualeVo.common.BeltetoProgressBarExt
+    Friend WithEvents prgAllDocs As QualeVo.common.SipProgressBarExt
     Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents menOptions As System.Windows.Forms.ToolStripDropDownButton
     Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem

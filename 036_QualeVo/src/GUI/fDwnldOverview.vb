@@ -94,7 +94,7 @@ Partial Friend Class fDwnldOverview
         Dim lValue As Long
         Dim sKey As String = "ID_AutoSort"
         ' The default of 1 means auto sort is on until a value has been saved.
-        If INavOptions.GetOptValNum(sKey, 1) > 0 Then
+        If DataBase.Common.INavOptions.GetOptValNum(sKey, 1) > 0 Then
             menAutoSort.Checked = True
         Else
             menAutoSort.Checked = False
@@ -105,7 +105,7 @@ Partial Friend Class fDwnldOverview
 
         ' The default of 5 (Successful and Failed) applies when nothing is saved yet. Canceled
         ' entries stay listed by default.
-        lValue = CLng(INavOptions.GetOptValNum(sKey, tAutoRemoveOption.AR_SUCCESSFULL Or tAutoRemoveOption.AR_FAILED))
+        lValue = CLng(DataBase.Common.INavOptions.GetOptValNum(sKey, tAutoRemoveOption.AR_SUCCESSFULL Or tAutoRemoveOption.AR_FAILED))
         If (lValue And tAutoRemoveOption.AR_SUCCESSFULL) = tAutoRemoveOption.AR_SUCCESSFULL Then
             menAutoRemSuccess.Checked = True
         Else
@@ -128,13 +128,13 @@ Partial Friend Class fDwnldOverview
 
     Private Sub saveOptions()
         Dim lValue As Long = 0
-        INavOptions.SetOptValNum("ID_AutoSort", CInt(IIf(menAutoSort.Checked, 1, 0)))
+        DataBase.Common.INavOptions.SetOptValNum("ID_AutoSort", CInt(IIf(menAutoSort.Checked, 1, 0)))
         ' Adding works like Or here because each flag is added at most once. Example: all three
         ' checked gives 1+2+4 = 7.
         If menAutoRemSuccess.Checked Then lValue += CLng(tAutoRemoveOption.AR_SUCCESSFULL)
         If menAutoRemCanceled.Checked Then lValue += CLng(tAutoRemoveOption.AR_CANCELED)
         If menAutoRemFailed.Checked Then lValue += CLng(tAutoRemoveOption.AR_FAILED)
-        INavOptions.SetOptValNum("ID_AutoRemove", CInt(lValue))
+        DataBase.Common.INavOptions.SetOptValNum("ID_AutoRemove", CInt(lValue))
     End Sub
 
     Private Sub btnCopy_ButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)

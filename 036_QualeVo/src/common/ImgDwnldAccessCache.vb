@@ -1,5 +1,5 @@
 Imports QualeVo.Common
-Imports SipServerComm35
+Imports SipServerComm
 Imports IxsaLix.Data.Database
 Imports IxsaLix.Data.Database.SipConnection
 
@@ -228,7 +228,10 @@ Friend Class ImgDwnldAccessCache
       m_oFileAccess.ReleaseMutex()
     End Try
   End Sub
-  Public Overloads Overrides WriteOnly Property MaxSize() As Integer
+  Public Overloads Overrides Property MaxSize() As Integer
+    Get
+      Return MyBase.MaxSize
+    End Get
     Set(ByVal Value As Integer)
       If IsInavDb() And (Value > Int32.MaxValue) Then
         ' do nothing
@@ -584,7 +587,7 @@ Friend Class ImgDwnldAccessCache
       rs = m_oDb.GetRecordSet(sql)
       If rs.HasRows Then
         rs.ReadNext()
-        dbVsn = rs.get_ValNum("valLng")
+        dbVsn = rs.ValNum("valLng")
         If dbVsn < DBVSN_MINNEEDED Then m_bIsOutdated = True
         If dbVsn < DBVSN_CURRENT Then m_bUpdateNecessary = True
       Else
@@ -663,9 +666,9 @@ Friend Class ImgDwnldAccessCache
       rs = m_oDb.GetRecordSet(sqlDf)
       While rs.ReadNext()
         oDf = New ImgDwnldAccessCache()
-        oDf.dfid = rs.get_ValNum("dfid")
+        oDf.dfid = rs.ValNum("dfid")
         ' m_ConnStr ends with a backslash and path starts with one, so one of them is dropped.
-        newInf = Microsoft.VisualBasic.Left(m_ConnStr, Len(m_ConnStr) - 1) & rs.get_ValStr("path")
+        newInf = Microsoft.VisualBasic.Left(m_ConnStr, Len(m_ConnStr) - 1) & rs.ValStr("path")
         If Not System.IO.File.Exists(newInf) Then
           MessageBox.MBox("Missing image cache data file!" & vbNewLine & "Path: " & newInf, MessageBox.SipmboxStyle.vbCritical)
         End If
@@ -701,8 +704,8 @@ Friend Class ImgDwnldAccessCache
       sql = "select dfid, path from datainfo_5"
       rs = m_oDb.GetRecordSet(sql)
       rs.AddNew()
-      rs.set_ValNum("dfid", df.dfid)
-      rs.set_ValStr("path", df.relPath)
+      rs.ValNum("dfid") = df.dfid
+      rs.ValStr("path") = df.relPath
       rs.Update()
       rs.Close()
     Catch oEx As Exception
@@ -800,9 +803,9 @@ Friend Class ImgDwnldAccessCache
         ' THE WRONG datafile.
         ' It will be created again in the new datafile.
         rs.ReadNext()
-        dfid = rs.get_ValNum("dfid")
+        dfid = rs.ValNum("dfid")
         ' sisid die interne doc id
-        sisid = CType(rs.get_ValNum("sisid"), Integer)
+        sisid = CType(rs.ValNum("sisid"), Integer)
 
         ' A positive dfid resolves only while data files are in use. -1 never resolves.
         If (dfid = 0 Or m_UseDataFiles) And dfid > -1 Then
@@ -984,10 +987,10 @@ Friend Class ImgDwnldAccessCache
         nextSisId = 1
       Else
         rs.ReadNext()
-        If rs.get_ValNum("nsisid") < 1 Then
+        If rs.ValNum("nsisid") < 1 Then
           nextSisId = 1
         Else
-          nextSisId = rs.get_ValNum("nsisid")
+          nextSisId = rs.ValNum("nsisid")
         End If
       End If
       rs.Close()
@@ -1030,10 +1033,10 @@ Friend Class ImgDwnldAccessCache
         ndfid = 1
       Else
         rs.ReadNext()
-        If IsDBNull(rs.get_ValNum("ndfid")) Then
+        If IsDBNull(rs.ValNum("ndfid")) Then
           ndfid = 1
         Else
-          ndfid = rs.get_ValNum("ndfid")
+          ndfid = rs.ValNum("ndfid")
           If ndfid = 0 Then ndfid = 1
         End If
       End If
@@ -1121,7 +1124,7 @@ Friend Class ImgDwnldAccessCache
         Return IsDefs.IStatusCode.PG_LOCALNA
       End If
       rs.ReadNext()
-      iPgCnt = rs.get_ValNum("imgcnt")
+      iPgCnt = rs.ValNum("imgcnt")
       rs.Close()
 
       If ret = iPgCnt Then
@@ -1188,7 +1191,7 @@ Friend Class ImgDwnldAccessCache
       rs = m_oDb.GetRecordSet(sel)
       If rs.HasRows Then
         rs.ReadNext()
-        ret = rs.get_ValNum("cnt")
+        ret = rs.ValNum("cnt")
         rs.Close()
       End If
 
@@ -1367,7 +1370,7 @@ Friend Class ImgDwnldAccessCache
 
       While rs.ReadNext()
         ' if dfid diffwrent or alst
-        If rs.get_ValNum("dfid") <> iDfId Then
+        If rs.ValNum("dfid") <> iDfId Then
           '
           ' aufbrauchen
           '
@@ -1379,7 +1382,7 @@ Friend Class ImgDwnldAccessCache
           ' NEUEN SETZEN
           '
           oDoca = New ArrayList()
-          iDfId = rs.get_ValNum("dfid")
+          iDfId = rs.ValNum("dfid")
           ' Runs for dfid -1, or for data files not in use, have no file; only their control file
           ' rows are deleted.
           If (iDfId = 0 Or m_UseDataFiles) And iDfId > -1 Then
@@ -1395,8 +1398,8 @@ Friend Class ImgDwnldAccessCache
         End If
 
         ' add to aufbrauch-arr
-        oDoca.Add(Convert.ToInt32(rs.get_ValNum("sisid")))
-        oSisIds.Add(Convert.ToInt32(rs.get_ValNum("sisid")))
+        oDoca.Add(Convert.ToInt32(rs.ValNum("sisid")))
+        oSisIds.Add(Convert.ToInt32(rs.ValNum("sisid")))
 
       End While
 
@@ -1558,8 +1561,8 @@ Friend Class ImgDwnldAccessCache
       rs = m_oDb.GetRecordSet(sql)
       If Not rs.HasRows Then
         rs.AddNew()
-        rs.set_ValStr("Par", "IS_GarbageCount")
-        rs.set_ValNum("valLng", 0)
+        rs.ValStr("Par") = "IS_GarbageCount"
+        rs.ValNum("valLng") = 0
         rs.Update()
         rs.Close()
         If Not IsInavDb() Then
@@ -1568,7 +1571,7 @@ Friend Class ImgDwnldAccessCache
         gc = 0
       Else
         rs.ReadNext()
-        gc = rs.get_ValNum("valLng") + gc
+        gc = rs.ValNum("valLng") + gc
         rs.Close()
       End If
 
@@ -1633,9 +1636,9 @@ Friend Class ImgDwnldAccessCache
             rs = m_oDb.GetRecordSet(sql)
             Do While rs.ReadNext()
               oXml.AddNew()
-              oXml.SetValue("cc", rs.get_ValStr("cc"))
-              oXml.SetValue("docno", rs.get_ValStr("docno"))
-              oXml.SetValue("kd", rs.get_ValStr("kd"))
+              oXml.SetValue("cc", rs.ValStr("cc"))
+              oXml.SetValue("docno", rs.ValStr("docno"))
+              oXml.SetValue("kd", rs.ValStr("kd"))
             Loop
             rs.Close()
             sql = "select cc, docno, kd from sisdocrel_5 where sisid in ("
@@ -1648,9 +1651,9 @@ Friend Class ImgDwnldAccessCache
         rs = m_oDb.GetRecordSet(sql)
         Do While rs.ReadNext()
           oXml.AddNew()
-          oXml.SetValue("cc", rs.get_ValStr("cc"))
-          oXml.SetValue("docno", rs.get_ValStr("docno"))
-          oXml.SetValue("kd", rs.get_ValStr("kd"))
+          oXml.SetValue("cc", rs.ValStr("cc"))
+          oXml.SetValue("docno", rs.ValStr("docno"))
+          oXml.SetValue("kd", rs.ValStr("kd"))
         Loop
         rs.Close()
       End If
@@ -1688,7 +1691,7 @@ Friend Class ImgDwnldAccessCache
       rs = m_oDb.GetRecordSet(sql)
       While rs.ReadNext()
         iso = New VariantObject()
-        iso.integerVal = rs.get_ValNum("sisid")
+        iso.integerVal = rs.ValNum("sisid")
         iss.Add(iso)
       End While
       rs.Close()
@@ -1788,13 +1791,13 @@ Friend Class ImgDwnldAccessCache
         End If
         If pgCnt > 0 Then
           rs.AddNew()
-          rs.set_ValNum("sisid", iSisid)
-          rs.set_ValNum("imgcnt", pgCnt)
-          rs.set_ValNum("bibpos", bibs)
-          rs.set_ValNum("dscpos", dscs)
-          rs.set_ValNum("clmpos", clms)
-          rs.set_ValNum("figpos", figs)
-          rs.set_ValNum("reppos", reps)
+          rs.ValNum("sisid") = iSisid
+          rs.ValNum("imgcnt") = pgCnt
+          rs.ValNum("bibpos") = bibs
+          rs.ValNum("dscpos") = dscs
+          rs.ValNum("clmpos") = clms
+          rs.ValNum("figpos") = figs
+          rs.ValNum("reppos") = reps
           rs.Update()
           pushDocToCache(cc, docno, kd, pgCnt, bibs, dscs, clms, figs, reps)
         Else
@@ -1803,16 +1806,16 @@ Friend Class ImgDwnldAccessCache
         End If
       Else
         rs.ReadNext()
-        If VarType(rs.get_ValNum("imgcnt")) = VariantType.Null Or VarType(rs.get_ValNum("bibpos")) = VariantType.Null Or VarType(rs.get_ValNum("dscpos")) = VariantType.Null Or VarType(rs.get_ValNum("clmpos")) = VariantType.Null Or VarType(rs.get_ValNum("figpos")) = VariantType.Null Or VarType(rs.get_ValNum("reppos")) = VariantType.Null Then
+        If VarType(rs.ValNum("imgcnt")) = VariantType.Null Or VarType(rs.ValNum("bibpos")) = VariantType.Null Or VarType(rs.ValNum("dscpos")) = VariantType.Null Or VarType(rs.ValNum("clmpos")) = VariantType.Null Or VarType(rs.ValNum("figpos")) = VariantType.Null Or VarType(rs.ValNum("reppos")) = VariantType.Null Then
           pgCnt = -1
           bibs = -1 : dscs = -1 : clms = -1 : figs = -1 : reps = -1
         Else
-          pgCnt = rs.get_ValNum("imgcnt")
-          bibs = rs.get_ValNum("bibpos")
-          dscs = rs.get_ValNum("dscpos")
-          clms = rs.get_ValNum("clmpos")
-          figs = rs.get_ValNum("figpos")
-          reps = rs.get_ValNum("reppos")
+          pgCnt = rs.ValNum("imgcnt")
+          bibs = rs.ValNum("bibpos")
+          dscs = rs.ValNum("dscpos")
+          clms = rs.ValNum("clmpos")
+          figs = rs.ValNum("figpos")
+          reps = rs.ValNum("reppos")
           pushDocToCache(cc, docno, kd, pgCnt, bibs, dscs, clms, figs, reps)
         End If
       End If
@@ -1877,18 +1880,18 @@ Friend Class ImgDwnldAccessCache
       rs = m_oDb.GetRecordSet(sql)
       If Not rs.HasRows Then
         rs.AddNew()
-        rs.set_ValStr("Par", "IS_GarbageCount")
-        rs.set_ValNum("valLng", 0)
+        rs.ValStr("Par") = "IS_GarbageCount"
+        rs.ValNum("valLng") = 0
         rs.Update()
 
         cnt = 0
         bIsCompress = True
       Else
         rs.ReadNext()
-        cnt = rs.get_ValNum("valLng")
+        cnt = rs.ValNum("valLng")
         If cnt >= CF_MAXGARBAGE Then
           bIsCompress = True
-          rs.set_ValNum("valLng", 0)
+          rs.ValNum("valLng") = 0
           rs.Update()
         Else
           bIsCompress = False
@@ -1928,18 +1931,18 @@ Friend Class ImgDwnldAccessCache
       rs = m_oDb.GetRecordSet(sql)
       If Not rs.HasRows Then
         rs.AddNew()
-        rs.set_ValStr("Par", "IS_GarbageCount")
-        rs.set_ValNum("valLng", 0)
+        rs.ValStr("Par") = "IS_GarbageCount"
+        rs.ValNum("valLng") = 0
         rs.Update()
 
         cnt = 0
         bIsCompress = True
       Else
         rs.ReadNext()
-        cnt = rs.get_ValNum("valLng")
+        cnt = rs.ValNum("valLng")
         If cnt >= DF_MAXGARBAGE Then
           bIsCompress = True
-          rs.set_ValNum("valLng", 0)
+          rs.ValNum("valLng") = 0
           rs.Update()
         Else
           bIsCompress = False
@@ -1988,7 +1991,7 @@ Friend Class ImgDwnldAccessCache
       If Not rs.HasRows Then
         iRet = IsDefs.IStatusCode.PG_LOCALNA
       Else
-        iRet = IsDefs.IStatusCode.PG_AVAIL
+        iRet = IsDefs.IStatusCode.PG_AVAILABLE
       End If
       rs.Close()
       Return iRet
@@ -2023,7 +2026,7 @@ Friend Class ImgDwnldAccessCache
       Dim rs As RecordSet = m_oDb.GetRecordSet(sql)
 
       While rs.ReadNext()
-        pguper = rs.get_ValNum("pgno")
+        pguper = rs.ValNum("pgno")
         If pguper > 0 Then
           If pguper = bibs Then bibc = bibs
           If pguper = dscs Then dscc = dscs
@@ -2134,24 +2137,24 @@ Friend Class ImgDwnldAccessCache
       If Not rs.HasRows And Not data Is Nothing Then
         ' Update
         rs.AddNew()
-        rs.set_ValNum("sisid", sisid)
-        rs.set_ValNum("pgno", pgno)
-        rs.set_Value("img", data)
-        rs.set_ValNum("rot", lRot)
-        rs.set_ValNum("zoom", lZoom)
+        rs.ValNum("sisid") = sisid
+        rs.ValNum("pgno") = pgno
+        rs.Value("img") = data
+        rs.ValNum("rot") = lRot
+        rs.ValNum("zoom") = lZoom
         ' vsn holds the insert time as an OLE Automation date number.
-        rs.set_ValNum("vsn", Now.ToOADate())
+        rs.ValNum("vsn") = Now.ToOADate()
         rs.Update()
         crtCnt += 1
       ElseIf oIf.ContainsData(data) And lRot >= 0 And lZoom >= 0 Then
-        rs.set_ValNum("rot", lRot)
-        rs.set_ValNum("zoom", lZoom)
+        rs.ValNum("rot") = lRot
+        rs.ValNum("zoom") = lZoom
         rs.Update()
       Else
         rs.ReadNext()
-        data = rs.get_Value("img")
-        lRot = rs.get_ValNum("rot")
-        lZoom = rs.get_ValNum("zoom")
+        data = rs.Value("img")
+        lRot = rs.ValNum("rot")
+        lZoom = rs.ValNum("zoom")
       End If
 
       Try

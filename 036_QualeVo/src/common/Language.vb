@@ -11,7 +11,7 @@ Public Class Language
     Get
       ' An empty language from the options is not cached and is fetched again on the next read.
       If meInavLanguage.Length = 0 Then
-        meInavLanguage = INavOptions.getLanguage()
+        meInavLanguage = DataBase.Common.INavOptions.getLanguage()
       End If
       Return meInavLanguage
     End Get
@@ -19,7 +19,7 @@ Public Class Language
 
   '''<summary>Nur noch zu Debug-Zwecken / für den LngSelect.Itf</summary>
   Public Shared Sub setLanguage(ByVal obj As Object)
-    initLg(INavOptions.getLanguage(), False)
+    initLg(DataBase.Common.INavOptions.getLanguage(), False)
     LanguageObject.SetLanguage(obj)
   End Sub
 
@@ -64,7 +64,7 @@ Public Class Language
       Try
         If gObjLngSel Is Nothing Then
           gObjLngSel = GetLanguageObject()
-          gsLastLg = INavOptions.getLanguage()
+          gsLastLg = DataBase.Common.INavOptions.getLanguage()
         End If
         LanguageObject = gObjLngSel
       Catch e As Exception

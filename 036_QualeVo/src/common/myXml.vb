@@ -91,7 +91,7 @@ Namespace Common
                 m_actTab = m_actTab.NextSibling
             End While
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "SIP")
+            Windows.Forms.MessageBox.Show(ex.Message, "SIP")
         End Try
 
         Return Nothing

@@ -135,7 +135,7 @@ Public Class sipLeadTools
         Dim oRAngle As RotateCommand
         Dim oBGColor As RasterColor
 
-        iDegree = Int32.Parse(fDegree Mod 360.0 * 100.0)
+        iDegree = Int32.Parse((fDegree Mod 360.0) * 100.0)
         ' Corners uncovered by the rotation are filled with white.
         oBGColor = New RasterColor(255, 255, 255)
         oRAngle = New RotateCommand(iDegree, CType(3, RotateCommandFlags), oBGColor)

@@ -1,6 +1,6 @@
 Imports System.Net
 Imports QualeVo.Common
-Imports QualeVo.BaseLoader
+Imports QualeVo.Download.BaseLoader
 Imports System.IO
 Imports System.Threading
 
@@ -181,7 +181,7 @@ Namespace Download.De
 
             ' Milliseconds, default 100, clamped to 0..5000. For example, -20 becomes 0 and 8000
             ' becomes 5000.
-            m_lDpmaOverloadProtection = INavOptions.getOptValNum("DpmaOverloadProtection", 100)
+            m_lDpmaOverloadProtection = DataBase.Common.INavOptions.getOptValNum("DpmaOverloadProtection", 100)
             If (m_lDpmaOverloadProtection < 0) Then
                 m_lDpmaOverloadProtection = 0
             End If

@@ -131,7 +131,7 @@ Namespace Download.De
     ''' </summary>
     Default Public Overloads ReadOnly Property depg(ByVal pgno As Integer) As DeLoadItemPage
       Get
-        Return myPg(pgno)
+        Return MyBase.pg(pgno)
       End Get
     End Property
 

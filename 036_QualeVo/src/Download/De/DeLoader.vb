@@ -234,7 +234,7 @@ Namespace Download.De
           ' Only a GOOD result saves the document and ends the inquiry. Any other result leaves it
           ' at DP_SEARCH.
           If handleException(oEx) = eExHandleRet.GOOD Then
-            saveDoc(oPat)
+            saveDoc(CType(oPat, LoadItemSep))
             oPat.depProcess = DeLoadItem.eDepInqProcess.DP_END
           End If
 

@@ -340,7 +340,7 @@ Friend Class IsCommunicator
                       If Not m_oEvents Is Nothing Then
                         ' GotPageData is raised only while bRaise stays True after the status
                         ' event.
-                        m_oEvents.RaisePageStatusChanged(oPat, iPgNo, LoadItemPage.ePageStatus.PS_FULLY_AVAILABLE, DirectCast(oPat.pgTyp(iPgNo), section.SectionTyps), bRaise)
+                        m_oEvents.RaisePageStatusChanged(oPat, iPgNo, IsDefs.IStatusCode.PG_AVAILABLE, oPat.pgTyp(iPgNo), bRaise)
                         If bRaise Then
                           m_oEvents.RaiseGotPageData(oPat, iPgNo, DirectCast(oPage, LoadItemPage).Data, -1, -1)
                         End If

@@ -33,7 +33,7 @@ Namespace Download.Ops
             Dim oRet As New OpsLoader(Me)
             ' The endpoint option is read each time a loader is created, so a changed option
             ' applies to loaders created later.
-            oRet.OverrideSoapEndPoint(QualeVo.Common.INavOptions.GetOptValStr("opsendpoint", ""))
+            oRet.OverrideSoapEndPoint(DataBase.Common.INavOptions.GetOptValStr("opsendpoint", ""))
             Return oRet
         End Function
         Protected Overrides Function createLoadItem(ByVal oRelatedDoc As DownloadDocument) As LoadItem

@@ -200,15 +200,15 @@ Friend Class OpsLoader
             ' If the related document already holds this page, it is marked saved and done without
             ' a request, and the thread is freed at once.
             If oPat.relatedDoc.pgDone(iPgNo) Then
-                oPat.Item(iPgNo).Saved = True
-                oPat.Item(iPgNo).Done = True
+                oPat.pg(iPgNo).Saved = True
+                oPat.pg(iPgNo).Done = True
                 m_oDwnld.checkAndFinalize(oPat)
                 oTh.isLocked = False
             Else
                 m_oOpsDwnld.raise_PgLoad(oPat, iPgNo)
-                oPat.Item(iPgNo).Loading = True
+                oPat.pg(iPgNo).Loading = True
                 If Not oTh.SendRequest(getOpsRequest(oPat, iPgNo)) Then
-                    oPat.Item(iPgNo).Loading = False
+                    oPat.pg(iPgNo).Loading = False
                     oTh.isLocked = False
                 End If
             End If
@@ -395,7 +395,7 @@ Friend Class OpsLoader
             If Me.handleException(oex) = eExHandleRet.GOOD Then
                 Dim opat As OpsLoadItem = oRsp.oPat
                 opat.inqDone = True
-                Call Me.saveDoc(opat)
+                Call Me.saveDoc(CType(opat, LoadItemSep))
             End If
         End If
     End Sub
@@ -408,7 +408,7 @@ Friend Class OpsLoader
             Dim ret As Object = m_oReader.ReadDocumentRetrievalResponse(oRsp.sOut, oRsp.bOut, oRsp.oPat, oRsp.iPgNo)
             Dim oex As OpsException = ret
             If Me.handleException(oex) = eExHandleRet.GOOD Then
-                oRsp.oPat.Item(oRsp.iPgNo).Done = True
+                oRsp.oPat.pg(oRsp.iPgNo).Done = True
                 Call Me.savePage(oRsp.oPat, oRsp.iPgNo)
             End If
         End If

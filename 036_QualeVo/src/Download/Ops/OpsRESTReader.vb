@@ -191,7 +191,7 @@ Namespace Download.Ops
         End Function
 
         ''' <summary>
-        ''' Stores bAtt as the data of page lrpgno in opat.ePages. The returned exc carries that
+        ''' Stores bAtt as the data of page lrpgno of opat. The returned exc carries that
         ''' page number.
         ''' </summary>
         Public Function ReadDocumentRetrievalResponse(ByRef sres As String, ByRef bAtt As Byte(), ByRef opat As OpsLoadItem, ByRef lrpgno As Integer)
@@ -206,9 +206,9 @@ Namespace Download.Ops
             exc.pat = opat
             exc.pgno = lrpgno
 
-            oPItem = opat.ePages(pgno)
+            oPItem = opat.pg(pgno)
 
-            oPItem.Data = VB6.CopyArray(bAtt)
+            oPItem.Data = If(bAtt Is Nothing, Nothing, CType(bAtt.Clone(), Byte()))
 
             Return exc
         End Function

@@ -190,8 +190,8 @@ Friend Class OpsSOAPReader
         oerr.pgno = lrpgno
 
         Dim oPage As LoadItemPage
-        oPage = opat.Item(lrpgno)
-        oPage.Data = CopyArray(bAtt)
+        oPage = opat.pg(lrpgno)
+        oPage.Data = If(bAtt Is Nothing, Nothing, CType(bAtt.Clone(), Byte()))
 
         Return oerr
     End Function
