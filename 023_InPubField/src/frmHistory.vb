@@ -135,10 +135,10 @@ Public Class frmHistory
         rstMem = db.GetRecordSet("select docId, cc, docNo, kd from docRel where docId in (select docId from qMem.updDoc)")
         While rstMem.ReadNext
             ndeDoc = New DocumentType()
-            ndeDoc.docId = rstMem.get_ValNum("docId")
-            ndeDoc.cc = rstMem.get_ValStr("cc")
-            ndeDoc.docNo = rstMem.get_ValStr("docNo")
-            ndeDoc.kd = rstMem.get_ValStr("kd")
+            ndeDoc.docId = rstMem.ValNum("docId")
+            ndeDoc.cc = rstMem.ValStr("cc")
+            ndeDoc.docNo = rstMem.ValStr("docNo")
+            ndeDoc.kd = rstMem.ValStr("kd")
 
             ' Hashtable.Add throws on a duplicate key, so docRel may return each docId only once.
             docList.Add(ndeDoc.docId, ndeDoc)
@@ -163,7 +163,7 @@ Public Class frmHistory
                 ' A docId shared by several fields is inserted once per field. The IN subquery
                 ' makes those repeats harmless.
                 rstmem.AddNew()
-                rstmem.set_ValNum("docid", docValue.docId)
+                rstmem.ValNum("docid") = docValue.docId
                 rstmem.Update(True)
             Next
         Next

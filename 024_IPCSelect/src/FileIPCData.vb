@@ -40,7 +40,7 @@ Public Class FileIPCData
         Dim newItem As IPCItem
 
         'set initial item with id = 100000
-        newItem = New IPCItem(100000, 0, "IPC", IPCItemType.IPC)
+        newItem = New IPCItem(100000, 0, "IPC", IPCItemType.IPC, {})
         ' The root 100000 is always first in the id order, so it is also the first id jumper.
         ' Dictionary.Add throws if the table also holds id 100000 or repeats an id.
         meSortedIdList.Add(meSortedIdList.Count, newItem.Id)

@@ -76,8 +76,8 @@ Public Class XMLCreator
         x.AddField("highlight")
         x.AddField("usrId")
         x.AddNew()
-        x("language") = lng
-        x("highlight") = ""
+        x.ValStr("language") = lng
+        x.ValStr("highlight") = ""
         x.ValNum("usrId") = usrId
         AddTab("titleLst", x, titleLst)
         AddTab("abstLst", x, abstLst)

@@ -117,20 +117,20 @@ Public Class FormSegmentDetails
 
     Private Sub INVOKE_InitEmailInterval(ByVal isEnabled As Boolean, ByVal interval As SipServerComm.NotifyInterval)
         lstEmailInterval.Items.Clear()
-        lstEmailInterval.Items.Add(LngSelect.LocalisationDb.GetLng(2224)).Name = CStr(SipServerComm.NotifyInterval.daily)
-        lstEmailInterval.Items.Add(LngSelect.LocalisationDb.GetLng(2225)).Name = CStr(SipServerComm.NotifyInterval.weekly)
-        lstEmailInterval.Items.Add(LngSelect.LocalisationDb.GetLng(2226)).Name = CStr(SipServerComm.NotifyInterval.monthly)
+        lstEmailInterval.Items.Add(LngSelect.LocalisationDb.GetLng(2224)).Name = CStr(SipServerComm.NotifyInterval.Day)
+        lstEmailInterval.Items.Add(LngSelect.LocalisationDb.GetLng(2225)).Name = CStr(SipServerComm.NotifyInterval.Week)
+        lstEmailInterval.Items.Add(LngSelect.LocalisationDb.GetLng(2226)).Name = CStr(SipServerComm.NotifyInterval.Month)
         ' There is no item for none, so weekly is shown instead and the list always has a
         ' selection. Item names are the numeric enum values as strings, matching the key built
         ' here.
-        If interval = SipServerComm.NotifyInterval.none Then interval = SipServerComm.NotifyInterval.weekly
+        If interval = SipServerComm.NotifyInterval.NotSet Then interval = SipServerComm.NotifyInterval.Week
         meNotifyInterval = interval
         lstEmailInterval.SelectedKey = CStr(CLng(meNotifyInterval))
         chkSendEmail.Checked = isEnabled
 
         SetNotifyEnabled(isEnabled)
 
-        If meNotifyInterval = SipServerComm.NotifyInterval.weekly Then
+        If meNotifyInterval = SipServerComm.NotifyInterval.Week Then
             chkSendEmail.Text = LngSelect.LocalisationDb.GetLng(228) 'send mail every week
         Else
             ' Only texts containing "jede" change; other texts pass through unchanged.
@@ -148,7 +148,7 @@ Public Class FormSegmentDetails
         If meNotifyInitDone Then
             AddChange("ntfy")
             meNotifyInterval = CType(Convert.ToInt32(lstEmailInterval.SelectedKey), SipServerComm.NotifyInterval)
-            If meNotifyInterval = SipServerComm.NotifyInterval.weekly Then
+            If meNotifyInterval = SipServerComm.NotifyInterval.Week Then
                 chkSendEmail.Text = LngSelect.LocalisationDb.GetLng(228) 'send mail every week
             Else
                 chkSendEmail.Text = LngSelect.LocalisationDb.GetLng(228).Replace("jede", "jeden")
@@ -504,7 +504,7 @@ Public Class FormSegmentDetails
         Dim simpleInterFace As New SipServerComm.SimpleInterface
         Dim sgtOs As New SipServerComm.ServerSegmentDetail(simpleInterFace)
         Try
-            userTypes = SipServerComm.ServerSegmentDetail.GetAllUsrAndFilter(usrId, usrPw, sgtId, filterLst, actFilterId)
+            userTypes = sgtOs.GetAllUsrAndFilter(usrId, usrPw, sgtId, filterLst, actFilterId)
             Return True
         Catch ex As Exception
             Return False

@@ -20,6 +20,7 @@ Public Class Itf
     Public Sub New(ByVal inUserInfo As User, ByVal inSvrOpt As ServerUserOptions, ByVal inSrchArea As Object)
         Glob.User = inUserInfo   
         Glob.Options = inSvrOpt
+        Glob.LocalOptions = INavOptions.ExtendedInterface.Default
         Glob.SearchArea = inSrchArea
         Glob.Server = New ExtendedInterface(inUserInfo.Id)
     End Sub

@@ -378,7 +378,7 @@ Public Class LocalSegmentReader
 
     ''' <summary>
     ''' The stored seqNo itself becomes the new id; AddSegment writes id + 1 afterwards. No SEQ row
-    ''' gives 100000001, a failed query -1.
+    ''' gives 10000001, the first id of the local range, a failed query -1.
     ''' </summary>
     Private Function GetNewSgtId(ByVal db As IxsaLix.Data.Database.Connector) As Long
         ' Get current id and add 1
@@ -390,7 +390,7 @@ Public Class LocalSegmentReader
                 outVal = rs.ValNum("seqNo")
             Else
                 ' Es gibt keine Gliederungssparte => Segmentnummern beginnen später, bei Tablename
-                outVal = 100000001
+                outVal = 10000001
             End If
 
             rs.Close()

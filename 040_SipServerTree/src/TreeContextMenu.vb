@@ -37,22 +37,22 @@ Public Class TreeContextMenu
     Me.ShowCheckMargin = True
 
     Items.Clear()
-    Items.Add(LngSelect.GetLng(2422)).Name = ActToS(ItemAction.standard)
+    Items.Add(LngSelect.LocalisationDb.GetLng(2422)).Name = ActToS(ItemAction.standard)
     Items.Add(New ToolStripSeparator)
-    Items.Add(LngSelect.GetLng(1633)).Name = ActToS(ItemAction.add)
-    Items.Add(LngSelect.GetLng(1634)).Name = ActToS(ItemAction.delete)
-    Items.Add(LngSelect.GetLng(1164)).Name = ActToS(ItemAction.rename)
+    Items.Add(LngSelect.LocalisationDb.GetLng(1633)).Name = ActToS(ItemAction.add)
+    Items.Add(LngSelect.LocalisationDb.GetLng(1634)).Name = ActToS(ItemAction.delete)
+    Items.Add(LngSelect.LocalisationDb.GetLng(1164)).Name = ActToS(ItemAction.rename)
 
     Items.Add(New ToolStripSeparator)
-    Items.Add(LngSelect.GetLng(1630)).Name = ActToS(ItemAction.details)
+    Items.Add(LngSelect.LocalisationDb.GetLng(1630)).Name = ActToS(ItemAction.details)
 
     SpecificItemCheckStyle.Add(GetItem(ItemAction.add), CheckType.None)
     SpecificItemCheckStyle.Add(GetItem(ItemAction.delete), CheckType.None)
     SpecificItemCheckStyle.Add(GetItem(ItemAction.details), CheckType.None)
     SpecificItemCheckStyle.Add(GetItem(ItemAction.rename), CheckType.None)
 
-    SpecificItemCheckStyle.Add(GetItem(ItemAction.copy), CheckType.None)
-    SpecificItemCheckStyle.Add(GetItem(ItemAction.paste), CheckType.None)
+    If GetItem(ItemAction.copy) IsNot Nothing Then SpecificItemCheckStyle.Add(GetItem(ItemAction.copy), CheckType.None)
+    If GetItem(ItemAction.paste) IsNot Nothing Then SpecificItemCheckStyle.Add(GetItem(ItemAction.paste), CheckType.None)
 
     Dim tsmiStandard As ToolStripMenuItem = GetItem(ItemAction.standard)
     tsmiStandard.Checked = IsStandardSegment(meSgtId)
@@ -61,7 +61,7 @@ Public Class TreeContextMenu
     If (meSegmentList(meSgtId).IsTopLevel = True) And (Not meSegmentList(meSgtId).IsMyFolder) Then
       GetItem(ItemAction.standard).Enabled = False
       ' Copy and paste are never added to Items, so GetItem returns Nothing for them. Hence
-      ' these checks.
+      ' these checks, here and where their check style is set.
       If GetItem(ItemAction.copy) IsNot Nothing Then GetItem(ItemAction.copy).Enabled = False
     End If
 
@@ -146,7 +146,7 @@ Public Class TreeContextMenu
     Dim btnsNorm() As Control = {dlg.Buttons.OK, dlg.Buttons.Cancel}
     Dim delSth As Boolean = False
 
-    dlg.ShowDialog(LngSelect.GetLng(686) & meSegmentList(meSgtId).Name & LngSelect.GetLng(687), "", btnsNorm, dlg.Images.Delete)
+    dlg.ShowDialog(LngSelect.LocalisationDb.GetLng(686) & meSegmentList(meSgtId).Name & LngSelect.LocalisationDb.GetLng(687), "", btnsNorm, dlg.Images.Delete)
     If dlg.ClickedButton Is dlg.Buttons.OK Then
       delSth = True
     End If

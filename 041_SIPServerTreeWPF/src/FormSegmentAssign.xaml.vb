@@ -9,5 +9,9 @@ Imports IxsaLix.Dialogs
 Partial Class FormSegmentAssign
     Inherits DockPane
 
+    Public Sub New(ByVal inDataContext As FormSegmentAssignViewModel)
+        InitializeComponent()
+        Me.DataContext = inDataContext
+    End Sub
 
 End Class

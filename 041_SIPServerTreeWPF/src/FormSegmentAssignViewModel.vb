@@ -32,7 +32,7 @@ Public Class FormSegmentAssignViewModel
 #Region "Public properties"
     Public ReadOnly Property Title() As String
         Get
-            Return Glob.Item(2830)
+            Return Glob(2830)
         End Get
     End Property
     Public ReadOnly Property Icon() As ImageSource
@@ -426,13 +426,13 @@ Public Class FormSegmentAssignViewModel
         Dim sgt As Segment = GlobSegmentTree.GetSegment(sgtId)
         If sgt Is Nothing Then Return
         ' Assignment goes ahead only when Pms exceeds 1. Otherwise the user sees the
-        ' Glob.Item(2849) error. If ids is Nothing, assignment is skipped without a message.
+        ' Glob(2849) error. If ids is Nothing, assignment is skipped without a message.
         If sgt.Pms > 1 Then
             If ids IsNot Nothing Then
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, True, isFromThread)
             End If
         Else
-            SipDialog.Show(Glob.Item(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            SipDialog.Show(Glob(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
     End Sub
 #End Region
@@ -447,7 +447,7 @@ Public Class FormSegmentAssignViewModel
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, False, isFromThread)
             End If
         Else
-            SipDialog.Show(Glob.Item(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            SipDialog.Show(Glob(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
     End Sub
 
@@ -461,7 +461,7 @@ Public Class FormSegmentAssignViewModel
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, False, isFromThread)
             End If
         Else
-            SipDialog.Show(Glob.Item(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            SipDialog.Show(Glob(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
     End Sub
     ''' <summary>
@@ -503,7 +503,7 @@ Public Class FormSegmentAssignViewModel
 
             End If
         Else
-            SipDialog.Show(Glob.Item(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            SipDialog.Show(Glob(2849), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
     End Sub
 

@@ -351,13 +351,13 @@ Public Class FormSegmentDetailsModelView
         EmailIntervalList.Add(Glob(2226))
 
         ' A segment with no interval on the server is shown as daily.
-        If ntfyIntrvl = SipServerComm.NotifyInterval.UNDEFINED Then
+        If ntfyIntrvl = SipServerComm.NotifyInterval.NotSet Then
             ntfyIntrvl = SipServerComm.NotifyInterval.DAY
         End If
 
         ' Indices 0, 1, 2 follow the order of the three list entries above. They must match the
         ' reverse mapping in UploadToServer.
-        If ntfyIntrvl = SipServerComm.NotifyInterval.INSTANTLY Then
+        If ntfyIntrvl = SipServerComm.NotifyInterval.Instantly Then
             ActualEmailInterval = 0
         ElseIf ntfyIntrvl = SipServerComm.NotifyInterval.DAY Then
             ActualEmailInterval = 1
@@ -574,15 +574,15 @@ Public Class FormSegmentDetailsModelView
 
             Dim rIntrvl As SipServerComm.NotifyInterval
 
-            ' Reverses the mapping used when loading. Any other index is sent as UNDEFINED.
+            ' Reverses the mapping used when loading. Any other index is sent as NotSet.
             If ActualEmailInterval = 0 Then
-                rIntrvl = SipServerComm.NotifyInterval.INSTANTLY
+                rIntrvl = SipServerComm.NotifyInterval.Instantly
             ElseIf ActualEmailInterval = 1 Then
                 rIntrvl = SipServerComm.NotifyInterval.DAY
             ElseIf ActualEmailInterval = 2 Then
                 rIntrvl = SipServerComm.NotifyInterval.WEEK
             Else
-                rIntrvl = SipServerComm.NotifyInterval.UNDEFINED
+                rIntrvl = SipServerComm.NotifyInterval.NotSet
             End If
 
             Glob.Server.SetSegmentNotify(meLocSgt.Id, meSendEmailActive, rIntrvl)
@@ -661,7 +661,7 @@ Public Class FormSegmentDetailsModelView
                                         ByRef filterLst As Hashtable,
                                         ByRef actFilterId As Long) As Boolean
         Try
-            Dim tmpUsrTypes As IxsaLix.Types.User() = SipServerComm.ServerSegmentDetail.GetAllUsrAndFilter(usrId,
+            Dim tmpUsrTypes As IxsaLix.Types.User() = New SipServerComm.ServerSegmentDetail(New SipServerComm.SimpleInterface).GetAllUsrAndFilter(usrId,
                                                                                        usrPw,
                                                                                        sgtId,
                                                                                        filterLst,

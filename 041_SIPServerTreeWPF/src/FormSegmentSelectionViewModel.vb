@@ -559,7 +559,7 @@ Public Class FormSegmentSelectionViewModel
             If e.Data.GetDataPresent("memIdList") Then
                 Dim draggedMemIds As Long() = CType(e.Data.GetData("memIdList"), Long())
                 If draggedMemIds IsNot Nothing Then
-                    GlobSegmentTree.AssignOrDeassignToSgt(targetSegment, draggedMemIds)
+                    GlobSegmentTree.AssignOrDeassignToSgt(targetSegment, draggedMemIds, True, True)
                     ' Raised only after the assignment call returns, with the same id array.
                     RaiseEvent AfterNodeDragDrop(draggedMemIds)
                 End If

@@ -32,7 +32,7 @@ Public Class Itf
     ''' Fills the shared Glob state used by every tree window. Constructing another Itf replaces
     ''' the user, options, search area and server connection for all of them.
     ''' </summary>
-    Public Sub New(inUserInfo As User, inSvrOpt As ServerUserOptions, inLclOpt As INavOptions.ExtendedInterface, inSrchArea As Object)
+    Public Sub New(inUserInfo As IxsaLix.Types.User, inSvrOpt As ServerUserOptions, inLclOpt As INavOptions.ExtendedInterface, inSrchArea As Object)
 
         Glob.User = inUserInfo
         Glob.Options = inSvrOpt
@@ -285,7 +285,7 @@ Public Class Itf
 
     Public Function GetAssignTreeKeys() As Long()
         Dim keys = New List(Of Long)()
-        For Each key In m_FormAssignPool.Keys
+        For Each key As Long In m_FormAssignPool.Keys
             keys.Add(key)
         Next
         Return keys.ToArray()

@@ -749,7 +749,7 @@ Public Class Segment
             Dim Result = Styling.WPFDialog.Show(GlobModule.Glob(686) & Name & GlobModule.Glob(687) & vbCrLf & vbCrLf & GlobModule.Glob(2857), "", Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Exclamation)
             ' The server delete runs only on an explicit Yes. No leaves the folder untouched.
             If Result = Forms.DialogResult.Yes Then
-                Dim Result1 As Boolean = GlobSegmentTree.DeleteServerSegmentAsync(Me)
+                GlobSegmentTree.DeleteServerSegmentAsync(Me)
             End If
             SelectBorderBrush = Brushes.Transparent
         Else
@@ -770,7 +770,7 @@ Public Class Segment
                 ' child is shown under an open node.
                 AssignExpanded = True
                 SelectExpanded = True
-                Dim Result = GlobSegmentTree.AddSegment(Me, DlgMV.Name, DlgMV.IsMemberbased)
+                GlobSegmentTree.AddSegment(Me, DlgMV.Name, DlgMV.IsMemberbased)
             End If
         Else
             Styling.WPFDialog.Show(GlobModule.Glob(2849), "Error", Forms.MessageBoxButtons.OK, Forms.MessageBoxIcon.Error)

@@ -7,6 +7,13 @@ Public Class User
     Private _LocSgt As Segment
 #End Region
 
+    ''' <summary>
+    ''' inLocSgt is the segment whose observation flag FamObsActive sets.
+    ''' </summary>
+    Public Sub New(ByVal inLocSgt As Segment)
+        _LocSgt = inLocSgt
+    End Sub
+
 #Region "Properties"
     Private _Id As Int64
     Public Property Id As Int64

@@ -45,6 +45,10 @@ namespace System.Data.SQLite
                 connectionString = value ?? "";
                 var builder = new DbConnectionStringBuilder { ConnectionString = connectionString };
                 builder.Remove("Password");
+                // Mono's WCF client leaves an ambient transaction on the thread of each call (its
+                // WSHttpBinding always adds transaction flow); the program uses no System.Transactions,
+                // so a connection enlists in none (two enlisted connections would wait for each other).
+                builder["Enlist"] = "N";
                 Inner.ConnectionString = builder.ConnectionString;
             }
         }

@@ -612,8 +612,8 @@ End Sub
         BUTTON_CUSTOM_STYLE = normal
         BUTTON_RECT = normal
         ColoredNoFrame = normal
-        LeftRoundedTransparent = normal
-        LeftRoundedTransparentFix = normal
+        LeftRoundedTransparent = toggle
+        LeftRoundedTransparentFix = toggle
         lfButtonNoMenu = normal
         NoEdgeSizeable25 = normal
         Rectangular = normal
