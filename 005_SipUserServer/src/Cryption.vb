@@ -207,6 +207,34 @@ Public Class Cryption
 
 #End Region
 
+#Region "keys"
+
+    ''' <summary>
+    ''' Makes a new server key pair. Both keys come back as Base64 of the saved key bytes; the
+    ''' private key is what DecryptByKey takes, the public key what clients encrypt with.
+    ''' </summary>
+    Public Sub CrteKeyPair(ByRef pubKeyStrng As String, ByRef pvtKeyStrng As String)
+        SBUtils.__Global.SetLicenseKey("<SECUREBLACKBOX-LICENSE-KEY>")
+        Try
+            Dim pvtKey As New SBPGPKeys.TElPGPSecretKey
+            pvtKey.Generate("", 2048, 3, 2048, 16, "usersvr", 0)
+
+            Dim pvtKeyStream As New MemoryStream
+            pvtKey.SaveToStream(pvtKeyStream, False)
+            pvtKeyStrng = System.Convert.ToBase64String(pvtKeyStream.ToArray())
+            pvtKeyStream.Close()
+
+            Dim pubKeyStream As New MemoryStream
+            pvtKey.PublicKey.SaveToStream(pubKeyStream, False)
+            pubKeyStrng = System.Convert.ToBase64String(pubKeyStream.ToArray())
+            pubKeyStream.Close()
+        Catch ex As Exception
+            Glob.Log("Error in CrteKeyPair")
+        End Try
+    End Sub
+
+#End Region
+
     Public Function ComprssStrng(ByVal text As String) As String
         Dim textBytes As Byte() = Encoding.UTF8.GetBytes(text)
         Dim gZipBuffer As Byte()

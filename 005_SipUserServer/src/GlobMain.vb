@@ -77,7 +77,7 @@ Module GlobMain
 
         Dim ntwIni As New IxsaLix.IniFile 'Load Config File
         If ntwIni.TryLoad(ntwConfigFile) Then
-            Dim portSt As String = ntwIni.GetValue("Server", "Port")
+            Dim portSt As String = ntwIni.GetValue("Server", "Port", 80).ToString()
             If IsNumeric(portSt) Then
                 Return Convert.ToInt32(portSt)
             Else

@@ -25,7 +25,7 @@ Public Class GlobalDeclarations
     Public Sub New()
         ' Slashes are trimmed from the base directory so exactly one separator is added, e.g.
         ' "C:\svc\" becomes "C:\svc\SipUserServer.log".
-        mLog = New Log(AppDomain.CurrentDomain.BaseDirectory.Trim().Trim("\"c).Trim("/"c) & "\SipUserServer.log")
+        mLog = New Log(AppDomain.CurrentDomain.BaseDirectory.Trim().TrimEnd("\"c).TrimEnd("/"c) & "\SipUserServer.log")
     End Sub
 
     Private Sub ReadPrivateKeyFromDb()
@@ -92,7 +92,7 @@ Public Class GlobalDeclarations
         Dim mainPath As String = AppDomain.CurrentDomain.BaseDirectory
         ' Only paths starting with ".\" or "./" are rebased, and never Oracle connection strings.
         ' With base "C:\svc\", "./config.db" becomes "C:\svc\./config.db".
-        If Not IxsaLix.Data.Database.SipConnection.IsOraConnection(inPath) AndAlso (inPath.StartsWith(".\") Or inPath.StartsWith("./")) Then inPath = (mainPath.Trim("\"c).Trim("/"c)) & "\" & inPath
+        If Not IxsaLix.Data.Database.SipConnection.IsOraConnection(inPath) AndAlso (inPath.StartsWith(".\") Or inPath.StartsWith("./")) Then inPath = (mainPath.TrimEnd("\"c).TrimEnd("/"c)) & "\" & inPath
         Return inPath
     End Function
 
@@ -106,7 +106,8 @@ Public Class GlobalDeclarations
     End Sub
 
     Public Sub DisconnectDrive()
-        mNtwDrive.UnMapDrive()
+        ' Only a drive that InitUserDBInfo mapped for a UNC path is unmapped.
+        If Not String.IsNullOrEmpty(mNtwDrive.UncPath) Then mNtwDrive.UnMapDrive()
     End Sub
 
 
@@ -180,7 +181,7 @@ Public Class GlobalDeclarations
         End If
         Dim iniFile As New IxsaLix.IniFile(iniPath) 'Load Config File
         If iniFile.TryLoad(iniPath) Then
-            Dim treeSt As String = iniFile.GetValue("UserData", "treeid")
+            Dim treeSt As String = iniFile.GetValue("UserData", "treeid", 0).ToString()
             ' A non-numeric treeid, or an unreadable file, gives 0. A numeric value outside the
             ' Int32 range, or one like "1e3", makes Convert.ToInt32 throw.
             If IsNumeric(treeSt) Then

@@ -97,6 +97,8 @@ Partial Public Class InAdditionalField
             Case 100
                 outStr = ExecuteAddFldSearchXml(rn.ValStr("cond"), usrid)
         End Select
+
+        Return err
     End Function
 
     Private Function AppendAddFldToCSV(ByVal csvStr As String, ByVal sep As String, ByVal usrId As Long) As String

@@ -17,7 +17,7 @@ Public Class Itf
     End Sub
 
     Public Function SendRequest(ByVal procNo As Integer, ByVal xml As String, ByRef retCode As Integer, ByVal dbPath As String, ByVal userInfo As IxsaLix.Types.User) As String
-        Glob.Log("Send internal request " & CType(procNo, ServerObject.Type).ToString() & " (" & procNo.ToString() & "); DB-Path: " & dbPath)
+        Glob.Log("Send internal request " & CType(procNo, SipServerComm.ServerObject.Type).ToString() & " (" & procNo.ToString() & "); DB-Path: " & dbPath)
 
         ' Process number -1002 only refreshes the network info. The function returns the string
         ' "1" and leaves retCode as the caller passed it.

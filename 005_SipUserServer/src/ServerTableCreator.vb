@@ -34,5 +34,23 @@ Public Class ServerTableCreator
 
         DB.Execute("CREATE TABLE IF NOT EXISTS InDocFieldDataHstr (FldId NUMBER, DocId NUMBER, Val TEXT, LModTime DATE, LModUser NUMBER)")
 
+        ' Server key pair: Cryption decrypts requests with pvtKey, clients encrypt with pubKey. A
+        ' pair is made only when none is stored.
+        DB.Execute("create table Keys(pvtKey clob, pubKey clob)")
+
+        Dim rs As Database.RecordSet = Glob.GetRecordSet(DB, "select pvtKey, pubKey from Keys")
+        If rs.LastQuerySuccessful AndAlso Not rs.HasRows Then
+            Dim pubKey As String = "", pvtKey As String = ""
+            Dim crypt As New Cryption
+            crypt.CrteKeyPair(pubKey, pvtKey)
+            If pvtKey.Length > 0 Then
+                rs.AddNew()
+                rs.ValStr("pvtKey") = pvtKey
+                rs.ValStr("pubKey") = pubKey
+                rs.Update()
+            End If
+        End If
+        rs.Close()
+
     End Sub
 End Class
