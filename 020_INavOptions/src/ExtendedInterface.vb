@@ -282,46 +282,67 @@ Public Class ExtendedInterface
         End Get
     End Property
 
-    Public ReadOnly Property KeyWords_ShowWeightBar() As Boolean
+    Public Property KeyWords_ShowWeightBar() As Boolean
         Get
             Return smplItf.OptionBool("KW_ShowWeightBar")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_ShowWeightBar") = value
+        End Set
     End Property
 
-    Public ReadOnly Property KeyWords_ShowCount() As Boolean
+    Public Property KeyWords_ShowCount() As Boolean
         Get
             Return smplItf.OptionBool("KW_ShowCount")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_ShowCount") = value
+        End Set
     End Property
 
-    Public ReadOnly Property KeyWords_ShowScore() As Boolean
+    Public Property KeyWords_ShowScore() As Boolean
         Get
             Return smplItf.OptionBool("KW_ShowScore")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_ShowScore") = value
+        End Set
     End Property
 
-    Public ReadOnly Property KeyWords_ShowDetails() As Boolean
+    Public Property KeyWords_ShowDetails() As Boolean
         Get
             Return smplItf.OptionBool("KW_ShowDetails")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_ShowDetails") = value
+        End Set
     End Property
 
-    Public ReadOnly Property KeyWords_ShowThSynonyms() As Boolean
+    Public Property KeyWords_ShowThSynonyms() As Boolean
         Get
             Return smplItf.OptionBool("KW_ShowThSynonyms")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_ShowThSynonyms") = value
+        End Set
     End Property
 
-    Public ReadOnly Property KeyWords_ShowThGroups() As Boolean
+    Public Property KeyWords_ShowThGroups() As Boolean
         Get
             Return smplItf.OptionBool("KW_ShowThGroups")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_ShowThGroups") = value
+        End Set
     End Property
 
-    Public ReadOnly Property KeyWords_ShowAnonWords() As Boolean
+    Public Property KeyWords_ShowAnonWords() As Boolean
         Get
             Return smplItf.OptionBool("KW_ShowAnonWords")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_ShowAnonWords") = value
+        End Set
     End Property
 
     Public Property KeyWords_ScoreAbstract() As Integer
@@ -360,10 +381,13 @@ Public Class ExtendedInterface
         End Set
     End Property
 
-    Public ReadOnly Property KeyWords_OptSet() As Boolean
+    Public Property KeyWords_OptSet() As Boolean
         Get
             Return smplItf.OptionBool("KW_OptSet")
         End Get
+        Set(ByVal value As Boolean)
+            smplItf.OptionBool("KW_OptSet") = value
+        End Set
     End Property
 
 #End Region

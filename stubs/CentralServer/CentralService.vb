@@ -3,7 +3,8 @@
 ' out this server's public key; SyncEncRequest takes a request packed and encrypted to this server's
 ' key and answers it packed and encrypted to the session's client key. SyncRequest is the plain
 ' form. SymmSyncEncLogin takes the portable client's key encrypted to the server key and answers
-' with a new AES key for its session, which SymmSyncEncRequest then uses.
+' with a new AES key for its session, which SymmSyncEncRequest then uses. A login is remembered for
+' the session it came on, so the session lookup of the user server (005) finds its user.
 Imports System.ServiceModel
 
 <ServiceBehavior(InstanceContextMode:=InstanceContextMode.Single, ConcurrencyMode:=ConcurrencyMode.Multiple)>
@@ -17,6 +18,7 @@ Public Class CentralService
     Private ReadOnly sessions As New Dictionary(Of String, String)
     Private ReadOnly symmSessions As New Dictionary(Of String, String)
     Private snCnt As Long = 0
+    Private ReadOnly meProcedures As New Procedures()
 
     Public Sub New()
         ServerCryption.CrteKeyPair(pubKeySvr, pvtKeySvr)
@@ -65,7 +67,7 @@ Public Class CentralService
         Dim plain As String = ServerCryption.DecryptByKey(xmlStr, pvtKeySvr)
         If plain Is Nothing Then Return -1
 
-        Dim answer As String = Procedures.Answer(procNo, ServerCryption.DecomprssStrng(plain), retCode)
+        Dim answer As String = meProcedures.Answer(procNo, ServerCryption.DecomprssStrng(plain), retCode, snStr)
         xmlStr = ServerCryption.EncryptByKey(ServerCryption.ComprssStrng(answer), pubKeyClient)
         pubKeySvrtme = pubKeySvrTme
         errMsg = ""
@@ -73,7 +75,7 @@ Public Class CentralService
     End Function
 
     Public Function SyncRequest(ByVal typStr As String, ByRef xmlStr As String, ByVal procNo As Long, ByRef retCode As Long, ByRef errMsg As String, ByRef snStr As String) As Integer Implements ISecureSyncService.SyncRequest
-        xmlStr = Procedures.Answer(procNo, xmlStr, retCode)
+        xmlStr = meProcedures.Answer(procNo, xmlStr, retCode, snStr)
         errMsg = ""
         Return 1
     End Function
@@ -91,14 +93,15 @@ Public Class CentralService
         End If
         clientKey = ServerCryption.DecomprssStrng(clientKey)
 
-        Dim answer As String = Procedures.Answer(procNo, ServerCryption.DecomprssStrng(plain), retCode)
+        Dim loginSnStr As String = NewSnStr()
+        Dim answer As String = meProcedures.Answer(procNo, ServerCryption.DecomprssStrng(plain), retCode, loginSnStr)
         If retCode <> 0 Then
             errMsg = answer
             Return -6
         End If
 
         Dim key As String = Guid.NewGuid().ToString("N")
-        snStr = NewSnStr()
+        snStr = loginSnStr
         SyncLock sessions
             symmSessions(snStr) = key
         End SyncLock
@@ -120,7 +123,7 @@ Public Class CentralService
         Dim plain As String = ""
         If Not ServerCryption.AES_Decrypt(xmlStr, key, plain) Then Return -4
 
-        Dim answer As String = Procedures.Answer(procNo, ServerCryption.DecomprssStrng(plain), retCode)
+        Dim answer As String = meProcedures.Answer(procNo, ServerCryption.DecomprssStrng(plain), retCode, snStr)
         xmlStr = ServerCryption.AES_Encrypt(ServerCryption.ComprssStrng(answer), key)
         errMsg = ""
         Return 1

@@ -1,7 +1,9 @@
 ' Stands in for the central message server (the maker's, absent): its answers to the numbered
-' requests. The login gets a user made from the request's name, the option requests get empty
-' option lists, a batch (request manager) gets one answer per request, and every other procedure
-' an empty well-formed result. The procedures the client hands to its intern server never come here.
+' requests. The login gets a user made from the request's name, which stays logged in on the
+' request's session; the session lookup (InGetUseridBySession) gets the id of that user. The option
+' requests get empty option lists, a batch (request manager) gets one answer per request, and every
+' other procedure an empty well-formed result. The procedures the client hands to its intern server
+' never come here.
 Imports IxsaLix.Data.XML
 
 Public Class Procedures
@@ -12,21 +14,28 @@ Public Class Procedures
     Private Const SBOPortableLogin As Long = 131
     Private Const SBOUserOptions As Long = 132
     Private Const SBONetworkOptions As Long = 133
+    Private Const InGetUseridBySession As Long = 158
     Private Const RequestManagerUtf8Send As Long = 160
 
+    ' Session string to the id of the user logged in on it.
+    Private ReadOnly sessionUsers As New Dictionary(Of String, Long)
+
     ''' <summary>
-    ''' The answer to one request. retCode stays 0, or is -1 when the request is refused; the answer
-    ''' then holds the message. A number shifted by 2000 (the test server) is answered the same way.
+    ''' The answer to one request sent on the session snStr. retCode stays 0, or is -1 when the
+    ''' request is refused; the answer then holds the message. A number shifted by 2000 (the test
+    ''' server) is answered the same way.
     ''' </summary>
-    Public Shared Function Answer(ByVal procNo As Long, ByVal xml As String, ByRef retCode As Long) As String
+    Public Function Answer(ByVal procNo As Long, ByVal xml As String, ByRef retCode As Long, ByVal snStr As String) As String
         retCode = 0
         Select Case procNo Mod 2000
             Case SBOLogin, SBOPortableLogin
-                Return Login(xml, retCode)
+                Return Login(xml, retCode, snStr)
             Case SBOUserOptions, SBONetworkOptions
                 Return Options(xml)
             Case SBORequestManager, RequestManagerUtf8Send
-                Return Batch(xml)
+                Return Batch(xml, snStr)
+            Case InGetUseridBySession
+                Return SessionUser(xml)
             Case Else
                 Return New Manager().Source
         End Select
@@ -36,7 +45,7 @@ Public Class Procedures
     ''' The user takes its name from the request's usrnme and its id from that name, so the same
     ''' name always gets the same id. A request without a name is refused.
     ''' </summary>
-    Private Shared Function Login(ByVal xml As String, ByRef retCode As Long) As String
+    Private Function Login(ByVal xml As String, ByRef retCode As Long, ByVal snStr As String) As String
         Dim req As New Manager(xml)
         Dim name As String = ""
         If req.IsValid AndAlso req.SetTable("info") Then name = req.ValStr("usrnme")
@@ -62,6 +71,31 @@ Public Class Procedures
         res.ValBool("srch") = False
         res.ValBool("lsdwnld") = False
         res.ValStr("pubKey") = ""
+        SyncLock sessionUsers
+            sessionUsers(snStr) = UserId(name)
+        End SyncLock
+        Return res.Source
+    End Function
+
+    ''' <summary>
+    ''' The Info row (UsrId) of the user logged in on the request's sessnStr; no row for a session
+    ''' without a login.
+    ''' </summary>
+    Private Function SessionUser(ByVal xml As String) As String
+        Dim req As New Manager(xml)
+        Dim res As New Manager()
+        Dim usrId As Long = 0
+        If req.IsValid AndAlso req.SetTable("Info") Then
+            SyncLock sessionUsers
+                sessionUsers.TryGetValue(req.ValStr("sessnStr"), usrId)
+            End SyncLock
+        End If
+        If usrId <> 0 Then
+            res.AddTable("Info")
+            res.AddField("UsrId")
+            res.AddNew()
+            res.ValNum("UsrId") = usrId
+        End If
         Return res.Source
     End Function
 
@@ -95,7 +129,7 @@ Public Class Procedures
     ''' Each row of RequestList (id, key, xmlReq, procNo) gets a row in ResponseList with its key,
     ''' the return code and the answer to its own request.
     ''' </summary>
-    Private Shared Function Batch(ByVal xml As String) As String
+    Private Function Batch(ByVal xml As String, ByVal snStr As String) As String
         Dim req As New Manager(xml)
         Dim res As New Manager()
         res.AddTable("ResponseList")
@@ -105,7 +139,7 @@ Public Class Procedures
         If req.IsValid AndAlso req.SetTable("RequestList") Then
             While Not req.EOF
                 Dim retId As Long = 0
-                Dim response As String = Answer(req.ValNum("procNo"), req.ValStr("xmlReq"), retId)
+                Dim response As String = Answer(req.ValNum("procNo"), req.ValStr("xmlReq"), retId, snStr)
                 res.AddNew()
                 res.ValNum("key") = req.ValNum("key")
                 res.ValNum("retId") = retId

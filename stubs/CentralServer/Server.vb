@@ -1,7 +1,9 @@
 ' Stands in for the central message server (the maker's, absent): hosts CentralService at the
 ' address the client's config.ini names ([Client] Hostname, WcfPort and Port): over WCF at
 ' http://Hostname:WcfPort/MsgCompWCFSvc with the client's binding (WSHttpBinding without security)
-' and over .NET Remoting at http://Hostname:Port/MsgCompServer.
+' and over .NET Remoting at http://Hostname:Port/MsgCompServer. The maker's status file, which the
+' client fetches through the proxy that the same section names (ProxyName, ProxyPort), is answered
+' by a StatusProxy there.
 Imports System.ServiceModel
 Imports System.Runtime.Remoting
 Imports System.Runtime.Remoting.Channels
@@ -11,6 +13,7 @@ Public Class Server
     Private meHost As ServiceHost
     Private meChannel As Http.HttpChannel
     Private meRemObj As RemotingService
+    Private meProxy As StatusProxy
     Private meAddress As String
 
     Public ReadOnly Property Address() As String
@@ -19,7 +22,14 @@ Public Class Server
         End Get
     End Property
 
-    Public Shared Function Start(ByVal hostname As String, ByVal wcfPort As Integer, ByVal remotingPort As Integer) As Server
+    Public ReadOnly Property ProxyAddress() As String
+        Get
+            If meProxy Is Nothing Then Return ""
+            Return meProxy.Address
+        End Get
+    End Property
+
+    Public Shared Function Start(ByVal hostname As String, ByVal wcfPort As Integer, ByVal remotingPort As Integer, Optional ByVal proxyName As String = "", Optional ByVal proxyPort As Integer = 0) As Server
         Dim svr As New Server()
         Dim service As New CentralService()
         svr.meAddress = "http://" & hostname & ":" & wcfPort.ToString & "/MsgCompWCFSvc"
@@ -37,15 +47,16 @@ Public Class Server
             svr.meRemObj = New RemotingService(service)
             RemotingServices.Marshal(svr.meRemObj, "MsgCompServer")
         End If
+        If proxyName.Trim.Length > 0 AndAlso proxyPort > 0 Then svr.meProxy = StatusProxy.Start(proxyName, proxyPort)
         Return svr
     End Function
 
     ''' <summary>
-    ''' Hostname, WcfPort and Port from the [Client] section of a config.ini.
+    ''' Hostname, WcfPort, Port, ProxyName and ProxyPort from the [Client] section of a config.ini.
     ''' </summary>
     Public Shared Function Start(ByVal configIni As String) As Server
         Dim ini As IxsaLix.IniSection = IxsaLix.IniFile.Open(configIni).CreateSection("Client")
-        Return Start(ini.ValStr("Hostname"), CInt(IniNumber(ini, "WcfPort")), CInt(IniNumber(ini, "Port")))
+        Return Start(ini.ValStr("Hostname"), CInt(IniNumber(ini, "WcfPort")), CInt(IniNumber(ini, "Port")), ini.ValStr("ProxyName"), CInt(IniNumber(ini, "ProxyPort")))
     End Function
 
     Private Shared Function IniNumber(ByVal ini As IxsaLix.IniSection, ByVal keyword As String) As String
@@ -72,6 +83,7 @@ Public Class Server
             meChannel.StopListening(Nothing)
             ChannelServices.UnregisterChannel(meChannel)
         End If
+        If meProxy IsNot Nothing Then meProxy.Stop()
     End Sub
 
 End Class

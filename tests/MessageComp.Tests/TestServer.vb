@@ -154,6 +154,8 @@ End Class
 Public Class ServerFixture
     Implements IDisposable
 
+    ' The client's data folder: a folder beside the test assembly.
+    Private ReadOnly oldDataPath As Object = SetDataPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "iNavData"))
     Public ReadOnly Tools As New MsgCompClient.Tools
     Public ReadOnly ConfigPath As String = Tools.GetConfigPath
     Public ReadOnly Server As New TestMsgServer
@@ -178,6 +180,20 @@ Public Class ServerFixture
         host.Open()
     End Sub
 
+    ''' <summary>
+    ''' Sets the registry value DataPath, where the options component (INavOptions.Interface) reads
+    ''' the data folder, and returns the value it had; Nothing removes it again.
+    ''' </summary>
+    Public Shared Function SetDataPath(ByVal path As Object) As Object
+        Const keyName As String = "Software\ValteTor\InventionNavigator"
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyName)
+        SetDataPath = key.GetValue("DataPath")
+        If path IsNot Nothing Then key.SetValue("DataPath", path) Else key.DeleteValue("DataPath", False)
+        Dim isEmpty As Boolean = key.ValueCount = 0 AndAlso key.SubKeyCount = 0
+        key.Close()
+        If isEmpty Then Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(keyName, False)
+    End Function
+
     Public Shared Function FreePort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start()
@@ -188,6 +204,7 @@ Public Class ServerFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         host.Close()
         Proxy.Dispose()
+        SetDataPath(oldDataPath)
     End Sub
 
 End Class

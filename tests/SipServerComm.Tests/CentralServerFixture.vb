@@ -7,19 +7,21 @@ Imports Xunit
 
 ''' <summary>
 ''' Starts the central server's stand-in on 127.0.0.1 (free WCF and Remoting ports) and points
-''' the client's config.ini at it. The client's web checks (its status file) go through a proxy on
-''' this machine that answers "msg:" (no server message), so no call leaves the machine. While the
-''' tests run, a watcher answers the client's dialogs (error messages, message boxes) with Cancel,
-''' as a user would, and keeps their texts.
+''' the client's config.ini at it. The client's web checks (its status file) go through the proxy
+''' that config.ini names, which is the stand-in too and answers "msg:" (no server message), so no
+''' call leaves the machine. While the tests run, a watcher answers the client's dialogs (error
+''' messages, message boxes) with Cancel, as a user would, and keeps their texts.
 ''' </summary>
 Public Class CentralServerFixture
     Implements IDisposable
 
+    ' The client's data folder: a folder beside the test assembly.
+    Private ReadOnly oldDataPath As Object = SetDataPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "iNavData"))
     Public ReadOnly Tools As New MsgCompClient.Tools
     Public ReadOnly ConfigPath As String = Tools.GetConfigPath
     Public ReadOnly WcfPort As Integer = FreePort()
     Public ReadOnly RemotingPort As Integer = FreePort()
-    Private ReadOnly proxy As New TcpListener(IPAddress.Loopback, 0)
+    Public ReadOnly ProxyPort As Integer = FreePort()
     Private server As Process
     Public ReadOnly DialogTexts As New List(Of String)
     Private ReadOnly watcher As System.Threading.Thread
@@ -30,12 +32,8 @@ Public Class CentralServerFixture
         Tools.SetIniVal("config.ini", "Client", "Hostname", "127.0.0.1", ConfigPath)
         Tools.SetIniVal("config.ini", "Client", "WcfPort", WcfPort, ConfigPath)
         Tools.SetIniVal("config.ini", "Client", "Port", RemotingPort, ConfigPath)
-        proxy.Start()
         Tools.SetIniVal("config.ini", "Client", "ProxyName", "127.0.0.1", ConfigPath)
-        Tools.SetIniVal("config.ini", "Client", "ProxyPort", CType(proxy.LocalEndpoint, IPEndPoint).Port, ConfigPath)
-        Dim proxyThread As New System.Threading.Thread(AddressOf ServeProxy)
-        proxyThread.IsBackground = True
-        proxyThread.Start()
+        Tools.SetIniVal("config.ini", "Client", "ProxyPort", ProxyPort, ConfigPath)
         Call New MsgCompClient.MySettings().ClearSettings()
         MsgCompClient.Session.snStr = ""
         StartServer()
@@ -64,28 +62,26 @@ Public Class CentralServerFixture
         server.WaitForExit()
     End Sub
 
+    ''' <summary>
+    ''' Sets the registry value DataPath, where the options component (INavOptions.Interface) reads
+    ''' the data folder, and returns the value it had; Nothing removes it again.
+    ''' </summary>
+    Public Shared Function SetDataPath(ByVal path As Object) As Object
+        Const keyName As String = "Software\ValteTor\InventionNavigator"
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyName)
+        SetDataPath = key.GetValue("DataPath")
+        If path IsNot Nothing Then key.SetValue("DataPath", path) Else key.DeleteValue("DataPath", False)
+        Dim isEmpty As Boolean = key.ValueCount = 0 AndAlso key.SubKeyCount = 0
+        key.Close()
+        If isEmpty Then Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(keyName, False)
+    End Function
+
     Public Shared Function FreePort() As Integer
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start()
         FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
         l.Stop()
     End Function
-
-    Private Sub ServeProxy()
-        Try
-            While True
-                Using client As TcpClient = proxy.AcceptTcpClient()
-                    Dim strm As NetworkStream = client.GetStream()
-                    Dim reader As New IO.StreamReader(strm)
-                    While reader.ReadLine() <> ""
-                    End While
-                    Dim reply As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 4" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & "msg:")
-                    strm.Write(reply, 0, reply.Length)
-                End Using
-            End While
-        Catch ex As Exception
-        End Try
-    End Sub
 
     Private Sub CloseDialogs()
         While Not stopWatching
@@ -108,7 +104,7 @@ Public Class CentralServerFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         stopWatching = True
         StopServer()
-        proxy.Stop()
+        SetDataPath(oldDataPath)
     End Sub
 
 End Class

@@ -29,7 +29,6 @@ Public Class UserServerFixture
     Public ReadOnly PubKeyClient As String = ""
     Public ReadOnly PvtKeyClient As String = ""
     Public ReadOnly Channel As SipUserServer.IServerInterface
-    Private ReadOnly statusProxy As New TcpListener(IPAddress.Loopback, 0)
 
     Public Sub New()
         ' The client's config.ini names the central server.
@@ -40,17 +39,15 @@ Public Class UserServerFixture
         If IO.File.Exists(clientIni) Then IO.File.Delete(clientIni)
         tools.SetIniVal("config.ini", "Client", "Hostname", "127.0.0.1", clientIni)
         tools.SetIniVal("config.ini", "Client", "WcfPort", wcfPort, clientIni)
-        ' The client's first call checks its status file on the web through the proxy; the proxy
-        ' here answers "msg:" (no server message), so no call leaves the machine.
-        statusProxy.Start()
+        ' The client's first call checks its status file on the web through the proxy; the central
+        ' server's stand-in is that proxy and answers "msg:" (no server message), so no call leaves
+        ' the machine.
+        Dim proxyPort As Integer = FreePort()
         tools.SetIniVal("config.ini", "Client", "ProxyName", "127.0.0.1", clientIni)
-        tools.SetIniVal("config.ini", "Client", "ProxyPort", CType(statusProxy.LocalEndpoint, IPEndPoint).Port, clientIni)
-        Dim proxyThread As New System.Threading.Thread(AddressOf ServeStatusProxy)
-        proxyThread.IsBackground = True
-        proxyThread.Start()
+        tools.SetIniVal("config.ini", "Client", "ProxyPort", proxyPort, clientIni)
         Call New MsgCompClient.MySettings().ClearSettings()
         MsgCompClient.Session.snStr = ""
-        Central = CentralServer.Server.Start("127.0.0.1", wcfPort, 0)
+        Central = CentralServer.Server.Start("127.0.0.1", wcfPort, 0, "127.0.0.1", proxyPort)
 
         ' The user server's own settings: its port, and its database beside it.
         ' The server reads BaseDirectory & "config.ini"; the test host gives BaseDirectory without
@@ -63,10 +60,6 @@ Public Class UserServerFixture
         Service.Start()
 
         User = SipServerComm.ServerLogin.GetUserInfo("tester", "secret", 1)
-        ' The central server's stand-in answers no session lookup (InGetUseridBySession); the client's
-        ' own intern-server routing hands that one request to the tester's session here.
-        SipServerComm.SimpleInterface.SetInternServerObject(New SessionLookup With {.UserId = CInt(User.Id)})
-        SipServerComm.SimpleInterface.SetInternServerServices(New Integer() {SipServerComm.ServerObject.Type.InGetUseridBySession})
         ServerPubKey = ReadValue(UserDbPath, "select pubKey from Keys")
         Call New MsgCompClient.Cryption().CrteKeyPair(PubKeyClient, PvtKeyClient)
         Channel = New ChannelFactory(Of SipUserServer.IServerInterface)(IxsaLix.WCF.Tools.GetHTTPBinding(),
@@ -127,22 +120,6 @@ Public Class UserServerFixture
         db.Close()
     End Function
 
-    Private Sub ServeStatusProxy()
-        Try
-            While True
-                Using client As TcpClient = statusProxy.AcceptTcpClient()
-                    Dim strm As NetworkStream = client.GetStream()
-                    Dim reader As New IO.StreamReader(strm)
-                    While reader.ReadLine() <> ""
-                    End While
-                    Dim reply As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 4" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & "msg:")
-                    strm.Write(reply, 0, reply.Length)
-                End Using
-            End While
-        Catch ex As Exception
-        End Try
-    End Sub
-
     Public Shared Function SetDataPath(ByVal path As Object) As Object
         Const keyName As String = "Software\ValteTor\InventionNavigator"
         Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyName)
@@ -165,32 +142,8 @@ Public Class UserServerFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         Service.Close()
         Central.Stop()
-        statusProxy.Stop()
         SetDataPath(oldDataPath)
     End Sub
-
-End Class
-
-''' <summary>
-''' The central server's answer to InGetUseridBySession: the user id of the login made in the
-''' session (the tester's), nothing for any other session.
-''' </summary>
-Public Class SessionLookup
-    Implements MessageCompClient.IMessageComp
-
-    Public Property UserId As Integer Implements MessageCompClient.IMessageComp.UserId
-
-    Public Function ExecuteProcess(ByVal procNo As Integer, ByVal inXML As String) As MessageCompClient.MessageCompResponse Implements MessageCompClient.IMessageComp.ExecuteProcess
-        Dim req As New IxsaLix.Data.XML.Manager(inXML)
-        Dim res As New IxsaLix.Data.XML.Manager
-        If req.SetTable("Info") AndAlso req.ValStr("sessnStr") = MsgCompClient.Session.snStr Then
-            res.AddTable("Info")
-            res.AddField("UsrId")
-            res.AddNew()
-            res.ValNum("UsrId") = UserId
-        End If
-        Return New MessageCompClient.MessageCompResponse With {.ReturnStr = res.Source}
-    End Function
 
 End Class
 
