@@ -15,6 +15,8 @@ Public Class FormCommentHistory
     ''' </summary>
     Private meCommentList As New Dictionary(Of Int64, FamilyComment)
     Private meUser As New User(-1, "<UNDEFINED>")
+    Private meMemId As Int64 = 0
+    Private meFamId As Int64 = 0
 
     Public Sub New()
 
@@ -32,9 +34,16 @@ Public Class FormCommentHistory
     Public Overloads Sub Show(ByVal memId As Int64, ByVal famId As Int64, _
                               ByVal inUser As User, ByVal parForm As Form)
         meUser = inUser
-        ' Loading runs on a worker thread while ShowDialog blocks until the dialog closes.
-        InitList(memId, famId)
+        meMemId = memId : meFamId = famId
         ShowDialog(parForm)
+    End Sub
+
+    ''' <summary>
+    ''' The list is loaded once the dialog is shown, so that ShowList finds it visible.
+    ''' </summary>
+    Private Sub FormCommentHistory_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        ' Loading runs on a worker thread while ShowDialog blocks until the dialog closes.
+        InitList(meMemId, meFamId)
     End Sub
 
     Private Sub InitList(ByVal memId As Int64, ByVal famId As Int64)

@@ -233,7 +233,7 @@ Public Class DataDownloader
             ' family, whatever that document's Parameter flags are.
             If d.Values.ContainsKey(DownloadParameter.Family) Then
                 Dim fam As FamilyValue = d.Values(DownloadParameter.Family)
-                Dim docId As Long = x.get_ValNum("docid")
+                Dim docId As Long = x.ValNum("docid")
 
                 If fam.List.ContainsKey(docId) Then
                     fam.List(docId).HasDocLinks = True
@@ -341,15 +341,15 @@ Public Class DataDownloader
 
     Private Shared Sub ParseSegment(ByVal dd As Document(), ByVal x As Manager, ByVal p As DownloadParameter)
         ' The segment id is stored both in the id list and together with its text and path.
-        Dim origDocs As Document() = GetDocLst(dd, x.get_ValNum("docId"), p)
+        Dim origDocs As Document() = GetDocLst(dd, x.ValNum("docId"), p)
         Dim seg As SegmentValue
 
         For Each d As Document In origDocs
             ' Values are created on the first row for a document and extended by later rows.
             If Not d.Values.ContainsKey(p) Then d.Values.Add(p, New SegmentValue)
             seg = d.Values(p)
-            seg.Add(x.get_ValNum("sgtId"))
-            seg.AddSgtInfo(x.get_ValNum("sgtId"), x.get_ValStr("sgtTxt"), x.get_ValStr("sgtPath"))
+            seg.Add(x.ValNum("sgtId"))
+            seg.AddSgtInfo(x.ValNum("sgtId"), x.ValStr("sgtTxt"), x.ValStr("sgtPath"))
         Next
 
     End Sub
@@ -363,14 +363,14 @@ Public Class DataDownloader
             ' One shared empty comment goes to every document that asked for comments.
             SetDownloadValue(GetDocLst(dd, -1, DownloadParameter.Comment), cmt)
         Else
-            cmt.DocId = x.get_ValNum("docId")
-            cmt.MemId = x.get_ValNum("memId")
-            cmt.FamId = x.get_ValNum("famId")
-            cmt.Comment = x.get_ValStr("cmt")
-            cmt.UsrId = x.get_ValNum("usrId")
-            cmt.UsrName = x.get_ValStr("usrnme")
-            cmt.EMail = x.get_ValStr("email")
-            cmt.LMod = x.get_ValDate("lmod")
+            cmt.DocId = x.ValNum("docId")
+            cmt.MemId = x.ValNum("memId")
+            cmt.FamId = x.ValNum("famId")
+            cmt.Comment = x.ValStr("cmt")
+            cmt.UsrId = x.ValNum("usrId")
+            cmt.UsrName = x.ValStr("usrnme")
+            cmt.EMail = x.ValStr("email")
+            cmt.LMod = x.ValDate("lmod")
 
             ' Each row replaces the comment stored earlier for the same document, so the last
             ' row for a docId is kept.
@@ -379,11 +379,11 @@ Public Class DataDownloader
     End Sub
 
     Private Shared Sub ParseBiblio(ByVal dd As Document(), ByVal x As Manager)
-        Dim bib As BiblioValue = New BiblioValue(x.get_ValDate("pubDat"), x.get_ValDate("filed"), x.get_ValNum("rs"), x.get_ValStr("priocc"), x.get_ValStr("priono"), x.get_ValStr("priokd"), x.get_ValDate("priofiled"))
+        Dim bib As BiblioValue = New BiblioValue(x.ValDate("pubDat"), x.ValDate("filed"), x.ValNum("rs"), x.ValStr("priocc"), x.ValStr("priono"), x.ValStr("priokd"), x.ValDate("priofiled"))
         Dim origDocs As Document()
         Dim mem As SipPatentMember
 
-        SetDownloadValue(GetDocLst(dd, x.get_ValNum("docId"), DownloadParameter.Biblio), bib)
+        SetDownloadValue(GetDocLst(dd, x.ValNum("docId"), DownloadParameter.Biblio), bib)
 
         origDocs = GetDocLst(dd, -1, DownloadParameter.Family)
 
@@ -392,17 +392,17 @@ Public Class DataDownloader
                 Dim fam As FamilyValue = d.Values(DownloadParameter.Family)
                 ' Only members that ParseFamily has already attached are updated, so this
                 ' relies on the Family table being handled earlier in the flag order.
-                If fam.List.ContainsKey(x.get_ValNum("docId")) Then
-                    mem = fam.List(x.get_ValNum("docId"))
+                If fam.List.ContainsKey(x.ValNum("docId")) Then
+                    mem = fam.List(x.ValNum("docId"))
                     ' An unset (default) date gives 0 from ToOADate and counts as empty.
                     ' Otherwise a member takes a row's priority data only if that date is
                     ' older than the one it holds.
-                    If mem.PrioFiled.ToOADate = 0 Or (DateTime.Compare(mem.PrioFiled, x.get_ValDate("priofiled")) > 0) Then
+                    If mem.PrioFiled.ToOADate = 0 Or (DateTime.Compare(mem.PrioFiled, x.ValDate("priofiled")) > 0) Then
                         'assign to the priodate the oldest date which is not empty
-                        mem.PrioFiled = x.get_ValDate("priofiled")
-                        mem.PrioCC = x.get_ValStr("Priocc")
-                        mem.PrioAppNo = x.get_ValStr("Priono")
-                        mem.PrioKD = x.get_ValStr("appkd")
+                        mem.PrioFiled = x.ValDate("priofiled")
+                        mem.PrioCC = x.ValStr("Priocc")
+                        mem.PrioAppNo = x.ValStr("Priono")
+                        mem.PrioKD = x.ValStr("appkd")
                     End If
                 End If
             End If
@@ -416,15 +416,15 @@ Public Class DataDownloader
         Dim origDocs As Document()
 
         While Not x.EOF
-            mem = New SipPatentMember(x.get_ValNum("memId"), x.get_ValNum("docId"), x.get_ValStr("cc"), x.get_ValStr("docNo"), x.get_ValStr("kd"))
-            mem.FamId = x.get_ValNum("famId")
-            mem.Filed = x.get_ValDate("filed")
-            mem.Published = x.get_ValDate("pubDat")
-            mem.LegalStatus = x.get_ValNum("rs")
-            mem.AppCC = x.get_ValStr("appcc")
-            mem.AppNo = x.get_ValStr("appno")
-            mem.AppKD = x.get_ValStr("appkd")
-            mem.Status = x.get_ValNum("memStat")
+            mem = New SipPatentMember(x.ValNum("memId"), x.ValNum("docId"), x.ValStr("cc"), x.ValStr("docNo"), x.ValStr("kd"))
+            mem.FamId = x.ValNum("famId")
+            mem.Filed = x.ValDate("filed")
+            mem.Published = x.ValDate("pubDat")
+            mem.LegalStatus = x.ValNum("rs")
+            mem.AppCC = x.ValStr("appcc")
+            mem.AppNo = x.ValStr("appno")
+            mem.AppKD = x.ValStr("appkd")
+            mem.Status = x.ValNum("memStat")
 
             If Not famDic.ContainsKey(mem.FamId) Then
                 famDic.Add(mem.FamId, New Dictionary(Of Long, SipPatentMember))
@@ -463,7 +463,7 @@ Public Class DataDownloader
 
 
     Private Shared Sub ParseIPC(ByVal dd As Document(), ByVal x As Manager)
-        Dim origDocs As Document() = GetDocLst(dd, x.get_ValNum("docId"), DownloadParameter.IPC)
+        Dim origDocs As Document() = GetDocLst(dd, x.ValNum("docId"), DownloadParameter.IPC)
         Dim ipc As IPCValue
 
         For Each d As Document In origDocs
@@ -471,7 +471,7 @@ Public Class DataDownloader
 
             ipc = d.Values(DownloadParameter.IPC)
 
-            ipc.Add(x.get_ValNum("itId"))
+            ipc.Add(x.ValNum("itId"))
         Next
 
     End Sub
@@ -490,14 +490,14 @@ Public Class DataDownloader
             valName = "inv"
         End If
 
-        origDocs = GetDocLst(dd, x.get_ValNum("docId"), p)
+        origDocs = GetDocLst(dd, x.ValNum("docId"), p)
 
         For Each d As Document In origDocs
             If Not d.Values.ContainsKey(p) Then d.Values.Add(p, New AppInvValue(p))
 
             Dim appInv As AppInvValue = d.Values(p)
 
-            appInv.Add(x.get_ValNum(idName), x.get_ValStr(valName))
+            appInv.Add(x.ValNum(idName), x.ValStr(valName))
         Next
 
     End Sub
@@ -523,7 +523,7 @@ Public Class DataDownloader
             End Select
             ' valName is only set for the four full-text parameters, so this Sub expects one
             ' of them when setEmpty is False.
-            Dim fullTxt As String = x.get_Value(valName).Trim
+            Dim fullTxt As String = x.Value(valName).Trim
             fullTxt = EntityConverter.Convert(fullTxt, True)
             ' The replacement must come before RemoveXMLTags so that <b> turns into a line
             ' break rather than being handled as a tag.
@@ -531,12 +531,12 @@ Public Class DataDownloader
             fullTxt = EntityConverter.RemoveXMLTags(fullTxt)
 
             ft = New FullTextValue(fullTxt, p)
-            ft.OrgCC = x.get_ValStr("orgCC")
-            ft.OrgDocNO = x.get_ValStr("orgDocNo")
-            ft.OrgKD = x.get_ValStr("orgKd")
-            ft.OrgLg = x.get_ValStr("orgLg")
+            ft.OrgCC = x.ValStr("orgCC")
+            ft.OrgDocNO = x.ValStr("orgDocNo")
+            ft.OrgKD = x.ValStr("orgKd")
+            ft.OrgLg = x.ValStr("orgLg")
 
-            SetDownloadValue(GetDocLst(dd, x.get_ValNum("docId"), p), ft)
+            SetDownloadValue(GetDocLst(dd, x.ValNum("docId"), p), ft)
         End If
 
     End Sub
@@ -546,7 +546,7 @@ Public Class DataDownloader
 
         If x.SetTable("TranslationStatus") Then
             While Not x.EOF
-                origDocs = GetDocLst(dd, x.get_ValNum("docId"), DownloadParameter.Translation)
+                origDocs = GetDocLst(dd, x.ValNum("docId"), DownloadParameter.Translation)
                 For Each d As Document In origDocs
                     Dim lgSel As FullTextLGValue
                     Dim trans As TranslationValue
@@ -556,24 +556,24 @@ Public Class DataDownloader
                     If Not d.Values.ContainsKey(DownloadParameter.Translation) Then d.Values.Add(DownloadParameter.Translation, New TranslationValue)
 
                     trans = d.Values(DownloadParameter.Translation)
-                    state = x.get_ValStr("lng")
+                    state = x.ValStr("lng")
                     ' Flags for a language already seen are only ever switched on, never off,
                     ' so they end up as the OR over all rows. Lng and IsLight keep the values
                     ' from the first row for that language.
                     If trans.AvailTransStatus.ContainsKey(state) Then
                         avlTransStatus = trans.AvailTransStatus(state)
-                        If x.get_ValBool("title") And Not avlTransStatus.Title Then avlTransStatus.Title = True
-                        If x.get_ValBool("abst") And Not avlTransStatus.Abst Then avlTransStatus.Abst = True
-                        If x.get_ValBool("clm") And Not avlTransStatus.Clm Then avlTransStatus.Clm = True
-                        If x.get_ValBool("dsc") And Not avlTransStatus.Dsc Then avlTransStatus.Dsc = True
+                        If x.ValBool("title") And Not avlTransStatus.Title Then avlTransStatus.Title = True
+                        If x.ValBool("abst") And Not avlTransStatus.Abst Then avlTransStatus.Abst = True
+                        If x.ValBool("clm") And Not avlTransStatus.Clm Then avlTransStatus.Clm = True
+                        If x.ValBool("dsc") And Not avlTransStatus.Dsc Then avlTransStatus.Dsc = True
                     Else
                         avlTransStatus = New TranslationValue.AvailableTranslationStatus
-                        avlTransStatus.Lng = x.get_ValStr("lng")
-                        avlTransStatus.Title = x.get_ValBool("title")
-                        avlTransStatus.Abst = x.get_ValBool("abst")
-                        avlTransStatus.Clm = x.get_ValBool("clm")
-                        avlTransStatus.Dsc = x.get_ValBool("dsc")
-                        avlTransStatus.IsLight = x.get_ValBool("light")
+                        avlTransStatus.Lng = x.ValStr("lng")
+                        avlTransStatus.Title = x.ValBool("title")
+                        avlTransStatus.Abst = x.ValBool("abst")
+                        avlTransStatus.Clm = x.ValBool("clm")
+                        avlTransStatus.Dsc = x.ValBool("dsc")
+                        avlTransStatus.IsLight = x.ValBool("light")
                         trans.AvailTransStatus.Add(avlTransStatus.Lng, avlTransStatus)
                     End If
 
@@ -598,7 +598,7 @@ Public Class DataDownloader
 
         If x.SetTable("TranslationText") Then
             While Not x.EOF
-                origDocs = GetDocLst(dd, x.get_ValNum("docId"), param)
+                origDocs = GetDocLst(dd, x.ValNum("docId"), param)
                 For Each d As Document In origDocs
                     Dim trans As TranslationValue
                     Dim transText As TranslationValue.AvailableTranslationTexts
@@ -607,12 +607,12 @@ Public Class DataDownloader
 
                     trans = d.Values(DownloadParameter.Translation)
                     transText = New TranslationValue.AvailableTranslationTexts
-                    transText.Lng = x.get_ValStr("lng")
-                    transText.Title = x.get_ValStr("title")
-                    transText.Abst = x.get_ValStr("abst")
-                    transText.Clm = x.get_ValStr("clm")
-                    transText.Dsc = x.get_ValStr("dsc")
-                    transText.IsLight = x.get_ValBool("light")
+                    transText.Lng = x.ValStr("lng")
+                    transText.Title = x.ValStr("title")
+                    transText.Abst = x.ValStr("abst")
+                    transText.Clm = x.ValStr("clm")
+                    transText.Dsc = x.ValStr("dsc")
+                    transText.IsLight = x.ValBool("light")
                     ' Texts are appended per row with no check for duplicates, so a language
                     ' can appear more than once.
                     trans.AvailTransText.Add(transText)
@@ -624,7 +624,7 @@ Public Class DataDownloader
     End Sub
 
     Private Shared Sub ParseFullTextLG(ByVal dd As Document(), ByVal x As Manager, ByVal p As DownloadParameter)
-        Dim origDocs As Document() = GetDocLst(dd, x.get_ValNum("docId"), p)
+        Dim origDocs As Document() = GetDocLst(dd, x.ValNum("docId"), p)
         Dim fltLG As FullTextLGValue
         Dim t As TextType
         Dim par As DownloadParameter
@@ -637,8 +637,8 @@ Public Class DataDownloader
 
             ' The numeric column is taken as a TextType. Types other than the four full texts
             ' have no matching parameter in GetParFromTextType.
-            t = x.get_ValNum("t")
-            fltLG.SetLg(t, x.get_ValStr("lg"))
+            t = x.ValNum("t")
+            fltLG.SetLg(t, x.ValStr("lg"))
 
             par = GetParFromTextType(t)
 
@@ -646,7 +646,7 @@ Public Class DataDownloader
             ' stored after this point does not get it, so this depends on the flag order.
             If d.Values.ContainsKey(par) Then
                 ft = d.Values(par)
-                ft.SetLg(x.get_ValStr("lg"))
+                ft.SetLg(x.ValStr("lg"))
             End If
 
         Next
@@ -655,10 +655,10 @@ Public Class DataDownloader
 
     Private Shared Sub ParseImage(ByVal dd As Document(), ByVal x As Manager)
         ' The image comes as a base64 string in the row.
-        Dim i As Image = IxsaLix.Imaging.Graphics.ImageFromBase64(x.get_ValStr("image"))
+        Dim i As Image = IxsaLix.Imaging.Graphics.ImageFromBase64(x.ValStr("image"))
         Dim imgV As ImageValue = New ImageValue(i)
 
-        SetDownloadValue(GetDocLst(dd, x.get_ValNum("docId"), DownloadParameter.Image), imgV)
+        SetDownloadValue(GetDocLst(dd, x.ValNum("docId"), DownloadParameter.Image), imgV)
     End Sub
 
     Private Shared Sub LoadCommentIntern(ByVal dd As Document(), ByVal usrId As Long)

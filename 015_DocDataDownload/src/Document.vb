@@ -494,7 +494,63 @@ Public Class Itf
 End Class
 
 Public Class XmlCreator
+    ''' <summary>
+    ''' Builds the request of the document download: the info table (language, highlight, user id)
+    ''' and one list table per single parameter flag, with a row (docId, memId) for each document
+    ''' whose Parameter contains that flag.
+    ''' </summary>
+    Public Shared Function Create(ByVal dd As Document(), ByVal usr As IxsaLix.Types.User, ByVal lng As String) As String
+        Dim x As New IxsaLix.Data.XML.Manager
+        Dim p As DownloadParameter = DownloadParameter.Image
 
+        x.AddTable("info")
+        x.AddField("language")
+        x.AddField("highlight")
+        x.AddField("usrId")
+        x.AddNew()
+        x.ValStr("language") = lng
+        x.ValStr("highlight") = ""
+        x.ValNum("usrId") = usr.Id
+
+        While p <= DownloadParameter.MaxValue
+            x.AddTable(GetTabName(p))
+            x.AddField("docId")
+            x.AddField("memId")
+            For Each d As Document In dd
+                If (d.Parameter And p) = p Then
+                    x.AddNew()
+                    x.ValNum("docId") = d.DocId
+                    x.ValNum("memId") = d.MemId
+                End If
+            Next
+            p = CType(p * 2, DownloadParameter)
+        End While
+
+        Return x.Source
+    End Function
+
+    Private Shared Function GetTabName(ByVal p As DownloadParameter) As String
+        Select Case p
+            Case DownloadParameter.Image : Return "imgLst"
+            Case DownloadParameter.Title : Return "titleLst"
+            Case DownloadParameter.Abstract : Return "abstLst"
+            Case DownloadParameter.Claims : Return "clmLst"
+            Case DownloadParameter.Description : Return "dscLst"
+            Case DownloadParameter.Applicant : Return "assLst"
+            Case DownloadParameter.Inventor : Return "invLst"
+            Case DownloadParameter.IPC : Return "ipcLst"
+            Case DownloadParameter.Family : Return "memLst"
+            Case DownloadParameter.Biblio : Return "bibLst"
+            Case DownloadParameter.Comment : Return "cmtLst"
+            Case DownloadParameter.Segment : Return "sgtRefLst"
+            Case DownloadParameter.DocCmtStat : Return "docCmtLst"
+            Case DownloadParameter.AddFldVal : Return "addFldLst"
+            Case DownloadParameter.FullTextLG : Return "ftLgLst"
+            Case DownloadParameter.DocumentLink : Return "docLinkLst"
+            Case DownloadParameter.SegmentAssignment : Return "sgtAsgLst"
+            Case Else : Return "transLst"
+        End Select
+    End Function
 End Class
 
 Public Enum DownloadParameter

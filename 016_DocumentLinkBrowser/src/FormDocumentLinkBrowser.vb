@@ -46,7 +46,7 @@ Public Class FormDocumentLinkBrowser
         DocumentLinkList.Columns("addedon").HeaderText = LocalisationDb.GetLng(2643)
         DocumentLinkList.Columns("modifiedby").HeaderText = LocalisationDb.GetLng(2688)
         DocumentLinkList.Columns("modifiedon").HeaderText = LocalisationDb.GetLng(2689)
-        DocumentLinkList.Columns("info").HeaderText = LocalisationDb.GetLng(5093)
+        DocumentLinkList.Columns("Info").HeaderText = LocalisationDb.GetLng(5093)
 
         ctmVisibleColumns.Items("ctmVisibleColumnsTitle").Text = LocalisationDb.GetLng(2687)
 
@@ -223,7 +223,7 @@ Public Class FormDocumentLinkBrowser
             Dim title As String = DocumentLinkList.SelectedRows(0).Cells("title").Value
             Dim href As String = DocumentLinkList.SelectedRows(0).Cells("n_href").Value
             Dim docid As Integer = DocumentLinkList.SelectedRows(0).Cells("n_docid").Value
-            Dim linkInfo As String = DocumentLinkList.SelectedRows(0).Cells("info").Value
+            Dim linkInfo As String = DocumentLinkList.SelectedRows(0).Cells("Info").Value
             If DocumentLinkList.SelectedRows(0).Cells("n_href").Value.ToString.StartsWith("patent://") Then
                 Dim f As New FormModifyPatentLink(gUserId, docid, linkid, href, linkInfo)
                 If f.ShowDialog() = DialogResult.OK Then

@@ -20,7 +20,7 @@ Module Glob
     ''' <summary>
     ''' Holds reference to the server communication component
     ''' </summary>
-    Public Server As SipServerComm.ServerCommunicator
+    Public Server As ServerCommunicator
 
     ''' <summary>
     ''' Execute given sql command and store result in out parameter - return true if there is a row returned

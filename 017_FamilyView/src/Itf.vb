@@ -21,6 +21,8 @@ Public Class Itf
         Glob.User = usr
         Glob.MemIdLst = memLst
         Glob.DocIdsLst = docIds
+        ' The server component reads Glob.User when it is made, so it comes after the user.
+        Glob.Server = New ServerCommunicator
     End Sub
 
     ''' -----------------------------------------------------------

@@ -68,7 +68,7 @@ Public Class LoadKindOfDocuments
             For Each Mmb As Member In Fam.Members
                 For Each Doc As Document In Mmb.Documents
                     If Doc.Kd = des.kd And Doc.CC = des.cc Then
-                        frmSearch.lstAllDcmnts.Rows.Add(Doc.DocId, Doc.CC, Doc.Kd, des.txt)
+                        frmSearch.lstAllDcmnts.Rows.Add(Doc.DocId, New Object() {Doc.CC, Doc.Kd, des.txt})
                         Exit Sub
                     End If
                 Next

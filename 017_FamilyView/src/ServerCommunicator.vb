@@ -57,7 +57,8 @@ Public Class ServerCommunicator
         ' forceServerCall only picks between ExecuteProcessF and ExecuteProcess. The uploads above
         ' happen either way.
         If forceServerCall = True Then
-            Return SipServerComm.SimpleInterface.ExecuteProcessF(procNo, inXML, outResult)
+            Dim retId As Long
+            Return SipServerComm.SimpleInterface.ExecuteProcessF(procNo, inXML, outResult, retId)
         Else
             Return SipServerComm.SimpleInterface.ExecuteProcess(procNo, inXML, outResult)
         End If

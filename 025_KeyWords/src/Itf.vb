@@ -181,7 +181,7 @@ Public Class Itf
     ''' <param name="fullTextLoader"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function GetWordLst(ByVal docIds() As Integer, ByVal fullTextLoader As FullTextLoader) As StemmerStemmers.WordCount()
+    Public Shared Function GetWordLst(ByVal docIds() As Integer, ByVal fullTextLoader As FullTextLoader) As Word()
         ' Loads documents the same way as SetKeyWordsDocIds but builds a local profile only.
         ' Shared state and the dialog are left untouched.
         Dim textProfileCreator As New TextProfileCreator

@@ -6,7 +6,7 @@ Imports BELTETO.TextFormatting
 ''' variants, matched without regard to case.
 ''' </summary>
 Public Class WordAnonymous
-    Inherits a
+    Inherits Word
 
     Public Sub New(ByVal origWord As String)
         m_word = origWord
@@ -138,10 +138,10 @@ End Class
 ''' Higher WordCount comes first; for equal counts, the higher Score comes first.
 ''' </summary>
 Public Class WordSorter
-    Implements IComparer(Of a)
+    Implements IComparer(Of Word)
 
     ' Methods
-    Public Function Compare(ByVal x As a, ByVal y As a) As Integer Implements IComparer(Of a).Compare
+    Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         If (x.WordCount = y.WordCount) Then
             If (x.Score > y.Score) Then
                 Return -1
@@ -163,10 +163,10 @@ End Class
 ''' </summary>
 Public Class WordSorterAlph
 
-    Implements IComparer(Of a)
+    Implements IComparer(Of Word)
 
     ' Methods
-    Public Function Compare(ByVal x As a, ByVal y As a) As Integer Implements IComparer(Of a).Compare
+    Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         Dim str As Integer = x.Word.CompareTo(y.Word)
         If (str = 0) Then
             If (x.WordCount = y.WordCount) Then
@@ -190,10 +190,10 @@ End Class
 ''' Higher Score first, then higher WordCount, then Word ascending.
 ''' </summary>
 Public Class WordSorterScore
-    Implements IComparer(Of a)
+    Implements IComparer(Of Word)
 
     ' Methods
-    Public Function Compare(ByVal x As a, ByVal y As a) As Integer Implements IComparer(Of a).Compare
+    Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         If (x.Score = y.Score) Then
             If (x.WordCount = y.WordCount) Then
                 Return x.Word.CompareTo(y.Word)
@@ -218,10 +218,10 @@ End Class
 ''' score, first.
 ''' </summary>
 Public Class WordSorterAlphDesc
-    Implements IComparer(Of a)
+    Implements IComparer(Of Word)
 
     ' Methods
-    Public Function Compare(ByVal x As a, ByVal y As a) As Integer Implements IComparer(Of a).Compare
+    Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         Dim str As Integer = y.Word.CompareTo(x.Word)
         If (str = 0) Then
             If (x.WordCount = y.WordCount) Then
@@ -245,10 +245,10 @@ End Class
 ''' Reverse of WordSorter: lower WordCount first, then lower Score.
 ''' </summary>
 Public Class WordSorterDesc
-    Implements IComparer(Of a)
+    Implements IComparer(Of Word)
 
     ' Methods
-    Public Function Compare(ByVal x As a, ByVal y As a) As Integer Implements IComparer(Of a).Compare
+    Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         If (x.WordCount = y.WordCount) Then
             If (x.Score < y.Score) Then
                 Return -1
@@ -268,10 +268,10 @@ End Class
 ''' Lower Score first, then lower WordCount. The final Word comparison stays ascending.
 ''' </summary>
 Public Class WordSorterScoreDesc
-    Implements IComparer(Of a)
+    Implements IComparer(Of Word)
 
     ' Methods
-    Public Function Compare(ByVal x As a, ByVal y As a) As Integer Implements IComparer(Of a).Compare
+    Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         If (x.Score = y.Score) Then
             If (x.WordCount = y.WordCount) Then
                 Return x.Word.CompareTo(y.Word)

@@ -2,7 +2,7 @@ Public Class WordControlSelection
     Protected m_containsWordAnonymous As Boolean
     Protected m_containsWordSynonymGroup As Boolean
     Protected m_containsWordSynonym As Boolean
-    Protected m_list As new List(Of aWord)
+    Protected m_list As new List(Of Word)
 
     Public Property ContainsWordAnonymous() As Boolean
         Get
@@ -36,7 +36,7 @@ Public Class WordControlSelection
     ''' Keeps selWords itself, not a copy, so later edits to it leave the flags stale; it must not
     ''' be Nothing.
     ''' </summary>
-    Public Sub Init (ByVal selWords As List(Of aWord))
+    Public Sub Init (ByVal selWords As List(Of Word))
         m_list = selWords
 
         ' Reset first so a repeated Init drops the previous selection's flags; an empty list
@@ -45,7 +45,7 @@ Public Class WordControlSelection
         m_containsWordSynonymGroup = False
         m_containsWordSynonym = False
 
-        For Each w As aWord in m_list
+        For Each w As Word in m_list
             ' Separate Ifs, not ElseIf, since TypeOf also matches subclasses and one word may set
             ' several flags.
             If TypeOf w Is WordAnonymous Then

@@ -5,7 +5,7 @@ Imports BELTETO.TextHighlighting
 ''' synonym's Expression.
 ''' </summary>
 Public Class WordSynonym
-    Inherits a
+    Inherits Word
 
     Protected m_synonym As Synonym
     Protected m_score As Integer

@@ -5,7 +5,7 @@ Imports BELTETO.TextHighlighting
 ''' through CntSyn.
 ''' </summary>
 Public Class WordSynonymGroup
-    Inherits a
+    Inherits Word
     Protected m_synGrp As SynonymGroup
     Protected m_score As Integer
     Protected m_wordCount As Integer
