@@ -801,7 +801,7 @@ Public Class ChartForm
     ''' </summary>
     Private Sub ToolStripHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripHelp.Click, Me.HelpRequested
         Try
-            SipServerComm.HelpLink.OpenHelp(LHPid:="G_Lnk_Help_GraphAnalyse_")
+            SipServerComm.HelpLink.OpenHelp("G_Lnk_Help_GraphAnalyse_")
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

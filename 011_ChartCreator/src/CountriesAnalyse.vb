@@ -70,7 +70,7 @@ Public Class CountriesAnalyse
 
     Dim oConnector As New IxsaLix.Data.Database.Connector
     Dim oRs As RecordSet = Nothing
-    Dim dbStr As String = ExtendedInterface.Default.ConstDbPath
+    Dim dbStr As String = INavOptions.ExtendedInterface.Default.ConstDbPath
     ' If the connection fails, the names stay as they were.
     If oConnector.Connect(dbStr, True) Then
       If GetRecordset(oConnector, "Select * from CountryCode order by cc", oRs) Then

@@ -34,7 +34,7 @@ Public Class CreateRowsAndHeader
     ''' </summary>
     Public Function CreateContentRow(ByVal resList As ResultListData, ByVal dr As DataRow, ByVal rowIndex As Integer, _
                     ByVal docNoIsLink As Boolean, ByVal addFldLst As List(Of SipServerComm.AdditionalField), _
-                    ByVal shareStringTable As SharedStringTablePart, ByVal hyp As Boolean)
+                    ByVal shareStringTable As SharedStringTablePart, ByVal hyp As Boolean) As Row
 
         Dim lpos As Integer = 0
         Dim row As New Row() With {
@@ -106,7 +106,7 @@ Public Class CreateRowsAndHeader
                     ' Published must hold a date. A DBNull value throws and is caught below,
                     ' so the returned cell is the initial empty cell, without the style.
                     Dim y As Date = dr("Published")
-                    cell = edt.CreateTextCell(edt.GetDateString(ExportData.GetOppositionDate(y, typeCode, KeyD)), m_colIdx, False)
+                    cell = edt.CreateTextCell(edt.GetDateString(SipServerComm.SipPatentMember.GetOpposition(y, typeCode, KeyD)), m_colIdx, False)
 
                 ElseIf columnName = "Filed" Then
                     dt = dr(columnName)

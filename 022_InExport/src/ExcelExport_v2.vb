@@ -14,7 +14,7 @@ Public Class ExcelExport_v2
     ''' Writes the workbook, adds links and images, then opens it; any error is reported, and an IO
     ''' error also shows a message.
     ''' </summary>
-    Public Sub CreateExcelWorksheet(resList As ResultListData, imgList As Dictionary(Of Long, Image), patentList As Dictionary(Of Long, SipPatentMember), docNoLink As Boolean, filePath As String, addFldLst As List(Of AdditionalField), progBar As Controls.SipProgressBar)
+    Public Sub CreateExcelWorksheet(resList As ResultListData, imgList As Dictionary(Of Long, Image), patentList As Dictionary(Of Long, SipPatentMember), docNoLink As Boolean, filePath As String, addFldLst As List(Of AdditionalField), progBar As IxsaLix.Controls.SipProgressBar)
         Try
             ' Create a spreadsheet document by supplying the filepath.
             ' By default, AutoSave = true, Editable = true, and Type = xlsx.

@@ -21,7 +21,7 @@ Public Class FormExcelExport
     Private mUsr As User
     Private mDocIds() As Integer = New Integer() {}
     Private mMemIds() As Long = New Long() {}
-    Private mSvrOpt As New ServerOptions(-1, ServerObject.Type.UserOption)
+    Private mSvrOpt As New SipServerComm.ServerOptions(-1, ServerObject.Type.UserOption)
     Private tmplPath As String = ""
     ''' <summary>
     ''' Initialises the Form

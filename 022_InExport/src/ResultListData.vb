@@ -80,9 +80,9 @@ Public Class ResultListData
         End Get
     End Property
 
-    Private mTHDownloadDocInfo As Threading.Thread = Nothing
-    Private mTHDownloadImages As Threading.Thread = Nothing
-    Private mTHShowWindow As Threading.Thread = Nothing
+    Private mTHDownloadDocInfo As System.Threading.Thread = Nothing
+    Private mTHDownloadImages As System.Threading.Thread = Nothing
+    Private mTHShowWindow As System.Threading.Thread = Nothing
 
     Private m_useLocalisedDateFormat As Boolean
 
@@ -105,12 +105,12 @@ Public Class ResultListData
             ' With no ids no thread starts and no table is added, so Tables(0) does not exist
             ' afterwards.
             If docIds.Length > 0 Then
-                mTHShowWindow = New Threading.Thread(AddressOf ShowWindow)
-                mTHDownloadDocInfo = New Threading.Thread(AddressOf DownloadDocInfo)
+                mTHShowWindow = New System.Threading.Thread(AddressOf ShowWindow)
+                mTHDownloadDocInfo = New System.Threading.Thread(AddressOf DownloadDocInfo)
                 mTHShowWindow.Start(docIds.Length)
                 ' Gives the window thread time to create mFormLoad, which DownloadDocInfo calls
                 ' without checking for Nothing.
-                Threading.Thread.Sleep(500)
+                System.Threading.Thread.Sleep(500)
                 mTHDownloadDocInfo.Start(New Object() {docIds, usr})
                 ' Blocks the caller until every bundle is downloaded and added, or the user
                 ' cancels.
@@ -158,8 +158,8 @@ Public Class ResultListData
         ' once; every condition below adds a different flag.
         Dim dp As DownloadParameter = 0
         dp = dp + DownloadParameter.FAMILY
-        dp = dp + DownloadParameter.APPINV
-        dp = dp + DownloadParameter.DOCCOMMENT
+        dp = dp + DownloadParameter.AddFldVal
+        dp = dp + DownloadParameter.DocCmtStat
         If ShowColumn.showCol.ImgCol Then dp = dp + DownloadParameter.IMAGE
         If ShowColumn.showCol.TitleCol Then dp = dp + DownloadParameter.TITLE
         If ShowColumn.showCol.AbstCol Then dp = dp + DownloadParameter.ABSTRACT
@@ -261,7 +261,7 @@ Public Class ResultListData
     Private Sub AddRows(ByVal dd As Document())
         Dim astrPatFamLst As List(Of String) = Nothing
         Dim maxPatCnt As Integer = ShowColumn.showCol.MaxPatFamCnt
-        Dim srvSet As New SipServerComm.ServerOptions(-1, ServerObject.Type.in)
+        Dim srvSet As New SipServerComm.ServerOptions(-1, ServerObject.Type.UserOption)
         For Each d As Document In dd
             If Not mFullTextList.ContainsKey(d.DocId) Then mFullTextList.Add(d.DocId, New Dictionary(Of DownloadParameter, String))
             If Not mAppCnt.ContainsKey(d.DocId) Then mAppCnt.Add(d.DocId, 0)

@@ -18,7 +18,7 @@ Partial Public Class TopCountriesPerYear
     ''' the server reply fills entry n.
     ''' </summary>
     Private ReadOnly lst As New List(Of years)
-    Private WithEvents crtr As ChartCreator.Itf = New ChartCreator.Itf(own, User)
+    Private WithEvents crtr As ChartCreator.Itf = New ChartCreator.Itf(MeGlob.Glob.own, MeGlob.Glob.User)
     Private WithEvents yearOvView As New frmYearOverview
     Private startYear As Int16 = 0
     Private endYear As Int16 = 0
@@ -60,7 +60,7 @@ Partial Public Class TopCountriesPerYear
             Me.yearOvView = New frmYearOverview
         End If
 
-        If Not Me.yearOvView.Visible Then Me.yearOvView.Show(own)
+        If Not Me.yearOvView.Visible Then Me.yearOvView.Show(MeGlob.Glob.own)
 
         ' The range is inclusive: 2010 to 2012 gives three entries.
         For j As Integer = Me.startYear To Me.endYear
@@ -186,12 +186,12 @@ Partial Public Class TopCountriesPerYear
     Private Sub getCcById()
         Dim database As Connector = New Connector
         Dim recordset As RecordSet = Nothing
-        Dim connectionString As String = ConstDbPath
+        Dim connectionString As String = [Default].ConstDbPath
 
         If database.Connect(connectionString, True) Then
             If GetRecordset(database, "Select * from CountryCode order by ccId", recordset) Then
                 Do While recordset.ReadNext()
-                    For Each year In Me.lst
+                    For Each year As years In Me.lst
                         For Each cc In year.Countries
                             If cc.CountryCode = recordset.ValNum("ccId") Then
                                 cc.txt = recordset.ValStr("Text")
@@ -248,8 +248,8 @@ Partial Public Class TopCountriesPerYear
         For Each row As SipViewRow In Me.yearOvView.lstTopCc.Rows
             If CBool(row.Cells(0).Value) Then ccLst.Add(row.Cells(1).Value.ToString)
         Next
-        If Me.crtr Is Nothing Then Me.crtr = New ChartCreator.Itf(own, User)
-        crtr.CreateCcPerYearAnl(Me.resStr, Me.startYear, Me.endYear, ccLst, serverTabId, m_AnlType, m_Memberbased, m_DteType)
+        If Me.crtr Is Nothing Then Me.crtr = New ChartCreator.Itf(MeGlob.Glob.own, MeGlob.Glob.User)
+        crtr.CreateCcPerYearAnl(Me.resStr, Me.startYear, Me.endYear, ccLst, MeGlob.Glob.serverTabId, m_AnlType, m_Memberbased, m_DteType)
     End Sub
 
     Private Sub CcPerYearSearch(ByVal ccId As Integer, ByVal year As Short, ByVal svrTabId As Long) Handles crtr.CcPerYear

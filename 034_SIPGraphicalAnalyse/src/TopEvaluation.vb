@@ -8,7 +8,7 @@ Imports IxsaLix.Forms
 ''' drill-down clicks on to the caller.
 ''' </summary>
 Public Class TopEvaluation
-    Private svrTopEv As New SipServerComm.ServerTopEvaluation
+    Private svrTopEv As New SipServerComm.ServerTopEvaluation(New SipServerComm.SimpleInterface)
 
     Public Event evalSearch(ByVal eval As String, ByVal svrTabId As Long)
     Public Event evalPerYearSearch(ByVal eval As String, ByVal year As Short, ByVal svrTabId As Long)
@@ -22,7 +22,7 @@ Public Class TopEvaluation
         Dim strEvals As String = ""
         Dim getOk As Boolean
         ' The server object is recreated here if it has been set to Nothing.
-        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation
+        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation(New SipServerComm.SimpleInterface)
         If isYearChart Then
             ' startYear and endYear must fit in a Short (-32768 to 32767), or CShort throws
             ' OverflowException.
@@ -49,21 +49,21 @@ Public Class TopEvaluation
 
     Public Function GetFamYear(ByVal startYear As Short, ByVal endYear As Short, ByVal dteType As AnalyseDate, ByVal memLst As Long()) As FamYear()
         'Gibt von allen Familien die Jahre aus (aus bestimmtem Yearlimit und Chart)
-        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation
+        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation(New SipServerComm.SimpleInterface)
         ' Unlike the Start methods, no error dialog is shown here; the server result is returned
         ' as it is.
         Return svrTopEv.GetFamYear(MeGlob.Glob.serverTabId, MeGlob.Glob.User.Id, startYear, endYear, dteType, memLst)
     End Function
 
     Public Function GetFam(ByVal memLst As Long()) As Long()
-        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation
+        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation(New SipServerComm.SimpleInterface)
         Return svrTopEv.GetFam(MeGlob.Glob.serverTabId, MeGlob.Glob.User.Id, memLst)
     End Function
 
     Public Sub StartUserServerPerYear(ByVal famPrio As FamYear())
         Dim strEvals As String = ""
         Dim getOk As Boolean
-        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation
+        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation(New SipServerComm.SimpleInterface)
         getOk = svrTopEv.GetUserServerEvaluationsPerYear(MeGlob.Glob.User.Id, famPrio, strEvals)
         If Not getOk Or strEvals = "" Then
             Dim meldForm As New IxsaLix.Forms.DialogBox
@@ -78,7 +78,7 @@ Public Class TopEvaluation
     Public Sub StartUserServer(ByVal fam As Long())
         Dim strEvals As String = ""
         Dim getOk As Boolean
-        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation
+        If svrTopEv Is Nothing Then svrTopEv = New SipServerComm.ServerTopEvaluation(New SipServerComm.SimpleInterface)
         getOk = svrTopEv.GetUserServerEvaluations(MeGlob.Glob.User.Id, fam, strEvals)
         If Not getOk Or strEvals = "" Then
             Dim meldForm As New IxsaLix.Forms.DialogBox

@@ -21,18 +21,18 @@ Public Class DataDownload
     Public Sub DownloadFullText(docId As Long, memId As Long, inLng As String, withLG As Boolean)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.TitleFullText _
-            Or DocDataDownload.DownloadParameter.AbstractText _
-            Or DocDataDownload.DownloadParameter.ClaimsText _
-            Or DocDataDownload.DownloadParameter.MachineTranslationText
+        par = DocDataDownload.DownloadParameter.Title _
+            Or DocDataDownload.DownloadParameter.[Abstract] _
+            Or DocDataDownload.DownloadParameter.Claims _
+            Or DocDataDownload.DownloadParameter.Description
 
         If withLG Then
-            par = par Or DocDataDownload.DownloadParameter.LGText
+            par = par Or DocDataDownload.DownloadParameter.FullTextLG
         End If
 
         ' TranslationText is always requested with the full text, while LGText is added only when
         ' withLG is set.
-        par = par Or DocDataDownload.DownloadParameter.TranslationText
+        par = par Or DocDataDownload.DownloadParameter.Translation
 
         ' inLng travels with the request and comes back as requestedLng in FullTextReady.
         meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, par), inLng)
@@ -41,7 +41,7 @@ Public Class DataDownload
     Public Sub DownloadComment(docId As Long, memId As Long)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.CommentText
+        par = DocDataDownload.DownloadParameter.Comment
 
         meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, par))
     End Sub
@@ -53,12 +53,12 @@ Public Class DataDownload
     Public Sub DownloadBibAppInvIPCImgCmt(docId As Long, memId As Long)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.BiblioText _
-            Or DocDataDownload.DownloadParameter.ApplicantText _
-            Or DocDataDownload.DownloadParameter.InventorText _
-            Or DocDataDownload.DownloadParameter.ClassificationIPC _
-            Or DocDataDownload.DownloadParameter.ImageBinary _
-            Or DocDataDownload.DownloadParameter.CommentText
+        par = DocDataDownload.DownloadParameter.Biblio _
+            Or DocDataDownload.DownloadParameter.Applicant _
+            Or DocDataDownload.DownloadParameter.Inventor _
+            Or DocDataDownload.DownloadParameter.IPC _
+            Or DocDataDownload.DownloadParameter.Image _
+            Or DocDataDownload.DownloadParameter.Comment
 
         meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, par))
     End Sub
@@ -66,10 +66,10 @@ Public Class DataDownload
     Public Sub DownloadFamDocCmtAddFld(docId As Long, memId As Long)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.ReleventFamilyMember _
-            Or DocDataDownload.DownloadParameter.CommentRelText _
-            Or DocDataDownload.DownloadParameter.AddFieldText _
-            Or DocDataDownload.DownloadParameter.StatTooltipText
+        par = DocDataDownload.DownloadParameter.Family _
+            Or DocDataDownload.DownloadParameter.DocCmtStat _
+            Or DocDataDownload.DownloadParameter.AddFldVal _
+            Or DocDataDownload.DownloadParameter.DocCmtStat
 
         meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, par))
     End Sub
@@ -77,20 +77,20 @@ Public Class DataDownload
     Public Sub DownloadRest(docId As Long, memId As Long)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.BiblioText _
-            Or DocDataDownload.DownloadParameter.ApplicantText _
-            Or DocDataDownload.DownloadParameter.InventorText _
-            Or DocDataDownload.DownloadParameter.ClassificationIPC _
-            Or DocDataDownload.DownloadParameter.AddFieldText _
-            Or DocDataDownload.DownloadParameter.ReleventFamilyMember _
-            Or DocDataDownload.DownloadParameter.CommentText _
-            Or DocDataDownload.DownloadParameter.CommentRelText
+        par = DocDataDownload.DownloadParameter.Biblio _
+            Or DocDataDownload.DownloadParameter.Applicant _
+            Or DocDataDownload.DownloadParameter.Inventor _
+            Or DocDataDownload.DownloadParameter.IPC _
+            Or DocDataDownload.DownloadParameter.AddFldVal _
+            Or DocDataDownload.DownloadParameter.Family _
+            Or DocDataDownload.DownloadParameter.Comment _
+            Or DocDataDownload.DownloadParameter.DocCmtStat
 
         meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, par))
     End Sub
 
     Public Sub DownloadImage(docId As Long, memId As Long)
-        meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, DocDataDownload.DownloadParameter.ImageBinary))
+        meDataDownoad.DownloadAsync(New DownloadDocument(docId, memId, DocDataDownload.DownloadParameter.Image))
     End Sub
 
     ''' <summary>
@@ -101,25 +101,24 @@ Public Class DataDownload
         Dim par As DocDataDownload.DownloadParameter
         Dim isCompleteDownload As Boolean
 
-        par = DocDataDownload.DownloadParameter.TitleFullText _
-            Or DocDataDownload.DownloadParameter.AbstractText _
-            Or DocDataDownload.DownloadParameter.ClaimsText _
-            Or DocDataDownload.DownloadParameter.CommentText _
-            Or DocDataDownload.DownloadParameter.ApplicantText _
-            Or DocDataDownload.DownloadParameter.InventorText _
-            Or DocDataDownload.DownloadParameter.ClassificationIPC _
-            Or DocDataDownload.DownloadParameter.ReleventFamilyMember _
-            Or DocDataDownload.DownloadParameter.MachineTranslationText _
-            Or DocDataDownload.DownloadParameter.BiblioText _
-            Or DocDataDownload.DownloadParameter.CommentRelText _
-            Or DocDataDownload.DownloadParameter.AddFieldText _
-            Or DocDataDownload.DownloadParameter.StatTooltipText _
-            Or DocDataDownload.DownloadParameter.CitationText _
-            Or DocDataDownload.DownloadParameter.LGText _
-            Or DocDataDownload.DownloadParameter.TranslationText
+        par = DocDataDownload.DownloadParameter.Title _
+            Or DocDataDownload.DownloadParameter.[Abstract] _
+            Or DocDataDownload.DownloadParameter.Claims _
+            Or DocDataDownload.DownloadParameter.Comment _
+            Or DocDataDownload.DownloadParameter.Applicant _
+            Or DocDataDownload.DownloadParameter.Inventor _
+            Or DocDataDownload.DownloadParameter.IPC _
+            Or DocDataDownload.DownloadParameter.Family _
+            Or DocDataDownload.DownloadParameter.Description _
+            Or DocDataDownload.DownloadParameter.Biblio _
+            Or DocDataDownload.DownloadParameter.DocCmtStat _
+            Or DocDataDownload.DownloadParameter.AddFldVal _
+            Or DocDataDownload.DownloadParameter.DocCmtStat _
+            Or DocDataDownload.DownloadParameter.FullTextLG _
+            Or DocDataDownload.DownloadParameter.Translation
 
         If bWithImage Then
-            par = par Or DocDataDownload.DownloadParameter.ImageBinary
+            par = par Or DocDataDownload.DownloadParameter.Image
         End If
 
         isCompleteDownload = True
@@ -184,7 +183,7 @@ Public Class DataDownload
     Private Sub CheckForLG(doc As DownloadDocument)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.LGText
+        par = DocDataDownload.DownloadParameter.FullTextLG
 
         If (doc.Parameter And par) = par And doc.Values.ContainsKey(par) Then
             Dim lgv As DocDataDownload.FullTextLGValue = doc.Values(par)
@@ -195,7 +194,7 @@ Public Class DataDownload
     Private Sub CheckForFamily(doc As DownloadDocument)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.ReleventFamilyMember
+        par = DocDataDownload.DownloadParameter.Family
 
         If (doc.Parameter And par) = par And doc.Values.ContainsKey(par) Then
             Dim lgv As DocDataDownload.FamilyValue = doc.Values(par)
@@ -208,7 +207,7 @@ Public Class DataDownload
     Private Sub CheckForImage(doc As DownloadDocument)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.ImageBinary
+        par = DocDataDownload.DownloadParameter.Image
 
         If (doc.Parameter And par) = par And doc.Values.ContainsKey(par) Then
             Dim lgv As DocDataDownload.ImageValue = doc.Values(par)
@@ -219,7 +218,7 @@ Public Class DataDownload
     Private Sub CheckForBiblio(doc As DownloadDocument)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.BiblioText
+        par = DocDataDownload.DownloadParameter.Biblio
 
         If (doc.Parameter And par) = par And doc.Values.ContainsKey(par) Then
 
@@ -235,9 +234,9 @@ Public Class DataDownload
         Dim ipclst As List(Of Long)
         Dim doit As Boolean
 
-        par = {DocDataDownload.DownloadParameter.ApplicantText,
-               DocDataDownload.DownloadParameter.InventorText,
-               DocDataDownload.DownloadParameter.ClassificationIPC}
+        par = {DocDataDownload.DownloadParameter.Applicant,
+               DocDataDownload.DownloadParameter.Inventor,
+               DocDataDownload.DownloadParameter.IPC}
 
         applst = New Dictionary(Of Long, String)
         invlst = New Dictionary(Of Long, String)
@@ -249,11 +248,11 @@ Public Class DataDownload
             ' A part counts only if it was both requested and returned. A returned value whose
             ' flag was not requested is ignored.
             If (doc.Parameter And p) = p And doc.Values.ContainsKey(p) Then
-                If p = DocDataDownload.DownloadParameter.ApplicantText Then
+                If p = DocDataDownload.DownloadParameter.Applicant Then
                     applst = CType(doc.Values(p), DocDataDownload.AppInvValue).List
-                ElseIf p = DocDataDownload.DownloadParameter.InventorText Then
+                ElseIf p = DocDataDownload.DownloadParameter.Inventor Then
                     invlst = CType(doc.Values(p), DocDataDownload.AppInvValue).List
-                ElseIf p = DocDataDownload.DownloadParameter.ClassificationIPC Then
+                ElseIf p = DocDataDownload.DownloadParameter.IPC Then
                     ipclst = CType(doc.Values(p), DocDataDownload.IPCValue).List
                 End If
 
@@ -273,7 +272,7 @@ Public Class DataDownload
     Private Sub CheckForComment(doc As DownloadDocument)
         Dim par As DocDataDownload.DownloadParameter
 
-        par = DocDataDownload.DownloadParameter.CommentText
+        par = DocDataDownload.DownloadParameter.Comment
 
         ' This runs whenever a comment was requested, even if the reply holds none.
         If (doc.Parameter And par) = par Then
@@ -311,10 +310,10 @@ Public Class DataDownload
         Dim availTrans As Dictionary(Of String, DocDataDownload.TranslationValue.AvailableTranslationStatus)
         Dim availTransText As List(Of DocDataDownload.TranslationValue.AvailableTranslationTexts)
 
-        par = {DocDataDownload.DownloadParameter.TitleFullText,
-               DocDataDownload.DownloadParameter.AbstractText,
-               DocDataDownload.DownloadParameter.ClaimsText,
-               DocDataDownload.DownloadParameter.MachineTranslationText}
+        par = {DocDataDownload.DownloadParameter.Title,
+               DocDataDownload.DownloadParameter.[Abstract],
+               DocDataDownload.DownloadParameter.Claims,
+               DocDataDownload.DownloadParameter.Description}
         doit = False
 
         availTrans = New Dictionary(Of String, DocDataDownload.TranslationValue.AvailableTranslationStatus)
@@ -345,24 +344,24 @@ Public Class DataDownload
                 ' strips the ends, so an empty OrgDocNO leaves "EP  A1" with two inner spaces.
                 ft = (ftv.OrgCC & " " & ftv.OrgDocNO & " " & ftv.OrgKD).Trim.ToUpper
 
-                If p = DocDataDownload.DownloadParameter.TitleFullText Then
+                If p = DocDataDownload.DownloadParameter.Title Then
                     t = ftv.Text
                     tLg = ftv.OrgLg
                 End If
 
-                If p = DocDataDownload.DownloadParameter.AbstractText Then
+                If p = DocDataDownload.DownloadParameter.[Abstract] Then
                     a = ftv.Text
                     aLg = ftv.OrgLg
                     aOrgDocNo = ft
                 End If
 
-                If p = DocDataDownload.DownloadParameter.ClaimsText Then
+                If p = DocDataDownload.DownloadParameter.Claims Then
                     c = ftv.Text
                     cLg = ftv.OrgLg
                     cOrgDocNo = ft
                 End If
 
-                If p = DocDataDownload.DownloadParameter.MachineTranslationText Then
+                If p = DocDataDownload.DownloadParameter.Description Then
                     d = ftv.Text
                     dLg = ftv.OrgLg
                     dOrgDocNo = ft
@@ -370,10 +369,10 @@ Public Class DataDownload
 
                 ' The same translation data is read again for each text part found. Unlike the
                 ' text parts, it is taken whenever present, without checking the requested flags.
-                If doc.Values.ContainsKey(DocDataDownload.DownloadParameter.TranslationText) Then
+                If doc.Values.ContainsKey(DocDataDownload.DownloadParameter.Translation) Then
                     Dim trs As DocDataDownload.TranslationValue
 
-                    trs = doc.Values(DocDataDownload.DownloadParameter.TranslationText)
+                    trs = doc.Values(DocDataDownload.DownloadParameter.Translation)
 
                     availTrans = trs.AvailTransStatus
                     availTransText = trs.AvailTransText

@@ -174,9 +174,9 @@ Public Class FamilyRTFTable
     ''' NotRelevant wins over Read when both flags are set.
     ''' </summary>
     Private Function GetMemStatImage(ByVal p As SipServerComm.SipPatentMember) As Drawing.Image
-        If (p.Status And ServerEnums.DocumentMemberStatus.NotRelevant) = ServerEnums.DocumentMemberStatus.NotRelevant Then
+        If (p.Status And SipServerComm.SipPatentMember.MemberStatus.notrelevant) = SipServerComm.SipPatentMember.MemberStatus.notrelevant Then
             Return My.Resources.NotRel_13
-        ElseIf (p.Status And ServerEnums.DocumentMemberStatus.Read) = ServerEnums.DocumentMemberStatus.Read Then
+        ElseIf (p.Status And SipServerComm.SipPatentMember.MemberStatus.read) = SipServerComm.SipPatentMember.MemberStatus.read Then
             Return My.Resources.Read_13
         Else
             Return My.Resources.Unread_13
@@ -300,24 +300,24 @@ Public Class FamilyRTFTable
 
         If ColumnVisible(35) Then
             If sortId = 35 Then
-                row.Cells.Add(New Table.Cell(New Text("App No:"), New Image(icoU)))
+                row.Cells.Add(New Table.Cell({New Text("App No:"), New Image(icoU)}))
             Else
-                row.Cells.Add(New Table.Cell(New Text("App No:"), New Image(icoX)))
+                row.Cells.Add(New Table.Cell({New Text("App No:"), New Image(icoX)}))
             End If
         End If
         If ColumnVisible(40) Then
             If sortId = 40 Then
-                row.Cells.Add(New Table.Cell(GetHeaderText("Published:"), New Image(icoU)))
+                row.Cells.Add(New Table.Cell({GetHeaderText("Published:"), New Image(icoU)}))
             Else
-                row.Cells.Add(New Table.Cell(GetHeaderText("Published:"), New Image(icoX)))
+                row.Cells.Add(New Table.Cell({GetHeaderText("Published:"), New Image(icoX)}))
             End If
         End If
 
         If ColumnVisible(50) Then
             If sortId = 50 Then
-                row.Cells.Add(New Table.Cell(GetHeaderText("Filed:"), New Image(icoU)))
+                row.Cells.Add(New Table.Cell({GetHeaderText("Filed:"), New Image(icoU)}))
             Else
-                row.Cells.Add(New Table.Cell(GetHeaderText("Filed:"), New Image(icoX)))
+                row.Cells.Add(New Table.Cell({GetHeaderText("Filed:"), New Image(icoX)}))
             End If
         End If
 

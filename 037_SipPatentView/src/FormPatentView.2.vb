@@ -27,25 +27,26 @@ Imports BELTETO.TextHighlighting
 Partial Public Class FormPatentView
     Inherits SipSimpleForm
 
-    Friend WithEvents picImage As IxsaLix.Controls.MultipageImage
-    Friend WithEvents picMosaic As IxsaLix.Controls.MosaicView
-    Private WithEvents chart As SIPFamilyChart.Itf
-    Private WithEvents citTree As SIPCitationTree.Itf
-    Private WithEvents mDocNoMenu As SipContextMenu
-    Private WithEvents btnShowAllImgBtn As BrisaTortripButtonControl
-
-#Region "Public eventms"
-    Public Event ButtonClick As ButtonClickEventHandler 'state is true if Button is checked or enabled ist hehe, false is Buttin toggles to not checked or disabled (for exapmle btnCheck, btnRead, btnNotRel)
-    Public Event SearchButtonClick As SearchButtonClickEventHandler 'Used to start a search by applicant, investor, or ipc in patentView
-    Public Event PatentChange As PatentChangeEventHandler
-    Public Event StartCleverSearch As StartCleverSearchEventHandler
-    Public Event MemStatChanged As MemStatChangedEventHandler
-#End Region
 #Region "Properties"
     Public Shadows ReadOnly Property MemId() As Long
         Get
             Return meMemId
         End Get
+    End Property
+
+    Private meHostKeyInput As SipFormKeyInput = Nothing
+
+    ''' <summary>
+    ''' The key state that the host hands over (Itf.SetKeyInput); until then the form's own.
+    ''' </summary>
+    Public Shadows Property KeyInput() As SipFormKeyInput
+        Get
+            If meHostKeyInput Is Nothing Then Return MyBase.KeyInput
+            Return meHostKeyInput
+        End Get
+        Set(ByVal value As SipFormKeyInput)
+            meHostKeyInput = value
+        End Set
     End Property
 #End Region
 #Region "Form Eventhandler"
@@ -60,7 +61,7 @@ Partial Public Class FormPatentView
         ' The flag is held true for the whole load and cleared at the end.
         Me.noSplitSave = True
         Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.patentView.GetHicon)
-        Me.Text = ExtendedInterface.DetailsView
+        Me.Text = LngSelect.ExtendedInterface.DetailsView
 
         tMnuBackground = New SipControlBackGround(pnlBottomBar)
 
@@ -128,17 +129,17 @@ Partial Public Class FormPatentView
         ViewToolStripMenuItem.Text = Glob(994)
         ToolsToolStripMenuItem.Text = Glob(1001)
 
-        lblPub.Text = FirstCharUp(ExtendedInterface.Published) & ":"
-        lblFiled.Text = ExtendedInterface.Filed & ":"
-        lblApplicant.Text = ExtendedInterface.Applicant & ":"
-        lblInventor.Text = ExtendedInterface.Inventor & ":"
-        lblOpposition.Text = ExtendedInterface.Opposition & ":"
+        lblPub.Text = FirstCharUp(LngSelect.ExtendedInterface.Published) & ":"
+        lblFiled.Text = LngSelect.ExtendedInterface.Filed & ":"
+        lblApplicant.Text = LngSelect.ExtendedInterface.Applicant & ":"
+        lblInventor.Text = LngSelect.ExtendedInterface.Inventor & ":"
+        lblOpposition.Text = LngSelect.ExtendedInterface.Opposition & ":"
 
-        btnCheck.Text = ExtendedInterface.[Select]
-        btnRead.Text = ExtendedInterface.Read
-        btnNotRel.Text = ExtendedInterface.NotRelevant
-        btnUp.Text = ExtendedInterface.Previous
-        btnDown.Text = ExtendedInterface.Next
+        btnCheck.Text = LngSelect.ExtendedInterface.[Select]
+        btnRead.Text = LngSelect.ExtendedInterface.Read
+        btnNotRel.Text = LngSelect.ExtendedInterface.NotRelevant
+        btnUp.Text = LngSelect.ExtendedInterface.Previous
+        btnDown.Text = LngSelect.ExtendedInterface.Next
     End Sub
 
     Private Function FirstCharUp(ByVal inStr As String) As String

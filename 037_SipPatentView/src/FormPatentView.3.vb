@@ -58,7 +58,7 @@ Partial Public Class FormPatentView
                 myLSLnk.End = myLSLnk.Start + 1
                 myTempLinkList.Add(myLSLnk)
 
-                If FamilyRtfTable.ColumnVisible(myColumnVisibility, Column.FamilyStatus) Then
+                If FamilyRtfTable.ColumnVisible(myColumnVisibility, Column.LS) Then
                     myIcoLnk.Start = curPos
                     myIcoLnk.End = myIcoLnk.Start + 1
                     curPos = curPos + 6
@@ -66,7 +66,7 @@ Partial Public Class FormPatentView
                     myTempLinkList.Add(myIcoLnk)
                 End If
 
-                If FamilyRtfTable.ColumnVisible(myColumnVisibility, Column.LegalStatus) Then
+                If FamilyRtfTable.ColumnVisible(myColumnVisibility, Column.PDF) Then
                     myPDFLnk.Start = curPos
                     myPDFLnk.End = myPDFLnk.Start + 1
                     curPos = curPos + 6
@@ -74,7 +74,7 @@ Partial Public Class FormPatentView
                     myTempLinkList.Add(myPDFLnk)
                 End If
 
-                If FamilyRtfTable.ColumnVisible(myColumnVisibility, Column.PDF) Then
+                If FamilyRtfTable.ColumnVisible(myColumnVisibility, Column.Lnk) Then
                     myDocLink.Start = curPos
                     myDocLink.End = myDocLink.Start + 1
                     curPos = curPos + 6
@@ -358,13 +358,13 @@ Partial Public Class FormPatentView
         For Each mem As SipPatentMember In meFamily.Values
             If mem.MemId = memId Then
                 ' Not relevant wins over read. Read alone gives Read, and neither flag gives
-                ' Default.
+                ' 0 (no mark).
                 If isNotRel Then
-                    mem.Status = SipPatentMember.MemberStatus.ReadNotRel
+                    mem.Status = (SipPatentMember.MemberStatus.read Or SipPatentMember.MemberStatus.notrelevant)
                 ElseIf isRead Then
                     mem.Status = SipPatentMember.MemberStatus.Read
                 Else
-                    mem.Status = SipPatentMember.MemberStatus.Default
+                    mem.Status = 0
                 End If
             End If
         Next
@@ -804,10 +804,10 @@ Partial Public Class FormPatentView
 
             'read not rel logic: each click of the link moves the doc from unread to read, from read to
             'read and not relevant, and from not relevant back to default (neither read nor not relevant)
-            If (p.Status And SipPatentMember.MemberStatus.ReadNotRel) = SipPatentMember.MemberStatus.ReadNotRel Then
-                p.Status = SipPatentMember.MemberStatus.Default
+            If (p.Status And (SipPatentMember.MemberStatus.read Or SipPatentMember.MemberStatus.notrelevant)) = (SipPatentMember.MemberStatus.read Or SipPatentMember.MemberStatus.notrelevant) Then
+                p.Status = 0
             ElseIf (p.Status And SipPatentMember.MemberStatus.Read) = SipPatentMember.MemberStatus.Read Then
-                p.Status = SipPatentMember.MemberStatus.ReadNotRel
+                p.Status = (SipPatentMember.MemberStatus.read Or SipPatentMember.MemberStatus.notrelevant)
             Else
                 p.Status = SipPatentMember.MemberStatus.Read
             End If
@@ -861,10 +861,10 @@ Partial Public Class FormPatentView
     Private Sub ShowLegalStatus(ByVal memId As Long)
         Try
             'create url
-            Dim myUrl As String = GlobMain.Glob.ServerOptions.ValStr(ServerOptions.OptStr.G_Lnk_LegStatInfo.ToString)
+            Dim myUrl As String = GlobMain.Glob.ServerOptions.ValStr(SipServerComm.ServerOptions.OptStr.G_Lnk_LegStatInfo.ToString)
             ' The URL from the server options has {LG} replaced with the UI language and {memid}
             ' with the member ID. A placeholder that is absent leaves the URL unchanged.
-            myUrl = myUrl.Replace("{LG}", LngSelect.Itf.Language)
+            myUrl = myUrl.Replace("{LG}", New LngSelect.Itf().Language.ToString)
             myUrl = myUrl.Replace("{memid}", CStr(memId))
 
             'start url in browser

@@ -99,13 +99,13 @@ Partial Public Class FormPatentView
         SaveSplitSettings()
     End Sub
 
-    Private Sub SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As BrisaTortripButtonControl)
+    Private Sub SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As IxsaLix.Controls.BrisaTortripButtonControl)
         ' Invoke is synchronous and runs the update on the UI thread, so this can be called from
         ' worker threads.
         Invoke(New TwoParameterHandler(AddressOf INVOKE_SetSearchButtonEnabled), isEnabled, ctrl)
     End Sub
 
-    Private Sub INVOKE_SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As BrisaTortripButtonControl)
+    Private Sub INVOKE_SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As IxsaLix.Controls.BrisaTortripButtonControl)
         ' Without a licence above level 4 the button is hidden and its enabled state is left
         ' untouched.
         If Not GlobMain.Glob.User.LicenseIsHigher(4) Then
@@ -440,16 +440,16 @@ Partial Public Class FormPatentView
         Dim docStat As DocCmtStatus = SortLst.First
         While docStat IsNot Nothing
             ' Only statuses with a permission above Read get a button.
-            If docStat.Pms > PmsType.Read Then
+            If docStat.Pms > DocCmtStatPms.read Then
                 pnlDocCmtButtons.Controls.Add(CreateDocCmtStatButton(docStat))
             End If
             docStat = SortLst.Next
         End While
     End Sub
 
-    Private Function CreateDocCmtStatButton(stat As DocCmtStatus) As BrisaTortripButtonControl
+    Private Function CreateDocCmtStatButton(stat As DocCmtStatus) As IxsaLix.Controls.BrisaTortripButtonControl
         'Create Button
-        Dim newButton As New BrisaTortripButtonControl
+        Dim newButton As New IxsaLix.Controls.BrisaTortripButtonControl
         'Set properties
         newButton.UseFixedBackColor = True
         newButton.BackColor = Color.White
@@ -459,7 +459,7 @@ Partial Public Class FormPatentView
         newButton.Image = stat.Icon
         newButton.ToolTip = stat.Text
         newButton.Margin = New Padding(0)
-        newButton.ButtonStyle = SipSimpleButton.SipSimpleButtonStyle.Grad_Rect_normal
+        newButton.ButtonStyle = IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle.Grad_Rect_normal
         AddHandler newButton.Click, AddressOf btnDocCmtStat_Click
         'Return result
         Return newButton
@@ -468,8 +468,8 @@ Partial Public Class FormPatentView
     Private Sub SetDocCmtBtnChecked(isChecked As Boolean)
         For Each ctrl As Control In pnlDocCmtButtons.Controls
             ' Controls of other types in the panel are skipped.
-            If TypeOf ctrl Is SipSimpleButton Then
-                CType(ctrl, SipSimpleButton).Checked = isChecked
+            If TypeOf ctrl Is IxsaLix.Controls.SipSimpleButton Then
+                CType(ctrl, IxsaLix.Controls.SipSimpleButton).Checked = isChecked
             End If
         Next
     End Sub

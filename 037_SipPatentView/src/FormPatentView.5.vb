@@ -61,10 +61,10 @@ Partial Public Class FormPatentView
             ' adds no blank row.
             If t.Text.Length = 0 Then
                 df.ShowDialog("You have changed document comment, do you want to save?", "Save Comment",
-                              pnl, df.Buttons.Yes, df.Buttons.No)
+                              New Control() {pnl, df.Buttons.Yes, df.Buttons.No})
             Else
                 df.ShowDialog("You have changed document comment, do you want to save?", "Save Comment",
-                              pnl, t, df.Buttons.Yes, df.Buttons.No)
+                              New Control() {pnl, t, df.Buttons.Yes, df.Buttons.No})
             End If
             If df.ClickedButton Is df.Buttons.Yes Then
                 ' Unlike the Save button, this does not refresh the family table.
@@ -248,7 +248,5 @@ Partial Public Class FormPatentView
     Public Delegate Sub MemStatChangedEventHandler(ByVal memId As Long, ByVal stat As Long)
     Public Delegate Sub PatentChangeEventHandler(ByVal p As SipPatentMember)
     Public Delegate Sub SearchButtonClickEventHandler(ByVal t As ButtonClickType, ByVal lst As Dictionary(Of Long, String))
-    Private Delegate Sub SetImagePageHandler(ByVal ctrl As Object, ByVal page As Integer, ByVal pageCount As Integer,
-                                             ByVal img As Image, ByVal senderID As Integer)
     Public Delegate Sub StartCleverSearchEventHandler(ByVal docId As Long, ByVal memId As Long)
 End Class

@@ -183,18 +183,18 @@ Public Class FullTextHandler
         Next
 
         For Each srcClr In clrTable.Values
-            If Not rtfDoc.ColorTable.ContainsKey(srcClr.Color) Then
-                rtfDoc.ColorTable.Add(New IxsaLix.Data.RTF.Color(srcClr.Color))
+            If Not rtfDoc.ColorTable.ContainsKey(srcClr.sdColor) Then
+                rtfDoc.ColorTable.Add(New IxsaLix.Data.RTF.Color(srcClr.sdColor))
             End If
-            If Not rtfDoc.ColorTable.ContainsKey(srcClr.Color) Then
-                rtfDoc.ColorTable.Add(New IxsaLix.Data.RTF.Color(srcClr.Color))
+            If Not rtfDoc.ColorTable.ContainsKey(srcClr.sdColor) Then
+                rtfDoc.ColorTable.Add(New IxsaLix.Data.RTF.Color(srcClr.sdColor))
             End If
 
             to1 = "\cf#" & srcClr.Index.ToString & "#"
-            from1 = "\cf" & rtfDoc.ColorTable.GetColorIndex(srcClr.Color).ToString
+            from1 = "\cf" & rtfDoc.ColorTable.GetColorIndex(srcClr.sdColor).ToString
 
             to2 = "\highlight#" & srcClr.Index.ToString & "#"
-            from2 = "\highlight" & rtfDoc.ColorTable.GetColorIndex(srcClr.Color).ToString
+            from2 = "\highlight" & rtfDoc.ColorTable.GetColorIndex(srcClr.sdColor).ToString
 
             inText = inText.Replace(to1, from1).Replace(to2, from2)
         Next

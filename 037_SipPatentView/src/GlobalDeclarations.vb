@@ -26,7 +26,7 @@ Public Class GlobalDeclarations
         SyncLock mLsPicLock
             If Not mLsImgLst.ContainsKey(ls) Then
                 Select Case ls
-                    Case SipServerComm.LSType.NotPublished
+                    Case SipServerComm.LSType.NotSpecified
                         mLsImgLst.Add(ls, CreateBmp(My.Resources.RS_NotSpec_20))
                     Case SipServerComm.LSType.Granted
                         mLsImgLst.Add(ls, CreateBmp(My.Resources.RS_Granted_20))
@@ -34,7 +34,7 @@ Public Class GlobalDeclarations
                         mLsImgLst.Add(ls, CreateBmp(My.Resources.RS_Published_20))
                     Case SipServerComm.LSType.Utility
                         mLsImgLst.Add(ls, CreateBmp(My.Resources.RS_Utility_20))
-                    Case SipServerComm.LSType.Closed
+                    Case SipServerComm.LSType.Dead
                         mLsImgLst.Add(ls, CreateBmp(My.Resources.RS_Dead_20))
                     Case Else
                         mLsImgLst.Add(ls, CreateBmp(My.Resources.RS_NotSpec_20))

@@ -655,8 +655,8 @@ Public Class ViewHandler
 
     Private Sub SetDocNo(inControl As String, inPat As SipPatentMember)
         Dim fam As String = inPat.LegalStatusName
-        ' LSType.None shows no status name, but the color and value are still passed.
-        If inPat.LegalStatus = LSType.None Then fam = ""
+        ' LSType.NotSet shows no status name, but the color and value are still passed.
+        If inPat.LegalStatus = LSType.NotSet Then fam = ""
         DoRaiseEvent(New DocNoValue(inControl, inPat.FullName, fam, inPat.LegalStatusColor, inPat.LegalStatus, inPat.DocId), EventType.DocNo)
     End Sub
 

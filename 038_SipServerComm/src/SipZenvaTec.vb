@@ -115,9 +115,9 @@ Public Class SipPatentMember
     Public HasDocLinks As Boolean
 
     Public AddFldList As AdditionalFieldList
-    Public AddFldData As AdditionalFieldDataList
+    Public AddFldData As New AdditionalFieldDataList
     Public DocCmtStatList As DocCmtStatusList
-    Public DocCmtCmtList As DocCommentList
+    Public DocCmtCmtList As New DocCommentList
 
     ''' <summary>
     ''' read and notrelevant are single bits combined with a base value. new, updated and old are

@@ -44,8 +44,8 @@ Public Class FormTopAppAutoClass
 
                 Dim atId = 0L
                 For Each app In MeGlob.Glob.appLstAutoClass
-                    If (app.nme = row.Cells(2).Value) Then
-                        atId = app.atid
+                    If (app.Name = row.Cells(2).Value) Then
+                        atId = app.ApplicantId
                     End If
                 Next
 
@@ -132,8 +132,8 @@ Public Class FormTopAppAutoClass
                 Dim atId As Long = 0
                 ' find atid
                 For Each app In MeGlob.Glob.appLstAutoClass
-                    If (app.nme = row.Cells(2).Value) Then
-                        atId = app.atid
+                    If (app.Name = row.Cells(2).Value) Then
+                        atId = app.ApplicantId
                     End If
                 Next
 

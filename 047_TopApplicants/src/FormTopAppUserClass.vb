@@ -48,8 +48,8 @@ Public Class FormTopAppUserClass
                 ' The applicant id is found by name in the global list. If several entries share
                 ' the name, the last one wins. If none matches, id stays 0.
                 For Each k As ApplicantEntry In MeGlob.Glob.appLstUserClass
-                    If k.nme = row.Cells(2).Value Then
-                        id = k.atid
+                    If k.Name = row.Cells(2).Value Then
+                        id = k.ApplicantId
                     End If
                 Next
                 ' Add throws if two ticked rows map to the same id, for example two unmatched

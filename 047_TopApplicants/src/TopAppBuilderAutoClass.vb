@@ -75,13 +75,13 @@ Partial Public Class TopAppBuilderAutoClass
             tmpApEntr = New ApplicantEntry
             ' Fields are read by position, not by name, so each entry's children must come in the
             ' order atid, nme, cnt, maxcnt. CLng throws on non-numeric text.
-            tmpApEntr.atid = CLng(topAv.ChildNodes(0).InnerText)
-            tmpApEntr.nme = topAv.ChildNodes(1).InnerText
+            tmpApEntr.ApplicantId = CLng(topAv.ChildNodes(0).InnerText)
+            tmpApEntr.Name = topAv.ChildNodes(1).InnerText
             ' Entities are decoded before the replacements, so an encoded break such as &lt;BR&gt;
             ' becomes <BR> and is then replaced by a space.
-            tmpApEntr.nme = IxsaLix.Data.XML.EntityConverter.Convert(tmpApEntr.nme, True)
-            tmpApEntr.nme = Replace(tmpApEntr.nme, "<BR>", " ")
-            tmpApEntr.nme = Replace(tmpApEntr.nme, ";", " ")
+            tmpApEntr.Name = IxsaLix.Data.XML.EntityConverter.Convert(tmpApEntr.Name, True)
+            tmpApEntr.Name = Replace(tmpApEntr.Name, "<BR>", " ")
+            tmpApEntr.Name = Replace(tmpApEntr.Name, ";", " ")
             tmpApEntr.cnt = CLng(topAv.ChildNodes(2).InnerText)
             tmpApEntr.maxCnt = CLng(topAv.ChildNodes(3).InnerText)
             lst.Add(tmpApEntr)
@@ -203,7 +203,7 @@ Partial Public Class TopAppBuilderAutoClass
             stListItm.Cells.Add(tabcell)
 
             tabcell = New DataGridViewTextBoxCell
-            tabcell.Value = lst(i).nme
+            tabcell.Value = lst(i).Name
             stListItm.Cells.Add(tabcell)
 
             tabcell = New DataGridViewTextBoxCell
@@ -275,7 +275,7 @@ Partial Public Class TopAppBuilderAutoClass
 
         ' Names are given in server order, not in the sorted grid order.
         For Each ApE As ApplicantEntry In lst
-            arrstr.Add(ApE.nme)
+            arrstr.Add(ApE.Name)
         Next ApE
 
         Glob.frmTpAppAutoClass.smrtTxtBox.ItemList = arrstr

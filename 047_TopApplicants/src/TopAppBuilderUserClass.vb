@@ -36,13 +36,13 @@ Partial Public Class TopAppBuilderUserClass
         For Each node In xmlTopCont
             applLst = New ApplicantEntry
             ' Child nodes are read by position: 0 is the id, 1 is the name, 2 is the count.
-            applLst.atid = node.ChildNodes(0).InnerText
-            applLst.nme = node.ChildNodes(1).InnerText
-            applLst.nme = IxsaLix.Data.XML.EntityConverter.Convert(applLst.nme, True)
+            applLst.ApplicantId = node.ChildNodes(0).InnerText
+            applLst.Name = node.ChildNodes(1).InnerText
+            applLst.Name = IxsaLix.Data.XML.EntityConverter.Convert(applLst.Name, True)
             ' These replacements run on the output of EntityConverter.Convert, so they act on the
             ' converted text.
-            applLst.nme = Replace(applLst.nme, "<BR>", " ")
-            applLst.nme = Replace(applLst.nme, ";", " ")
+            applLst.Name = Replace(applLst.Name, "<BR>", " ")
+            applLst.Name = Replace(applLst.Name, ";", " ")
             applLst.cnt = node.ChildNodes(2).InnerText
             applLst.maxCnt = 10000
             lst.Add(applLst)
@@ -137,7 +137,7 @@ Partial Public Class TopAppBuilderUserClass
             strTmp.Value = i + 1
             row.Cells.Add(strTmp)
             strTmp = New DataGridViewTextBoxCell
-            strTmp.Value = lst(i).nme
+            strTmp.Value = lst(i).Name
             row.Cells.Add(strTmp)
 
             strTmp = New DataGridViewTextBoxCell
@@ -150,7 +150,7 @@ Partial Public Class TopAppBuilderUserClass
 
         Dim smrtTxtBoxLst As New List(Of String)
         For Each app As ApplicantEntry In lst
-            smrtTxtBoxLst.Add(app.nme)
+            smrtTxtBoxLst.Add(app.Name)
         Next
 
         Glob.frmTpAppUserClass.smrtTxtBox.ItemList = smrtTxtBoxLst

@@ -55,7 +55,7 @@ Public Class FormTopIpc : Inherits SipSimpleForm
 
     Private Sub frmSelectIPC_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.diagram4.GetHicon)
-        If User IsNot Nothing Then
+        If Glob.User IsNot Nothing Then
 
             If LicenceInfo.LicenceInfo.IsStandard Then
                 Me.chkIpc.Visible = False
@@ -201,7 +201,7 @@ Public Class FormTopIpc : Inherits SipSimpleForm
             If id = 10 Then
                 ipcList = {100000}
             Else
-                ipcNde = ipcData.GetNode(CInt(id))
+                ipcNde = Glob.IpcData.GetNode(CInt(id))
                 ipcList = ipcNde.ChildList.ToArray
             End If
 
@@ -300,10 +300,10 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     ''' </summary>
     Private Function ContainsValidChild(ByVal ipc As IPCSelect.IPCItem, ByVal t As IPCSelect.IPCItemType) As Boolean
         For Each child As Integer In ipc.ChildList
-            If ipcData.GetNode(child) Is Nothing Then
+            If Glob.IpcData.GetNode(child) Is Nothing Then
                 Return False
             End If
-            If CInt(ipcData.GetNode(child).Type And t) > 0 Then
+            If CInt(Glob.IpcData.GetNode(child).Type And t) > 0 Then
                 Return True
             End If
         Next
@@ -318,8 +318,8 @@ Public Class FormTopIpc : Inherits SipSimpleForm
         Dim sorter As New IPCSelect.IPCItemSorter
         Dim sorted() As IPCSelect.IPCItem = {}
         For Each id As Integer In idLst
-            If ipcData.ContainsKey(id) Then
-                ipcLst.Add(ipcData.GetNode(id))
+            If Glob.IpcData.ContainsKey(id) Then
+                ipcLst.Add(Glob.IpcData.GetNode(id))
             End If
         Next
         sorted = ipcLst.ToArray
@@ -424,7 +424,7 @@ Public Class FormTopIpc : Inherits SipSimpleForm
         For i As Integer = 0 To idStr.Length Step 2
             If i Mod 6 = 0 And i > 0 Then
                 checkIpcId = Convert.ToInt32(idStr.Substring(i - 6, 6))
-                If ipcData.ContainsKey(checkIpcId) Then
+                If Glob.IpcData.ContainsKey(checkIpcId) Then
 
                     If Not nodesToExpand.Contains(checkIpcId) Then nodesToExpand.Add(checkIpcId)
 
@@ -443,8 +443,8 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     ''' The Contains check means each descendant is added and visited only once.
     ''' </summary>
     Private Sub AddChildNodes(ByVal parId As Long)
-        If ipcData.ContainsKey(parId) Then
-            For Each nde As Integer In ipcData.GetNode(parId).ChildList.ToArray
+        If Glob.IpcData.ContainsKey(parId) Then
+            For Each nde As Integer In Glob.IpcData.GetNode(parId).ChildList.ToArray
                 If Not checkedNodes.Contains(nde) Then
                     checkedNodes.Add(nde)
                     AddChildNodes(nde)
@@ -460,7 +460,7 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     Private Sub CheckNodes()
         Dim checkedipcs As New Dictionary(Of Long, IPCSelect.IPCItem)
         For Each id As Integer In checkedNodes
-            checkedipcs.Add(id, ipcData.GetNode(id))
+            checkedipcs.Add(id, Glob.IpcData.GetNode(id))
         Next
         CheckMarkNodes(checkedipcs, 2)
     End Sub
@@ -497,7 +497,7 @@ Public Class FormTopIpc : Inherits SipSimpleForm
         Dim plist() As IPCSelect.IPCItem
         Dim dbg1 As Date = Date.Now
         Dim ts As TimeSpan
-        plist = ipcData.GetItemsByTerm(srchStr)
+        plist = Glob.IpcData.GetItemsByTerm(srchStr)
         ts = Date.Now - dbg1
         For Each ipc As IPCSelect.IPCItem In plist
 
@@ -528,10 +528,10 @@ Public Class FormTopIpc : Inherits SipSimpleForm
             ptLst.Add(i)
 
             While i <> 100000
-                If ipcData.GetNode(i) Is Nothing Then
+                If Glob.IpcData.GetNode(i) Is Nothing Then
                     Exit While
                 End If
-                i = ipcData.GetNode(i).ParId
+                i = Glob.IpcData.GetNode(i).ParId
                 ptLst.Add(i)
             End While
 
@@ -619,7 +619,7 @@ Public Class FormTopIpc : Inherits SipSimpleForm
             ' Iterates backwards so RemoveAt does not shift the entries still to be visited.
             For i As Integer = checkedNodes.Count - 1 To 0 Step -1
                 checkId = checkedNodes.Item(i)
-                If (Not (ipcData.GetNode(checkedNodes.Item(i)).Type And checkTyp) > 0) Then checkedNodes.RemoveAt(i)
+                If (Not (Glob.IpcData.GetNode(checkedNodes.Item(i)).Type And checkTyp) > 0) Then checkedNodes.RemoveAt(i)
             Next
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
@@ -637,14 +637,14 @@ Public Class FormTopIpc : Inherits SipSimpleForm
         Dim removeThis As Boolean = False
         For i As Integer = checkedNodes.Count - 1 To 0 Step -1
             nodeId = checkedNodes.Item(i)
-            parId = ipcData.GetNode(nodeId).ParId
+            parId = Glob.IpcData.GetNode(nodeId).ParId
             removeThis = False
             While parId > 10
                 If checkedNodes.Contains(parId) Then
                     removeThis = True
                     Exit While
                 Else
-                    parId = ipcData.GetNode(parId).ParId
+                    parId = Glob.IpcData.GetNode(parId).ParId
                 End If
             End While
             If removeThis Then checkedNodes.Remove(nodeId)
@@ -700,7 +700,7 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     Private Sub ShowMissingNodes(ByVal parNode As TreeNode)
         If parNode.IsExpanded = True Then
             Dim parId As Integer = Convert.ToInt32(parNode.Name)
-            Dim cIpc As IPCSelect.IPCItem = ipcData.GetNode(parId)
+            Dim cIpc As IPCSelect.IPCItem = Glob.IpcData.GetNode(parId)
             For Each id As Integer In cIpc.ChildList
 
                 ' Reconciles all children of parNode with the current filter. Repeating it for

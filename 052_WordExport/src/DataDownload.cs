@@ -14,6 +14,7 @@ using IxsaLix.Imaging;
 using System.Drawing.Imaging;
 using System.IO;
 using Document = DocDataDownload.Document;
+using ExtendedInterface = LngSelect.ExtendedInterface;
 
 namespace WordExport
 {
@@ -66,7 +67,10 @@ namespace WordExport
         {
             get
             {
-                return ExportData.GetOppositionDate(Published, CC, m_currentDocument.KD);
+                // The opposition rules stand in SipPatentMember.GetOpposition; its DateTime.MinValue
+                // (no opposition period) is given as "-", which Tables leaves out.
+                DateTime opp = SipPatentMember.GetOpposition(Published, CC, m_currentDocument.KD);
+                return opp == DateTime.MinValue ? "-" : opp.ToShortDateString();
             }
         }
  
@@ -270,7 +274,7 @@ namespace WordExport
             get
             {
                 System.Collections.ArrayList lst = new System.Collections.ArrayList();
-                SegmentValue sv = (SegmentValue)m_currentDocument.Values[DownloadParameter.Segments];
+                SegmentValue sv = (SegmentValue)m_currentDocument.Values[DownloadParameter.Segment];
                 // The loop stops one before the end, so the last entry of SgtList is never added.
                 for (int i = 0; i < sv.SgtList.Count-1; i++)
                 {
@@ -335,9 +339,9 @@ namespace WordExport
                     FullTextValue ftv = (FullTextValue)m_currentDocument.Values[DownloadParameter.Abstract];
                     TranslationValue tv = null;
 
-                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.TransInfoFull))
+                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.Translation))
                     {
-                        tv = (TranslationValue)m_currentDocument.Values[DownloadParameter.TransInfoFull];
+                        tv = (TranslationValue)m_currentDocument.Values[DownloadParameter.Translation];
                     }
 
                     // The machine translation is preferred when the text is empty or belongs to
@@ -375,18 +379,18 @@ namespace WordExport
         {
             get
             {
-                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Claim) || m_currentDocument.Values.ContainsKey(DownloadParameter.TransInfoFull))
+                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Claims) || m_currentDocument.Values.ContainsKey(DownloadParameter.Translation))
                 {
                     FullTextValue ftv = null;
                     TranslationValue tv = null;
 
-                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.Claim))
+                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.Claims))
                     {
-                        ftv = (FullTextValue)m_currentDocument.Values[DownloadParameter.Claim];
+                        ftv = (FullTextValue)m_currentDocument.Values[DownloadParameter.Claims];
                     }
-                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.TransInfoFull))
+                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.Translation))
                     {
-                        tv = (TranslationValue)m_currentDocument.Values[DownloadParameter.TransInfoFull];
+                        tv = (TranslationValue)m_currentDocument.Values[DownloadParameter.Translation];
                     }
                     // Without original claim text, only the first available translation can supply
                     // a claim.
@@ -430,18 +434,18 @@ namespace WordExport
         {
             get
             {
-                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Desc) || m_currentDocument.Values.ContainsKey(DownloadParameter.TransInfoFull))
+                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Description) || m_currentDocument.Values.ContainsKey(DownloadParameter.Translation))
                 {
                     FullTextValue ftv = null;
                     TranslationValue tv = null;
 
-                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.Desc))
+                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.Description))
                     {
-                        ftv = (FullTextValue)m_currentDocument.Values[DownloadParameter.Desc];
+                        ftv = (FullTextValue)m_currentDocument.Values[DownloadParameter.Description];
                     }
-                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.TransInfoFull))
+                    if (m_currentDocument.Values.ContainsKey(DownloadParameter.Translation))
                     {
-                        tv = (TranslationValue)m_currentDocument.Values[DownloadParameter.TransInfoFull];
+                        tv = (TranslationValue)m_currentDocument.Values[DownloadParameter.Translation];
                     }
                     if (ftv == null)
                     {
@@ -480,9 +484,9 @@ namespace WordExport
         {
             get
             {
-                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Bibilio))
+                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Biblio))
                 {
-                    BiblioValue bv = (BiblioValue)m_currentDocument.Values[DownloadParameter.Bibilio];
+                    BiblioValue bv = (BiblioValue)m_currentDocument.Values[DownloadParameter.Biblio];
                     // The numeric legal state is cast to LSType, so the output is the enum name. A
                     // value with no defined name prints as its number.
                     LSType ls = 0;
@@ -497,9 +501,9 @@ namespace WordExport
         {
             get
             {
-                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Bibilio))
+                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Biblio))
                 {
-                    BiblioValue bv = (BiblioValue)m_currentDocument.Values[DownloadParameter.Bibilio];
+                    BiblioValue bv = (BiblioValue)m_currentDocument.Values[DownloadParameter.Biblio];
                     return bv.Filed;
                 }
                 // DateTime.MinValue marks "no bibliographic data"; callers must treat it as
@@ -512,9 +516,9 @@ namespace WordExport
         {
             get
             {
-                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Bibilio))
+                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Biblio))
                 {
-                    BiblioValue bv = (BiblioValue)m_currentDocument.Values[DownloadParameter.Bibilio];
+                    BiblioValue bv = (BiblioValue)m_currentDocument.Values[DownloadParameter.Biblio];
                     return bv.Published;
                 }
                 return DateTime.MinValue;
@@ -571,7 +575,7 @@ namespace WordExport
                     IPCValue iv = (IPCValue)m_currentDocument.Values[DownloadParameter.IPC];
                     // Each stored id is resolved through IPCSelect to a full item. The result has
                     // the same length and order as the id list.
-                    Itf ipcItf = new IPCSelect.Itf();
+                    IPCSelect.Itf ipcItf = new IPCSelect.Itf();
                     IPCItem[] retList = new IPCItem[iv.List.Count];
                     for (int i = 0; i <= iv.List.Count - 1; i++)
                     {
@@ -594,11 +598,11 @@ namespace WordExport
         {
             get
             {
-                if (!m_currentDocument.Values.ContainsKey(DownloadParameter.CorporateAbstract))
+                if (!m_currentDocument.Values.ContainsKey(DownloadParameter.Comment))
                 {
                     return false;
                 }
-                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.CorporateAbstract];
+                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.Comment];
                 if (string.IsNullOrEmpty(cv.Comment))
                 {
                     return false;
@@ -611,7 +615,7 @@ namespace WordExport
         {
             get
             {
-                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.CorporateAbstract];
+                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.Comment];
                 return cv.Comment;
             }
         }
@@ -620,7 +624,7 @@ namespace WordExport
         {
             get
             {
-                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.CorporateAbstract];
+                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.Comment];
                 return cv.UsrName;
             }
         }
@@ -629,7 +633,7 @@ namespace WordExport
         {
             get
             {
-                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.CorporateAbstract];
+                CommentValue cv = (CommentValue)m_currentDocument.Values[DownloadParameter.Comment];
                 return cv.LMod;
             }
         }
@@ -906,9 +910,9 @@ namespace WordExport
             {
                 // try to download image if image was not exported to word document, e.g. only family member info pictures shall be exported
                 // if this wasn't availible, there aren't any images availible for this document
-                if (m_currentDocument.Values.ContainsKey(DownloadParameter.DocFigure))
+                if (m_currentDocument.Values.ContainsKey(DownloadParameter.Image))
                 {
-                    ImageValue ifv = (ImageValue)m_currentDocument.Values[DownloadParameter.DocFigure];
+                    ImageValue ifv = (ImageValue)m_currentDocument.Values[DownloadParameter.Image];
                     srcImage = ifv.Image;
                 }
                 else
@@ -974,11 +978,11 @@ namespace WordExport
             {
                 DownloadParameter tmpDp = 0;
                 tmpDp |= DownloadParameter.Title;
-                tmpDp |= DownloadParameter.TransInfoFull;
-                tmpDp |= DownloadParameter.Bibilio;
+                tmpDp |= DownloadParameter.Translation;
+                tmpDp |= DownloadParameter.Biblio;
                 if (Options.Word.exportFields.Length  > 0)
                 {
-                    tmpDp |= DownloadParameter.AddFields;
+                    tmpDp |= DownloadParameter.AddFldVal;
                 }
                 tmpDp |= DownloadParameter.Family;
 
@@ -986,15 +990,15 @@ namespace WordExport
                 if (Options.Word.ExportAbstract | Options.Word.ExportClaims)
                 {
                     tmpDp |= DownloadParameter.Abstract;
-                    tmpDp |= DownloadParameter.Claim;
+                    tmpDp |= DownloadParameter.Claims;
                 }
                 if (Options.Word.ExportDescription)
                 {
-                    tmpDp |= DownloadParameter.Desc;
+                    tmpDp |= DownloadParameter.Description;
                 }
                 if (Options.Word.ExportFigures | Options.Word.ExportImage)
                 {
-                    tmpDp |= DownloadParameter.DocFigure;
+                    tmpDp |= DownloadParameter.Image;
                 }
                 if (Options.Word.ExportApplicants)
                 {
@@ -1006,15 +1010,15 @@ namespace WordExport
                 }
                 if (Options.Word.ExportCorporateAbstract)
                 {
-                    tmpDp |= DownloadParameter.CorporateAbstract;
+                    tmpDp |= DownloadParameter.Comment;
                 }
                 if (Options.Word.ExportDocumentComment)
                 {
-                    tmpDp |= DownloadParameter.DocumentComments;
+                    tmpDp |= DownloadParameter.DocCmtStat;
                 }
                 if (Options.Word.ExportSegment)
                 {
-                    tmpDp |= DownloadParameter.Segments;
+                    tmpDp |= DownloadParameter.Segment;
                 }
                 if (Options.Word.ExportIpc || Options.Word.ExportCpc)
                 {

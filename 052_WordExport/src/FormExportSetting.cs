@@ -10,7 +10,7 @@ using Microsoft.VisualBasic;
 using BELTETO.TextHighlighting;
 
 using IxsaLix.Types;
-using IxsaLix.Data.XML;
+using static IxsaLix.Data.XML;
 using IxsaLix.Diagnostics;
 
 using LngSelect;

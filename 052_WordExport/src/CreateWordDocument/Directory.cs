@@ -89,15 +89,15 @@ namespace WordExport.CreateWordDocument
                 //<Field Directory>
                 var m_run = new Run(
                                 RunProps(),
-                                new FieldChar[] { new FieldChar() { FieldCharType = FieldCharValues.Begin } });
+                                new FieldChar() { FieldCharType = FieldCharValues.Begin });
 
                 var m_cmds = new Run(
                                 RunProps(),
-                                new FieldCode[] { new FieldCode() { Space = SpaceProcessingModeValues.Preserve, Text = " TOC \\o \"1-1\" \\h \\z \\u " } });
+                                new FieldCode() { Space = SpaceProcessingModeValues.Preserve, Text = " TOC \\o \"1-1\" \\h \\z \\u " });
 
                 var m_end = new Run(
                                 RunProps(),
-                                new FieldChar[] { new FieldChar() { FieldCharType = FieldCharValues.Separate } });
+                                new FieldChar() { FieldCharType = FieldCharValues.Separate });
                 //</Field Directory>
 
                 lstPara.Append(m_run);

@@ -8,15 +8,15 @@ using O = DocumentFormat.OpenXml.Vml.Office;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Wordprocessing;
-using WordExport.HandleLinks;
+using WordExport.CreateWordDocument;
 using SipServerComm;
 using System.Windows.Forms;
 using System.Drawing;
-using DocData;
+using WordExport;
 using System.Drawing.Imaging;
 using LngSelect;
-using WordStrings = SIPEmaWordAddIn.Resources.Resource1;
-using SIPEmaWordAddIn.CreateWordDocument;
+// using WordStrings = SIPEmaWordAddIn.Resources.Resource1;
+using WordExport.CreateWordDocument;
 
 namespace WordExport.CreateWordDocument
 {

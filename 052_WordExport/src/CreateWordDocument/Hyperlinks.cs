@@ -10,13 +10,13 @@ using DocumentFormat.OpenXml.Wordprocessing;
 using DocumentFormat.OpenXml.Office2010.Word;
 using CDoc = DocumentFormat.OpenXml.CustomProperties;
 using Bibliography = DocumentFormat.OpenXml.Office2010.CustomUI;
-using ImageStampControl;
+// using ImageStampControl;
 using System.Drawing;
 using System.Security;
-using SIP.ImageProcess;
-using SipPictureControl;
-using Zaltetro.ImageSelect;
-using IPicCtrl;
+// using SIP.ImageProcess;
+// using SipPictureControl;
+// using Zaltetro.ImageSelect;
+// using IPicCtrl;
 
 
 namespace WordExport.CreateWordDocument

@@ -29,6 +29,7 @@ namespace WordExport.CreateWordDocument
     using NonVisualPictureDrawingProperties = DocumentFormat.OpenXml.Drawing.Pictures.NonVisualPictureDrawingProperties;
     using BlipFill = DocumentFormat.OpenXml.Drawing.Pictures.BlipFill;
     using ShapeProperties = DocumentFormat.OpenXml.Drawing.Pictures.ShapeProperties;
+    using Anchor = DocumentFormat.OpenXml.Drawing.Wordprocessing.Anchor;
 
     internal class Pictures
     {

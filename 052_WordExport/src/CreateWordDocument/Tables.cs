@@ -10,10 +10,10 @@ using DocumentFormat.OpenXml.Math;
 using IPCSelect;
 using DocumentFormat.OpenXml.Drawing.Wordprocessing;
 using Word = DocumentFormat.OpenXml.Wordprocessing;
-using WordStrings = ComControls.WordStrings;
+// using WordStrings = ComControls.WordStrings;
 using SipImage = System.Drawing.Imaging;
 using Pic = DocumentFormat.OpenXml.Drawing.Pictures;
-using DocData = DocDataDownload.DataDownload;
+using DocData = WordExport.DataDownload;
 using SipComm = SipServerComm;
 
 namespace WordExport.CreateWordDocument

@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Wordprocessing;
@@ -37,10 +38,13 @@ namespace WordExport.CreateWordDocument
 					//Get a reference to the Document object
 					Document doc = mainPart.Document;
 
-					// Build new 
-					doc.Append(
-						 fullDocument.GetFullDocument(dsRead, mainPart)
-					);
+					// Build new: a document holds one body, so the generated paragraphs and tables go
+					// into the template's body, before its closing section properties.
+					SectionProperties templSect = doc.Body.GetFirstChild<SectionProperties>();
+					foreach (OpenXmlElement e in fullDocument.GetFullDocument(dsRead, mainPart).Elements().ToList())
+					{
+						doc.Body.InsertBefore(e.CloneNode(true), templSect);
+					}
 
 					//Save the main document
 					mainPart.Document.Save();

@@ -12,7 +12,7 @@ namespace WordExport.CreateWordDocument
     /// </summary>
     public class WDExport
     {
-        public void CreateWordDocument(string filepath, DocDataDownload.DataDownload dsRead)
+        public void CreateWordDocument(string filepath, DataDownload dsRead)
         {
             try
             {
