@@ -4,8 +4,17 @@ Imports SipServerComm
 ''' <summary>
 ''' The client's start, in place of the main program that hosted the parts (absent): it reads the
 ''' options, logs the saved user in at the central server, hands the user-data procedures to the
-''' user server in this process and opens the screen that the first argument names.
+''' user server in this process and opens the screen that the first argument names (ids as comma
+''' lists; a document as cc,docNo,kd):
 '''   Start.exe PatentView docId memId
+'''   Start.exe SegmentTree | Options | OptionDialog | AutoAppClass [dbFile]
+'''   Start.exe TopApplicants svrTabId [True] | TopIpc svrTabId | TopCpc svrTabId
+'''   Start.exe Analyse CountriesPerYear|ApplicantsPerYear|Segments|Evaluation|Classification svrTabId startYear endYear [segment or tree id]
+'''   Start.exe ExcelExport docIds memIds | WordExport docIds memIds | PdfExport document...
+'''   Start.exe ImageDownload cacheFolder document...
+'''   Start.exe CommentMerge pwDbPath | FieldHistory dbPath fieldId docId
+'''   Start.exe FulltextViewer title abstract claims description | QueryEditor query
+'''   Start.exe SearchConverter cSearchDb searchId | QuickXml xmlFile dbPath
 ''' </summary>
 Public Module Program
 
@@ -18,9 +27,60 @@ Public Module Program
         Dim screen As Form = Nothing
         Select Case args(0)
             Case "PatentView" : screen = OpenPatentView(args)
+            Case "SegmentTree" : screen = New SipServerTree.Itf(meUser, ServerUserOptions.UserOptions, Nothing).CreateTree(False, 1)
+            Case "Options" : Call New InavOptionsUi.FormOptions() With {.IsPortable = LicenceInfo.LicenceInfo.IsPortable, .ServerNetworkOptions = New ServerNetworkOptions(meUser.Id)}.ShowDialog(Nothing)
+            Case "OptionDialog" : Call New BELTETO.Options.OptionDialog().ShowDialog()
+            Case "CommentMerge" : Call New InCmt.CommentMerger().Merge(meUser.Id, args(1), "")
+            Case "TopApplicants" : Call New TopApplicants.Itf(Nothing).start(meUser, CLng(args(1)), args.Length > 2 AndAlso CBool(args(2))) : screen = OpenedForm()
+            Case "TopIpc" : Call New TopIpcClasses.Itf(Nothing, meUser).CreateIpcLst(CLng(args(1)), 100) : screen = OpenedForm()
+            Case "TopCpc" : Call New TopIpcClasses.Itf(Nothing, meUser).CreateCpcLst(CLng(args(1)), 100) : screen = OpenedForm()
+            Case "Analyse" : screen = OpenAnalyse(args)
+            Case "ExcelExport" : Call New InExport.ExcelExportStarter().Export(Ids(args(1)), MemIds(args(2)), meUser)
+            Case "PdfExport" : Call New InExport.PdfExportStarter().Export(Members(args), meUser.Id)
+            Case "WordExport" : Dim we As New WordExport.FormExportSetting : WordExport.FormExportSetting.g_WordExportDlg = we : we.SetDocIdsAndUsrId(Ids(args(1)), MemIds(args(2)), meUser) : screen = we
+            Case "ImageDownload" : OpenImageDownload(args)
+            Case "AutoAppClass" : CreateObject("AutoAppClass.AutoAppClassInterface").ShowAssTermMergeDlg(If(args.Length > 1, args(1), ""))
+            Case "FulltextViewer" : Dim ft As Object = CreateObject("BELTETO.FulltextViewer.Itf") : ft.SetText(args(1), args(2), args(3), args(4)) : ft.Show(False, True)
+            Case "QueryEditor" : Call New SyntaxHighlighting.Editor().ShowEditor(args(1)) : Console.WriteLine(args(1))
+            Case "FieldHistory" : Dim pf As New InPubField.Itf With {.DatabasePath = args(1)}, v As String = "" : pf.Init(meUser.Id) : If pf.GetPrevVersion(CLng(args(2)), CLng(args(3)), v) Then Console.WriteLine(v)
+            Case "SearchConverter" : Dim sc As New cSearchConverter.Itf : sc.Init(args(1)) : Array.ForEach(sc.ConvertSearch(CLng(args(2))).fields.GetSortedList, Sub(f) Console.WriteLine(f.xmlCond))
+            Case "QuickXml" : Dim qx As New QuickXml.Itf : qx.Init(args(2)) : Console.WriteLine(qx.XmlToDb(args(1)))
         End Select
+        If screen Is Nothing Then Return
+
+        ' A screen that only hides itself when closed ends the start too.
+        AddHandler screen.VisibleChanged, Sub() If Not screen.Visible Then Application.ExitThread()
         Application.Run(screen)
     End Sub
+
+    ''' <summary>
+    ''' The window that a part opened by itself (the last one opened).
+    ''' </summary>
+    Private Function OpenedForm() As Form
+        Return Application.OpenForms.Cast(Of Form).LastOrDefault()
+    End Function
+
+    Private Function Ids(ByVal lst As String) As Integer()
+        Return Array.ConvertAll(lst.Split(","c), Function(s) CInt(s))
+    End Function
+
+    Private Function MemIds(ByVal lst As String) As Long()
+        Return Array.ConvertAll(lst.Split(","c), Function(s) CLng(s))
+    End Function
+
+    ''' <summary>
+    ''' The documents cc,docNo,kd that follow the screen's name, and the empty last slot that the
+    ''' PDF export counts on.
+    ''' </summary>
+    Private Function Members(ByVal args() As String) As SipPatentMember()
+        Dim lst As New List(Of SipPatentMember)
+        For Each a As String In args.Skip(1)
+            Dim p() As String = a.Split(","c)
+            lst.Add(New SipPatentMember(0, 0, p(0), p(1), p(2)))
+        Next
+        lst.Add(Nothing)
+        Return lst.ToArray
+    End Function
 
     ''' <summary>
     ''' What the screens need: the options, the logged-in user and the user server.
@@ -51,7 +111,6 @@ Public Module Program
     Public Function OpenPatentView(ByVal args() As String) As Form
         mePatentView = New SipPatentView.Itf
         mePatentView.Init(meUser, ServerUserOptions.UserOptions)
-        AddHandler mePatentView.Form.VisibleChanged, Sub() If Not mePatentView.Visible Then Application.ExitThread()
         mePatentView.Form.Show()
 
         Dim vp As New SipPatentView.ViewParameter
@@ -83,6 +142,83 @@ Public Module Program
                 CommentHistory.frmComment.SetData(actPat.CC, actPat.DocNo, actPat.KD, "", actPat.DocId, actPat.MemId, actPat.FamId, meUser)
                 CommentHistory.frmComment.Show()
         End Select
+    End Sub
+
+#End Region
+
+#Region " Analyses "
+
+    Private meTopApplicants As TopApplicants.Itf = Nothing
+    Private meAnalyse As Object = Nothing
+
+    ''' <summary>
+    ''' The graphical analysis args(1) of the result set args(2) in the years args(3) to args(4).
+    ''' The analyses read the owner, user and result set that the top applicants' Itf keeps, so its
+    ''' list is opened first, as the client did.
+    ''' </summary>
+    Public Function OpenAnalyse(ByVal args() As String) As Form
+        meTopApplicants = New TopApplicants.Itf(Nothing)
+        meTopApplicants.start(meUser, CLng(args(2)), False)
+
+        Dim startYear As Short = CShort(args(3)), endYear As Short = CShort(args(4))
+        Dim dte As IxsaLix.Types.Analyse.AnalyseDate = IxsaLix.Types.Analyse.AnalyseDate.Published
+        Select Case args(1)
+            Case "CountriesPerYear"
+                Dim a As New SIPGraphicalAnalyse.TopCountriesPerYear : meAnalyse = a
+                a.Start(startYear, endYear, IxsaLix.Types.Analyse.CountryAnalise.eCC, False, dte, Nothing)
+            Case "ApplicantsPerYear"
+                Dim a As New TopApplicants.TopApplicantsPerYear : meAnalyse = a
+                a.Start(startYear, endYear, IxsaLix.Types.Analyse.ApplicantAnalise.IsAtt, False, dte, Nothing)
+            Case "Segments"
+                Dim a As New SIPGraphicalAnalyse.TopSegments : meAnalyse = a
+                a.Build(CLng(args(5)), startYear, endYear, False, False, dte)
+            Case "Evaluation"
+                Dim a As New SIPGraphicalAnalyse.TopEvaluation : meAnalyse = a
+                a.Start(CLng(args(5)), True, dte, Nothing, startYear, endYear)
+            Case "Classification"
+                Dim a As New SIPGraphicalAnalyse.TopClassification : meAnalyse = a
+                a.StartIpcPerYear(False, startYear, endYear, True, dte, 100, Nothing)
+        End Select
+        Return OpenedForm()
+    End Function
+
+#End Region
+
+#Region " ImageDownload "
+
+    Private meImageDownload As QualeVo.ComInterface = Nothing
+
+    ''' <summary>
+    ''' The image download (036's COM server) driven as its host did: the file cache in the folder
+    ''' args(1), the documents cc,docNo,kd that follow as its XML list, its window shown; this
+    ''' thread runs the message loop until the window is closed, then the server is ended.
+    ''' </summary>
+    Public Sub OpenImageDownload(ByVal args() As String)
+        meImageDownload = CType(CreateObject("QualeVo.ComInterface"), QualeVo.ComInterface)
+        meImageDownload.SetUserId(CInt(meUser.Id))
+        meImageDownload.setFlags(QualeVo.ComInterface.eFlags.OM_PUBLIC)
+        meImageDownload.setFolders("FILEBASED_TIF", args(1))
+
+        Dim lst As New QualeVo.Common.myXml
+        lst.AddTable("Docs")
+        For Each n As String In New String() {"cc", "docno", "kd", "events"}
+            lst.AddAttribute(n)
+        Next
+        For Each a As String In args.Skip(2)
+            Dim p() As String = a.Split(","c)
+            lst.AddNew()
+            lst.SetValue("cc", p(0))
+            lst.SetValue("docno", p(1))
+            lst.SetValue("kd", p(2))
+            lst.SetValue("events", "true")
+        Next
+        meImageDownload.startDwnld(lst.GetSource())
+
+        ' The window's close comes as an event from the server's event thread.
+        Dim host As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+        AddHandler meImageDownload.VB6IFFORMCLOSED, Sub() host.Post(Sub(s) Application.ExitThread(), Nothing)
+        Application.Run()
+        meImageDownload.exitNow(True)
     End Sub
 
 #End Region

@@ -2,7 +2,8 @@
 ' requests. The login gets a user made from the request's name, which stays logged in on the
 ' request's session; the session lookup (InGetUseridBySession) gets the id of that user. The option
 ' requests get empty option lists, a batch (request manager) gets one answer per request, and every
-' other procedure an empty well-formed result. The procedures the client hands to its intern server
+' other procedure an empty well-formed result, the root RN of the server's results that the parts
+' read (RN/topapp, RN/years...) with nothing in it. The procedures the client hands to its intern server
 ' never come here.
 Imports IxsaLix.Data.XML
 
@@ -37,7 +38,7 @@ Public Class Procedures
             Case InGetUseridBySession
                 Return SessionUser(xml)
             Case Else
-                Return New Manager().Source
+                Return "<RN/>"
         End Select
     End Function
 
