@@ -49,7 +49,7 @@ Public Class CreateRowsAndHeader
         ' A failure here stops further cells being appended, but the partly filled row is
         ' still returned.
         Try
-
+            m_colIdx = 0
             For Each cn As String In m_columnNameList
 
                 row.Append(
