@@ -9,20 +9,6 @@ Imports ApplicantClass2
 ''' </summary>
 Public Class ApplicantGroupTests
 
-    ''' <summary>An XML table as the server writes it: rows of values in the order of fields.</summary>
-    Friend Shared Sub AddTable(ByVal x As Manager, ByVal table As String, ByVal fields As String(), ByVal ParamArray rows As Object()())
-        x.AddTable(table)
-        For Each f As String In fields
-            x.AddField(f)
-        Next
-        For Each row As Object() In rows
-            x.AddNew()
-            For i As Integer = 0 To fields.Length - 1
-                x.ValStr(fields(i)) = CStr(row(i))
-            Next
-        Next
-    End Sub
-
     ''' <summary>
     ''' The user's group 1 "Pumps" (private); in result set 55 ACME CORP (atid 301), BETA AG (302,
     ''' already in group 1) and GAMMA SA (303); a new group gets id 9.
@@ -33,16 +19,16 @@ Public Class ApplicantGroupTests
         Dim x As New Manager
         Select Case r.ValNum("action")
             Case 15
-                AddTable(x, "groups", {"id", "name", "pms"}, New Object() {1, "Pumps", 0}, New Object() {2, "Valves", 0})
+                InternServer.AddTable(x, "groups", {"id", "name", "pms"}, New Object() {1, "Pumps", 0}, New Object() {2, "Valves", 0})
             Case 16
-                AddTable(x, "Terms", {"atid", "name", "cnt", "rcnt"}, New Object() {301, "ACME CORP", 40, 12}, New Object() {302, "BETA AG", 10, 3}, New Object() {303, "GAMMA SA", 7, 1})
-                AddTable(x, "relations", {"atid", "agid"}, New Object() {302, 1})
+                InternServer.AddTable(x, "Terms", {"atid", "name", "cnt", "rcnt"}, New Object() {301, "ACME CORP", 40, 12}, New Object() {302, "BETA AG", 10, 3}, New Object() {303, "GAMMA SA", 7, 1})
+                InternServer.AddTable(x, "relations", {"atid", "agid"}, New Object() {302, 1})
             Case 3
-                AddTable(x, "assgroup", {"id", "status"}, New Object() {9, "CREATED"})
+                InternServer.AddTable(x, "assgroup", {"id", "status"}, New Object() {9, "CREATED"})
             Case 7
-                AddTable(x, "status", {"status"}, New Object() {"OK"})
+                InternServer.AddTable(x, "status", {"status"}, New Object() {"OK"})
             Case 10
-                AddTable(x, "status", {"status"}, New Object() {"RENAMED"})
+                InternServer.AddTable(x, "status", {"status"}, New Object() {"RENAMED"})
         End Select
         Return x.Source
     End Function

@@ -151,38 +151,10 @@ Public Class TopListTests
 
 #Region "Top IPC and CPC"
 
-    Private Shared dataFileMade As Boolean
-
-    ''' <summary>
-    ''' The classification data beside the program (IPCSelect's file "IPC", built from an IpcSelect
-    ''' database): A01B 5/00 (IPC and CPC) and under it A01B 5/02 (CPC).
-    ''' </summary>
-    Private Shared Sub CreateIpcDataFile()
-        If dataFileMade Then Return
-        Dim dbPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "toplists_ipcselect.db")
-        If IO.File.Exists(dbPath) Then IO.File.Delete(dbPath)
-        Dim cn As New Connector
-        cn.CreateDb(dbPath)
-        cn.Execute("create table sgtterm (id integer, parid integer, txt text, c1 text, c2 text, c3 text, c4 text, c5 text, c6 text, c7 text, c8 text, " &
-                   "c9 text, c10 text, c11 text, c12 text, c13 text, c14 text, c15 text, isIpc integer, isEcla integer, isIco integer, isCPC integer)")
-        cn.Execute("insert into sgtterm values (100001, 100000, 'A HUMAN NECESSITIES', 'A','-','-','-','-','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100002, 100001, 'A01 AGRICULTURE', 'A','1','-','-','-','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100003, 100002, 'A01B SOIL WORKING', 'A','1','B','-','-','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100004, 100003, 'A01B 5/00  Ploughs with rolling non-driven tools', 'A','1','B','5','0','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100005, 100004, 'A01B 5/02  Ploughs with discs', 'A','1','B','5','2','-','-','-','-','-','-','-','-','-','-', 0,0,0,1)")
-        cn.Close()
-
-        Dim data As New IPCSelect.FileIPCData
-        data.OpenForWrite(AppDomain.CurrentDomain.BaseDirectory & "\IPC")
-        data.CreateList(dbPath)
-        data.CloseFile()
-        dataFileMade = True
-    End Sub
-
     ''' <summary>The top classes as the server lists them (topcls): class id, count, total.</summary>
     Private Shared Function ClsReply(ByVal ParamArray rows As Object()()) As String
         Dim x As New Manager
-        ApplicantGroupTests.AddTable(x, "topcls", {"clsid", "cnt", "maxcnt"}, rows)
+        InternServer.AddTable(x, "topcls", {"clsid", "cnt", "maxcnt"}, rows)
         Return x.Source
     End Function
 

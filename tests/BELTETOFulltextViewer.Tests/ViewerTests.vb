@@ -4,42 +4,18 @@ Imports Xunit
 
 ' The dialog's localised controls find the language database through Paths.ini beside the program
 ' (Application.StartupPath), which under the test host is the host's own folder. So each test runs
-' its scenario in a child process of this assembly (see Program.Main), started from the test's
+' its scenario in a child process of this assembly (see ScenarioHost), started from the test's
 ' output folder.
 Public Class ViewerTests
 
-    Private Shared Sub RunInHost(ByVal scenario As String)
-        ' CodeBase, not Location: the runner may run a shadow copy from elsewhere
-        Dim exe As String = New Uri(GetType(ViewerTests).Assembly.CodeBase).LocalPath
-        Dim psi As New ProcessStartInfo With {.UseShellExecute = False, .RedirectStandardOutput = True,
-                                              .RedirectStandardError = True,
-                                              .WorkingDirectory = IO.Path.GetDirectoryName(exe)}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then
-            psi.FileName = "mono"
-            psi.Arguments = """" & exe & """ " & scenario
-        Else
-            psi.FileName = exe
-            psi.Arguments = scenario
-        End If
-        Using p As Process = Process.Start(psi)
-            Dim err = p.StandardError.ReadToEndAsync()
-            Dim out As String = p.StandardOutput.ReadToEnd()
-            If Not p.WaitForExit(120000) Then
-                p.Kill()
-                Assert.True(False, "scenario did not end: " & scenario)
-            End If
-            Assert.True(p.ExitCode = 0, out & err.Result)
-        End Using
-    End Sub
-
     <Fact>
     Public Sub Show_HighlightsTheSynonymsAndJumpsBetweenSections()
-        RunInHost(NameOf(ViewerScenarios.HighlightsAndJumps))
+        RunInHost(GetType(ViewerScenarios), NameOf(ViewerScenarios.HighlightsAndJumps))
     End Sub
 
     <Fact>
     Public Sub Search_StepsThroughTheHits_AndTellsNoMatchOrNoTerm()
-        RunInHost(NameOf(ViewerScenarios.SearchInText))
+        RunInHost(GetType(ViewerScenarios), NameOf(ViewerScenarios.SearchInText))
     End Sub
 
 End Class

@@ -11,7 +11,8 @@ Public Class CommentTests
 
     Private ReadOnly comments As New List(Of String())
 
-    Private Function Answer(ByVal procNo As Integer, ByVal req As Manager) As String
+    Private Function Answer(ByVal procNo As Integer, ByVal xml As String) As String
+        Dim req As New Manager(xml)
         Dim x As New Manager
         Select Case procNo
             Case ServerObject.Type.InDocComment
@@ -41,11 +42,6 @@ Public Class CommentTests
         Return x.Source
     End Function
 
-    ''' <summary>A click on one of the dialog's buttons (IxsaLix's SipSimpleButton, a panel).</summary>
-    Private Shared Sub ClickButton(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
-    End Sub
-
     <Fact>
     Public Sub CommentIsAddedWithAStatusAndTheHistoryShown()
         InternServer.Register(AddressOf Answer, CInt(ServerObject.Type.InDocComment), CInt(ServerObject.Type.InCmt),
@@ -58,15 +54,15 @@ Public Class CommentTests
 
         Dim stat As IxsaLix.Controls.SipDropDownButton = f.Controls.Find("cmboBoxStat", True)(0)
         Dim note As IxsaLix.Controls.SipFlatTextBox = f.Controls.Find("rTxtBxAbst", True)(0)
-        Assert.True(InternServer.WaitFor(Function() stat.Items.Count = 2 AndAlso note.Text = "Watch this family"))
+        InternServer.WaitFor(Function() stat.Items.Count = 2 AndAlso note.Text = "Watch this family")
         Dim fields As DataGridView = f.Controls.Find("addFldTab", True)(0).Controls(0)
         Assert.Equal("Priority", fields.Columns(0).HeaderText)
         Assert.Equal("high", fields.Rows(0).Cells(0).Value)
 
-        ClickButton(f.Controls.Find("cmdNewCmt", True)(0))
+        InternServer.ClickControl(f.Controls.Find("cmdNewCmt", True)(0))
         stat.SelectItem(stat.Items(1))
         CType(f.Controls.Find("rTxtBxCmt", True)(0), IxsaLix.Controls.SipFlatTextBox).Text = "Claims checked"
-        ClickButton(f.Controls.Find("cmdSveCmt", True)(0))
+        InternServer.ClickControl(f.Controls.Find("cmdSveCmt", True)(0))
 
         Assert.Equal({"2", "Claims checked"}, comments(0))
         Dim lst As IxsaLix.Controls.SipExtendedView = f.Controls.Find("dataGridVwPatCmt", True)(0)

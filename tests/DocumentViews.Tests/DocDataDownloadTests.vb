@@ -14,7 +14,8 @@ Public Class DocDataDownloadTests
     ''' The server's reply: title, applicants and bibliographic data of document 501, the one
     ''' document it knows; the tables stay empty for any other.
     ''' </summary>
-    Private Shared Function Reply(ByVal req As Manager) As String
+    Private Shared Function Reply(ByVal xml As String) As String
+        Dim req As New Manager(xml)
         Dim x As New Manager
         Dim known As Boolean = InternServer.Value(req, "titleLst", "docId") = "501"
         InternServer.AddTable(x, "Title", {"docId", "title", "orgCC", "orgDocNo", "orgKd", "orgLg"}, If(known, {New Object() {"501", "Pump &amp; valve", "EP", "1234567", "A1", "en"}}, {}))

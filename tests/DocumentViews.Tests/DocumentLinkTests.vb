@@ -15,7 +15,8 @@ Public Class DocumentLinkTests
     Private ReadOnly links As New List(Of Link) From {New Link With {.Id = 1, .DocId = 501, .Title = "Report", .Href = "https://example.org/report", .Info = "first"}}
 
     ''' <summary>The link procedure as the server serves it (view 2, add 3, delete 5).</summary>
-    Private Function Answer(ByVal procNo As Integer, ByVal req As Manager) As String
+    Private Function Answer(ByVal procNo As Integer, ByVal xml As String) As String
+        Dim req As New Manager(xml)
         If procNo <> ServerObject.Type.SBODocumentLink Then Return New Manager().Source
         Dim shown As IEnumerable(Of Link) = Nothing
         Select Case CInt(InternServer.Value(req, "info", "action"))

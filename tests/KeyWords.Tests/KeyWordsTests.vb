@@ -1,9 +1,5 @@
 Imports IxsaLix.Data.XML
-Imports MessageCompClient
 Imports DocDataDownload
-
-' The keyword dialog, the options and SipServerComm are process-wide, so the tests run one after another.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' 025: the keyword dialog as 037 opens it (KeyWords.Itf.SetText, then ShowDialog), the stemmers
@@ -75,14 +71,14 @@ Public Class KeyWordsTests
     ''' </summary>
     <Fact>
     Public Sub FullTextLoaderFeedsTheWordsOfSeveralDocuments()
-        Register(Function(req)
-                     Dim x As New Manager
-                     AddTable(x, "Title", "title", {"501", "Pumpe mit Ventilen", "de"}, {"502", "Valve", "en"})
-                     AddTable(x, "Abstract", "abst", {"501", "Die Pumpen", "de"})
-                     AddTable(x, "Claims", "clm", {"502", "Valves and pumps", "en"})
-                     AddTable(x, "Description", "dsc")
-                     Return x.Source
-                 End Function)
+        InternServer.Register(Function(p, req)
+                                  Dim x As New Manager
+                                  AddTable(x, "Title", "title", {"501", "Pumpe mit Ventilen", "de"}, {"502", "Valve", "en"})
+                                  AddTable(x, "Abstract", "abst", {"501", "Die Pumpen", "de"})
+                                  AddTable(x, "Claims", "clm", {"502", "Valves and pumps", "en"})
+                                  AddTable(x, "Description", "dsc")
+                                  Return x.Source
+                              End Function, SipServerComm.ServerObject.Type.C_DATADOWNLOAD)
         Dim loader As New FullTextLoader({501, 502}, New IxsaLix.Types.User(7, "tester"), "en")
         loader.Download()
 
@@ -117,30 +113,6 @@ Public Class KeyWordsTests
         Assert.Empty(Application.OpenForms.OfType(Of WordCountDialog)())
         Assert.False(Itf.Visible)
     End Sub
-
-    ''' <summary>
-    ''' Answers SipServerComm's data download (process C_DATADOWNLOAD) with reply, as the server would.
-    ''' </summary>
-    Private Shared Sub Register(ByVal reply As Func(Of Manager, String))
-        ' SipServerComm reads the proxy settings from config.ini before its first request; a
-        ' portable run keeps it beside the program.
-        LicenceInfo.LicenceInfo.IsPortable = True
-        Dim configFile As String = Application.StartupPath & "\config.ini"
-        If Not IO.File.Exists(configFile) Then IO.File.WriteAllText(configFile, "[Client]" & vbCrLf & "Hostname=127.0.0.1" & vbCrLf)
-        SipServerComm.SimpleInterface.SetInternServerServices({CInt(SipServerComm.ServerObject.Type.C_DATADOWNLOAD)})
-        SipServerComm.SimpleInterface.SetInternServerObject(New Server With {.Reply = reply})
-    End Sub
-
-    Private Class Server
-        Implements IMessageComp
-        Public Reply As Func(Of Manager, String)
-
-        Public Function ExecuteProcess(ByVal procNo As Integer, ByVal inXML As String) As MessageCompResponse Implements IMessageComp.ExecuteProcess
-            Return New MessageCompResponse With {.ReturnStr = Reply(New Manager(inXML))}
-        End Function
-
-        Public Property UserId As Integer Implements IMessageComp.UserId
-    End Class
 
     ''' <summary>A full-text reply table: a row of docId, text and orgLg for each document.</summary>
     Private Shared Sub AddTable(ByVal x As Manager, ByVal table As String, ByVal field As String, ByVal ParamArray rows As String()())

@@ -78,7 +78,7 @@ Public Class MessageCompTests
     <Fact>
     Public Sub WcfClient_ServerNotReachable_Throws()
         Dim wcfMngr As New WcfClient.WcfManager
-        fixture.Tools.SetIniVal("config.ini", "Client", "WcfPort", ServerFixture.FreePort(), fixture.ConfigPath)
+        fixture.Tools.SetIniVal("config.ini", "Client", "WcfPort", FreePort(), fixture.ConfigPath)
         Try
             wcfMngr.GetProxyObj(True, False)
             MsgCompClient.Session.snStr = "20240101000000SESSN1"

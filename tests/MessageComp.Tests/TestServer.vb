@@ -1,7 +1,4 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.ServiceModel
-Imports System.Threading
 
 ''' <summary>
 ''' The message server for the tests, on 127.0.0.1: serves the contract Itf the way the client
@@ -107,46 +104,6 @@ Public Class TestMsgServer
 End Class
 
 ''' <summary>
-''' The HTTP proxy that config.ini names for the tests (127.0.0.1): answers every request with
-''' "msg:", what the status files (downMsg.txt) hold when the server has no message.
-''' </summary>
-Public Class TestHttpProxy
-    Implements IDisposable
-
-    Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 0)
-    Public ReadOnly Port As Integer
-
-    Public Sub New()
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, IPEndPoint).Port
-        Dim th As New Thread(AddressOf Serve)
-        th.IsBackground = True
-        th.Start()
-    End Sub
-
-    Private Sub Serve()
-        Try
-            While True
-                Using client As TcpClient = listener.AcceptTcpClient()
-                    Dim strm As NetworkStream = client.GetStream()
-                    Dim reader As New IO.StreamReader(strm)
-                    While reader.ReadLine() <> ""
-                    End While
-                    Dim reply As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 4" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & "msg:")
-                    strm.Write(reply, 0, reply.Length)
-                End Using
-            End While
-        Catch ex As Exception
-        End Try
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        listener.Stop()
-    End Sub
-
-End Class
-
-''' <summary>
 ''' A fresh config.ini where the client looks for it (Tools.GetConfigPath) that points the client
 ''' at this machine: Hostname 127.0.0.1, WcfPort the test server's, the proxy TestHttpProxy. The
 ''' client's stored keys and session are cleared.
@@ -179,27 +136,6 @@ Public Class ServerFixture
         host.AddServiceEndpoint(GetType(MsgCompWCFSvc.Itf), binding, "")
         host.Open()
     End Sub
-
-    ''' <summary>
-    ''' Sets the registry value DataPath, where the options component (INavOptions.Interface) reads
-    ''' the data folder, and returns the value it had; Nothing removes it again.
-    ''' </summary>
-    Public Shared Function SetDataPath(ByVal path As Object) As Object
-        Const keyName As String = "Software\ValteTor\InventionNavigator"
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyName)
-        SetDataPath = key.GetValue("DataPath")
-        If path IsNot Nothing Then key.SetValue("DataPath", path) Else key.DeleteValue("DataPath", False)
-        Dim isEmpty As Boolean = key.ValueCount = 0 AndAlso key.SubKeyCount = 0
-        key.Close()
-        If isEmpty Then Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(keyName, False)
-    End Function
-
-    Public Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         host.Close()

@@ -53,28 +53,8 @@ Public Class CommentTests
         Return val
     End Function
 
-    ''' <summary>An XML table as the server writes it: rows of values in the order of fields.</summary>
-    Private Shared Sub AddTable(ByVal x As Manager, ByVal table As String, ByVal fields As String(), ByVal ParamArray rows As Object()())
-        x.AddTable(table)
-        For Each f As String In fields
-            x.AddField(f)
-        Next
-        For Each row As Object() In rows
-            x.AddNew()
-            For i As Integer = 0 To fields.Length - 1
-                If TypeOf row(i) Is Date Then
-                    x.ValDate(fields(i)) = CDate(row(i))
-                Else
-                    x.ValStr(fields(i)) = CStr(row(i))
-                End If
-            Next
-        Next
-    End Sub
-
     Private Shared Function Request(ByVal xml As String, ByVal table As String, ByVal field As String) As String
-        Dim x As New Manager(xml)
-        If Not x.SetTable(table) OrElse x.EOF Then Return Nothing
-        Return x.ValStr(field)
+        Return InternServer.Value(New Manager(xml), table, field)
     End Function
 
     <Fact>
@@ -85,10 +65,10 @@ Public Class CommentTests
                 Dim x As New Manager
                 If Request(req, "info", "getnewcmt") = "true" Then
                     ' the members whose comments changed since lstacc, and the server's new time
-                    AddTable(x, "result", {"lstacc"}, New Object() {"20240301120000"})
-                    AddTable(x, "cmtlst", {"memid"}, New Object() {"101"})
+                    InternServer.AddTable(x, "result", {"lstacc"}, New Object() {"20240301120000"})
+                    InternServer.AddTable(x, "cmtlst", {"memid"}, New Object() {"101"})
                 Else
-                    AddTable(x, "cmtlst", {"memid", "cmt", "lmod", "lmodusr"}, New Object() {"101", "server note", #3/1/2024 11:00:00 AM#, "5"})
+                    InternServer.AddTable(x, "cmtlst", {"memid", "cmt", "lmod", "lmodusr"}, New Object() {"101", "server note", #3/1/2024 11:00:00 AM#, "5"})
                 End If
                 Return x.Source
             End Function, CInt(ServerObject.Type.newComments))
@@ -122,7 +102,7 @@ Public Class CommentTests
         Dim svr As InternServer = InternServer.Register(
             Function(procNo, req)
                 Dim x As New Manager
-                AddTable(x, "info", {"famid", "lmodtme", "lmodusr"}, New Object() {"12", #3/5/2024 9:30:00 AM#, "7"})
+                InternServer.AddTable(x, "info", {"famid", "lmodtme", "lmodusr"}, New Object() {"12", #3/5/2024 9:30:00 AM#, "7"})
                 Return x.Source
             End Function, CInt(ServerObject.Type.Member))
 
@@ -152,8 +132,8 @@ Public Class CommentTests
         Dim svr As InternServer = InternServer.Register(
             Function(procNo, req)
                 Dim x As New Manager
-                AddTable(x, "svrCmt", {"memId", "lMod", "usrNme", "cmt"}, New Object() {"101", #3/1/2024 11:00:00 AM#, "anna", "server note"})
-                AddTable(x, "lockCmt", {"memid", "lockusrnme", "email"}, New Object() {"102", "bert", "bert@example.org"})
+                InternServer.AddTable(x, "svrCmt", {"memId", "lMod", "usrNme", "cmt"}, New Object() {"101", #3/1/2024 11:00:00 AM#, "anna", "server note"})
+                InternServer.AddTable(x, "lockCmt", {"memid", "lockusrnme", "email"}, New Object() {"102", "bert", "bert@example.org"})
                 Return x.Source
             End Function, CInt(ServerObject.Type.comments))
 
@@ -206,8 +186,8 @@ Public Class CommentTests
         cn.Execute("insert into netCmt values (13, 103, 'c', '2024-01-15 08:00:00', '2024-01-15 08:00:00', 0)")
         cn.Close()
         Dim reply As New Manager
-        AddTable(reply, "svrCmt", {"memId", "lMod", "usrNme", "cmt"}, New Object() {"101", #3/1/2024#, "anna", "a2"},
-                 New Object() {"102", #3/1/2024#, "anna", "b2"}, New Object() {"103", #3/1/2024#, "anna", "c2"})
+        InternServer.AddTable(reply, "svrCmt", {"memId", "lMod", "usrNme", "cmt"}, New Object() {"101", #3/1/2024#, "anna", "a2"},
+                              New Object() {"102", #3/1/2024#, "anna", "b2"}, New Object() {"103", #3/1/2024#, "anna", "c2"})
 
         Dim answers As New Queue(Of String)({"btnLater", "btnStop"})
         Dim shown As Integer = 0

@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports IxsaLix.Data.XML
 Imports SipServerComm
 
@@ -20,39 +18,9 @@ Public Class OptionsTests
         Return x.Source
     End Function
 
-    ''' <summary>A proxy on this machine that answers every request with 200.</summary>
-    Private Shared Function StartProxy() As TcpListener
-        Dim proxy As New TcpListener(IPAddress.Loopback, 0)
-        proxy.Start()
-        Dim t As New System.Threading.Thread(
-            Sub()
-                Try
-                    While True
-                        Using client As TcpClient = proxy.AcceptTcpClient()
-                            Dim strm As NetworkStream = client.GetStream()
-                            Dim reader As New IO.StreamReader(strm)
-                            While reader.ReadLine() <> ""
-                            End While
-                            Dim reply As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 4" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & "msg:")
-                            strm.Write(reply, 0, reply.Length)
-                        End Using
-                    End While
-                Catch ex As Exception
-                End Try
-            End Sub)
-        t.IsBackground = True
-        t.Start()
-        Return proxy
-    End Function
-
     Private Shared Function Find(ByVal f As Form, ByVal name As String) As Control
         Return f.Controls.Find(name, True)(0)
     End Function
-
-    ''' <summary>A click on one of the dialog's buttons (IxsaLix's SipSimpleButton, a panel).</summary>
-    Private Shared Sub ClickButton(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
-    End Sub
 
     ''' <summary>
     ''' Opens the dialog as the client does after its login, with the German language and no proxy
@@ -93,8 +61,8 @@ Public Class OptionsTests
 
     <Fact>
     Public Sub LanguageAndProxyAreChangedAndSaved()
-        Dim proxy As TcpListener = StartProxy()
-        Dim port As Integer = CType(proxy.LocalEndpoint, IPEndPoint).Port
+        Dim proxy As New TestHttpProxy
+        Dim port As Integer = proxy.Port
         Dim status As String = ""
         Dim svr As InternServer = Nothing, restartAsked As Boolean
         Try
@@ -103,9 +71,9 @@ Public Class OptionsTests
                     CType(Find(f, "optLngEnglish"), RadioButton).Checked = True
                     Find(f, "txtProxyAdr").Text = "127.0.0.1"
                     Find(f, "txtProxyPort").Text = port.ToString()
-                    ClickButton(Find(f, "btnTestPrxy"))
+                    InternServer.ClickControl(Find(f, "btnTestPrxy"))
                     status = Find(f, "lblStat").Text
-                    ClickButton(Find(f, "btnOK"))
+                    InternServer.ClickControl(Find(f, "btnOK"))
                 End Sub, svr, restartAsked)
 
             Assert.Equal(DialogResult.OK, res)
@@ -122,7 +90,7 @@ Public Class OptionsTests
             Assert.Equal(15, upload.ValNum("action"))
             Assert.Contains("internserveroption", svr.Requests.Last())
         Finally
-            proxy.Stop()
+            proxy.Dispose()
         End Try
     End Sub
 
@@ -131,10 +99,7 @@ Public Class OptionsTests
     ''' </summary>
     <Fact>
     Public Sub FailedProxyTestSavesNothing()
-        Dim closed As New TcpListener(IPAddress.Loopback, 0)
-        closed.Start()
-        Dim port As Integer = CType(closed.LocalEndpoint, IPEndPoint).Port
-        closed.Stop()
+        Dim port As Integer = FreePort()
         Dim status As String = "", okEnabled As Boolean = True
         Dim svr As InternServer = Nothing, restartAsked As Boolean
 
@@ -142,7 +107,7 @@ Public Class OptionsTests
             Sub(f)
                 Find(f, "txtProxyAdr").Text = "127.0.0.1"
                 Find(f, "txtProxyPort").Text = port.ToString()
-                ClickButton(Find(f, "btnTestPrxy"))
+                InternServer.ClickControl(Find(f, "btnTestPrxy"))
                 status = Find(f, "lblStat").Text
                 okEnabled = Find(f, "btnOK").Enabled
             End Sub, svr, restartAsked)

@@ -1,8 +1,5 @@
-Imports MessageCompClient
 Imports IxsaLix.Data.XML
 Imports SIP.ImageServerInterface
-
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' Plays the host of the COM server: a thread with a message loop on which ComInterface is created
@@ -11,7 +8,7 @@ Imports SIP.ImageServerInterface
 ''' object. The file cache is a new folder.
 ''' </summary>
 Public Class HostFixture
-    Implements IDisposable, IMessageComp
+    Implements IDisposable
 
     Public ReadOnly Url As String
     Public Server As PatDownloadServer
@@ -29,13 +26,7 @@ Public Class HostFixture
         l.Stop()
         StartServer()
 
-        ' SipServerComm reads the proxy settings from config.ini before its first request; a
-        ' portable run keeps it beside the program.
-        LicenceInfo.LicenceInfo.IsPortable = True
-        Dim configFile As String = Application.StartupPath & "\config.ini"
-        If Not IO.File.Exists(configFile) Then IO.File.WriteAllText(configFile, "[Client]" & vbCrLf & "Hostname=127.0.0.1" & vbCrLf)
-        SipServerComm.SimpleInterface.SetInternServerServices(New Integer() {SipServerComm.ServerObject.Type.SBOUserOptions, SipServerComm.ServerObject.Type.SBONetworkOptions})
-        SipServerComm.SimpleInterface.SetInternServerObject(Me)
+        InternServer.Register(Function(p, req) OptionList(), SipServerComm.ServerObject.Type.SBOUserOptions, SipServerComm.ServerObject.Type.SBONetworkOptions)
 
         CacheFolder = IO.Path.Combine(IO.Path.GetTempPath(), "qualevo_cache_" & Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(CacheFolder)
@@ -121,7 +112,7 @@ Public Class HostFixture
     End Function
 
     ''' <summary>The option requests of SipServerComm (user and network options).</summary>
-    Public Function ExecuteProcess(ByVal procNo As Integer, ByVal inXML As String) As MessageCompResponse Implements IMessageComp.ExecuteProcess
+    Private Function OptionList() As String
         Dim res As New Manager()
         res.AddTable("optionList")
         res.AddField("name")
@@ -135,12 +126,8 @@ Public Class HostFixture
         res.ValStr("name") = "PatDownloadURL"
         res.ValNum("type") = 4
         res.ValStr("value") = Url
-        Dim r As New MessageCompResponse
-        r.ReturnStr = res.Source
-        Return r
+        Return res.Source
     End Function
-
-    Public Property UserId As Integer Implements IMessageComp.UserId
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Host(Sub() Com.exitNow(True))

@@ -63,20 +63,6 @@ Public Class TreeFixture
         db.Close()
     End Sub
 
-    ''' <summary>
-    ''' Sets the registry value DataPath, where the client finds its data folder, and returns the
-    ''' value it had; Nothing removes it again.
-    ''' </summary>
-    Public Shared Function SetDataPath(ByVal dataPath As Object) As Object
-        Const keyName As String = "Software\ValteTor\InventionNavigator"
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyName)
-        SetDataPath = key.GetValue("DataPath")
-        If dataPath IsNot Nothing Then key.SetValue("DataPath", dataPath) Else key.DeleteValue("DataPath", False)
-        Dim isEmpty As Boolean = key.ValueCount = 0 AndAlso key.SubKeyCount = 0
-        key.Close()
-        If isEmpty Then Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(keyName, False)
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         SimpleInterface.SetInternServerServices(New Integer() {})
         SetDataPath(oldDataPath)

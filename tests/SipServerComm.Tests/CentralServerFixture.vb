@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -61,27 +59,6 @@ Public Class CentralServerFixture
         server.Kill()
         server.WaitForExit()
     End Sub
-
-    ''' <summary>
-    ''' Sets the registry value DataPath, where the options component (INavOptions.Interface) reads
-    ''' the data folder, and returns the value it had; Nothing removes it again.
-    ''' </summary>
-    Public Shared Function SetDataPath(ByVal path As Object) As Object
-        Const keyName As String = "Software\ValteTor\InventionNavigator"
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyName)
-        SetDataPath = key.GetValue("DataPath")
-        If path IsNot Nothing Then key.SetValue("DataPath", path) Else key.DeleteValue("DataPath", False)
-        Dim isEmpty As Boolean = key.ValueCount = 0 AndAlso key.SubKeyCount = 0
-        key.Close()
-        If isEmpty Then Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(keyName, False)
-    End Function
-
-    Public Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
 
     Private Sub CloseDialogs()
         While Not stopWatching

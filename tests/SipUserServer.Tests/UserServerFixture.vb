@@ -1,5 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.ServiceModel
 Imports IxsaLix.Data.Database
 Imports Xunit.Abstractions
@@ -118,21 +116,6 @@ Public Class UserServerFixture
         Dim rs As RecordSet = db.GetRecordSet(sql)
         ReadValue = If(rs.ReadNext, rs.ValStr(rs.Columns(0).ColumnName), "")
         db.Close()
-    End Function
-
-    Public Shared Function SetDataPath(ByVal path As Object) As Object
-        Const keyName As String = "Software\ValteTor\InventionNavigator"
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(keyName)
-        SetDataPath = key.GetValue("DataPath")
-        If path IsNot Nothing Then key.SetValue("DataPath", path) Else key.DeleteValue("DataPath", False)
-        key.Close()
-    End Function
-
-    Public Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
     End Function
 
     Public Function LogText() As String

@@ -46,7 +46,7 @@ Public Class InPubFieldTests
 
     <Fact>
     Public Sub HistoryValueIsChosenInFrmHistory()
-        Dim server As InternServer = InternServer.Register(116, AddressOf HistoryAnswer)
+        Dim server As InternServer = InternServer.Register(AddressOf HistoryAnswer, 116)
         Dim itf As New InPubField.Itf
         itf.Init(7)
         itf.DatabasePath = CreateDeviceDb()

@@ -60,7 +60,7 @@ Public Class MemDataDownloadTests
 
     <Fact>
     Public Sub MembersAreQueuedDownloadedAndKept()
-        Dim server As InternServer = InternServer.Register(SipServerComm.ServerObject.Type.SBODownloadMemberData, AddressOf MemberAnswer)
+        Dim server As InternServer = InternServer.Register(AddressOf MemberAnswer, SipServerComm.ServerObject.Type.SBODownloadMemberData)
         Dim itf As New Itf
         itf.Init(7)
 
@@ -79,10 +79,9 @@ Public Class MemDataDownloadTests
 
     <Fact>
     Public Sub AFailedRequestStillAnswersWithoutValues()
-        InternServer.Register(SipServerComm.ServerObject.Type.SBODownloadMemberData,
-                              Function(p, r)
+        InternServer.Register(Function(p, r)
                                   Throw New InvalidOperationException("server down")
-                              End Function)
+                              End Function, SipServerComm.ServerObject.Type.SBODownloadMemberData)
         Dim itf As New Itf
         itf.Init(7)
 

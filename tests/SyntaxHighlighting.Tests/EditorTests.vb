@@ -4,46 +4,22 @@ Imports Xunit
 
 ' The editor finds sip_syntaxHL.xml and SciLexer.dll beside the program (Application.StartupPath),
 ' which under the test host is the host's own folder. So each test runs its scenario in a child
-' process of this assembly (see Program.Main), started from the test's output folder.
+' process of this assembly (see ScenarioHost), started from the test's output folder.
 Public Class EditorTests
-
-    Private Shared Sub RunInHost(ByVal scenario As String)
-        ' CodeBase, not Location: the runner may run a shadow copy from elsewhere
-        Dim exe As String = New Uri(GetType(EditorTests).Assembly.CodeBase).LocalPath
-        Dim psi As New ProcessStartInfo With {.UseShellExecute = False, .RedirectStandardOutput = True,
-                                              .RedirectStandardError = True,
-                                              .WorkingDirectory = IO.Path.GetDirectoryName(exe)}
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then
-            psi.FileName = "mono"
-            psi.Arguments = """" & exe & """ " & scenario
-        Else
-            psi.FileName = exe
-            psi.Arguments = scenario
-        End If
-        Using p As Process = Process.Start(psi)
-            Dim err = p.StandardError.ReadToEndAsync()
-            Dim out As String = p.StandardOutput.ReadToEnd()
-            If Not p.WaitForExit(120000) Then
-                p.Kill()
-                Assert.True(False, "scenario did not end: " & scenario)
-            End If
-            Assert.True(p.ExitCode = 0, out & err.Result)
-        End Using
-    End Sub
 
     <Fact>
     Public Sub ShowEditor_HighlightsTheQueryAndReturnsItOnOk()
-        RunInHost(NameOf(EditorScenarios.ShowEditorOk))
+        RunInHost(GetType(EditorScenarios), NameOf(EditorScenarios.ShowEditorOk))
     End Sub
 
     <Fact>
     Public Sub ShowEditor_Cancel_LeavesTheText()
-        RunInHost(NameOf(EditorScenarios.ShowEditorCancel))
+        RunInHost(GetType(EditorScenarios), NameOf(EditorScenarios.ShowEditorCancel))
     End Sub
 
     <Fact>
     Public Sub GetNewEditor_WithoutTheConfigFile_WarnsAndGivesAPlainEditor()
-        RunInHost(NameOf(EditorScenarios.NoConfigFile))
+        RunInHost(GetType(EditorScenarios), NameOf(EditorScenarios.NoConfigFile))
     End Sub
 
 End Class
