@@ -11,7 +11,7 @@ namespace InAdmin
 		/// </summary>
 		public static void Show(string title, string msg)
         {
-            MessageBox(0, msg, title, 0);
+            System.Windows.Forms.MessageBox.Show(msg, title);
         }
     }
 }

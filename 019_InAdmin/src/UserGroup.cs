@@ -217,7 +217,7 @@ namespace InAdmin
             // Inserting at the original's index pushes the original down to index + 1.
             // MakeGroupCopy relies on that position to find the source group id.
             grpLst.Rows.Insert(cRow, Rows);
-            grpLst.Rows[cRow].Cells[0].Selected = true;
+            grpLst.CurrentCell = grpLst.Rows[cRow].Cells[0];
             grpLst.BeginEdit(false);
             // Removed first so that repeated copies leave only one end-edit handler attached.
             grpLst.CellEndEdit-=new DataGridViewCellEventHandler(MakeGroupCopy);
@@ -236,7 +236,9 @@ namespace InAdmin
                 // inserted the copy directly above it.
                 if (SvrComm.CopyGroup(Convert.ToInt32(grpLst.Rows[e.RowIndex + 1].Cells[7].Value), cCell.Value.ToString()))
                 {
-                    Reload();
+                    // Queued, so the grid finishes the key or click that ended the edit before
+                    // its rows are rebuilt.
+                    grpLst.BeginInvoke(Reload);
                 }
                 else
                 {
@@ -274,7 +276,7 @@ namespace InAdmin
                 if (grpLst.SelectedRows.Count > 0)
                 {
                     lastCellValue = grpLst.SelectedRows[0].Cells[0].Value.ToString();
-                    grpLst.SelectedRows[0].Cells[0].Selected = true;
+                    grpLst.CurrentCell = grpLst.SelectedRows[0].Cells[0];
                     grpLst.BeginEdit(false);
                     grpLst.CellEndEdit -= new DataGridViewCellEventHandler(RenameGroup);
                     grpLst.CellEndEdit += new DataGridViewCellEventHandler(RenameGroup);
@@ -458,7 +460,7 @@ namespace InAdmin
                     cRow = 0;
                 }
                 usrLst.Rows.Insert(cRow, Rows);
-                usrLst.Rows[cRow].Cells[1].Selected = true;
+                usrLst.CurrentCell = usrLst.Rows[cRow].Cells[1];
                 usrLst.BeginEdit(false);
                 usrLst.CellEndEdit -= new DataGridViewCellEventHandler(AddNewUser);
                 usrLst.CellEndEdit += new DataGridViewCellEventHandler(AddNewUser);
@@ -555,7 +557,7 @@ namespace InAdmin
                             P.preNme = prenme;
                             P.email = email;
                             P.id = Convert.ToInt32(userId);
-                            Person.allPersons.Add(P);
+                            Person.AddUnknownToAll();
                         }
                     }
                     else
@@ -635,7 +637,7 @@ namespace InAdmin
                     cRow = 0;
                 }
                 grpLst.Rows.Insert(cRow, Rows);
-                grpLst.Rows[cRow].Cells[0].Selected = true;
+                grpLst.CurrentCell = grpLst.Rows[cRow].Cells[0];
                 grpLst.BeginEdit(false);
                 grpLst.CellEndEdit -= new DataGridViewCellEventHandler(AddNewGroup);
                 grpLst.CellEndEdit += new DataGridViewCellEventHandler(AddNewGroup);

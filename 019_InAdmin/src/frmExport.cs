@@ -9,7 +9,7 @@ namespace InAdmin
 	public class frmExport : System.Windows.Forms.Form
 	{
 		private static Group exampleGroup;
-		private static SipServerComm.Person samplePerson;
+		private static Person samplePerson;
 		private System.Windows.Forms.GroupBox gbFileName;
 		private System.Windows.Forms.Button cmdChangeFileName;
 		private System.Windows.Forms.TextBox txtFileName;
@@ -894,7 +894,7 @@ namespace InAdmin
 			// and swaps the file extension.
 			rbCsv.Checked = !rbTree.Checked;
 			// Setting Text raises TextChanged, which renders the preview through samplePerson.
-			txtUsrVarFormat.Text = SipServerComm.Person.format;
+			txtUsrVarFormat.Text = Person.format;
 			txtGrpVarFormat.Text = Group.format;
 			txtFileName.Text = Export.fileName;
 			cbExportAdmin.Checked = Export.exportAdmin;
@@ -916,7 +916,7 @@ namespace InAdmin
 			// openings of the dialog. Their fields are refreshed on every load.
 			if (samplePerson == null)
 			{
-				samplePerson = new SipServerComm.Person(true);
+				samplePerson = new Person(true);
 			}
 			samplePerson.email = "albert.einstein@genius.tld";
 			samplePerson.userName = "a-einstein";
@@ -977,7 +977,7 @@ namespace InAdmin
 					}
 				}
 				//==== setting export object name format
-				SipServerComm.Person.format = txtUsrVarFormat.Text;
+				Person.format = txtUsrVarFormat.Text;
 				Group.format = txtGrpVarFormat.Text;
 				//==== setting export infos
 				InAdmin.Export.fileName = txtFileName.Text;

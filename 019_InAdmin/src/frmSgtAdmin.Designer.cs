@@ -282,6 +282,7 @@ namespace InAdmin
             // 
             this.noPms.HeaderText = "no permission";
             this.noPms.Name = "noPms";
+            this.noPms.ReadOnly = true;
             this.noPms.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic;
             this.noPms.Width = 80;
             // 
@@ -289,6 +290,7 @@ namespace InAdmin
             // 
             this.read.HeaderText = "read";
             this.read.Name = "read";
+            this.read.ReadOnly = true;
             this.read.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic;
             this.read.Width = 30;
             // 
@@ -296,6 +298,7 @@ namespace InAdmin
             // 
             this.ass.HeaderText = "assign";
             this.ass.Name = "ass";
+            this.ass.ReadOnly = true;
             this.ass.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic;
             this.ass.Width = 40;
             // 
@@ -303,6 +306,7 @@ namespace InAdmin
             // 
             this.write.HeaderText = "write";
             this.write.Name = "write";
+            this.write.ReadOnly = true;
             this.write.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic;
             this.write.Width = 35;
             // 
@@ -310,6 +314,7 @@ namespace InAdmin
             // 
             this.admin.HeaderText = "admin";
             this.admin.Name = "admin";
+            this.admin.ReadOnly = true;
             this.admin.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic;
             this.admin.Width = 40;
             // 
@@ -317,6 +322,7 @@ namespace InAdmin
             // 
             this.viewer.HeaderText = "viewer";
             this.viewer.Name = "viewer";
+            this.viewer.ReadOnly = true;
             this.viewer.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic;
             this.viewer.Width = 45;
             // 
@@ -385,6 +391,7 @@ namespace InAdmin
             // 
             this.Column1.HeaderText = "";
             this.Column1.Name = "Column1";
+            this.Column1.ReadOnly = true;
             this.Column1.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic;
             this.Column1.Width = 30;
             // 

@@ -35,6 +35,7 @@ namespace InAdmin.Tests
 
         public string Answer(long procNo, string request, ref long retCode)
         {
+            Console.WriteLine("ANSWER " + DateTime.Now.ToString("HH:mm:ss.fff") + " " + procNo);
             lock (Requests)
                 Requests.Add(new KeyValuePair<long, string>(procNo, request));
             switch (procNo)
@@ -84,6 +85,7 @@ namespace InAdmin.Tests
 
         public int GetSnStr(ref string snStr, string pubKeyClient, ref string errMsg)
         {
+            Console.WriteLine("GETSN " + DateTime.Now.ToString("HH:mm:ss.fff"));
             clientPubKey = pubKeyClient;
             snStr = "20240101000000000001";
             return 1;
@@ -168,18 +170,31 @@ namespace InAdmin.Tests
             binding.ReaderQuotas.MaxStringContentLength = int.MaxValue;
             host = new ServiceHost(Server, new Uri("http://127.0.0.1:" + wcfPort + "/MsgCompWCFSvc"));
             host.AddServiceEndpoint(typeof(MsgCompWCFSvc.Itf), binding, "");
+            host.Description.Behaviors.Find<System.ServiceModel.Description.ServiceDebugBehavior>().HttpHelpPageEnabled = false;
             host.Open();
+            // Under Mono a request that waits for "100 Continue" now and then never reaches the
+            // self-hosted service, and the client waits for its timeout; the body goes at once.
+            ServicePointManager.Expect100Continue = false;
             Start(ServeProxy);
 
             ManualResetEvent ready = new ManualResetEvent(false);
-            Thread ui = Start(() =>
+            Exception uiErr = null;
+            Start(() =>
             {
-                invoker = new Control();
-                invoker.CreateControl();
+                try
+                {
+                    invoker = new Control();
+                    invoker.CreateControl();
+                }
+                catch (Exception ex)
+                {
+                    uiErr = ex;
+                }
                 ready.Set();
-                Application.Run();
+                if (uiErr == null) Application.Run();
             });
             ready.WaitOne();
+            if (uiErr != null) throw new Exception("The UI thread did not start: " + uiErr.Message, uiErr);
             Start(AnswerDialogs);
         }
 
@@ -208,16 +223,22 @@ namespace InAdmin.Tests
         }
 
         /// <summary>
-        /// Runs the action on the UI thread and passes on its exception.
+        /// Runs the action on the UI thread (at once when called there) and passes on its exception.
         /// </summary>
         public void Ui(Action action)
         {
+            if (!invoker.InvokeRequired)
+            {
+                action();
+                return;
+            }
             Exception err = null;
-            invoker.Invoke((MethodInvoker)delegate
+            IAsyncResult done = invoker.BeginInvoke((MethodInvoker)delegate
             {
                 try { action(); }
                 catch (Exception ex) { err = ex; }
             });
+            if (!done.AsyncWaitHandle.WaitOne(60000)) throw new TimeoutException("The UI thread did not answer within a minute.");
             if (err != null) throw new Exception("On the UI thread: " + err.Message, err);
         }
 
