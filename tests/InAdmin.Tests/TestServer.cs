@@ -35,7 +35,6 @@ namespace InAdmin.Tests
 
         public string Answer(long procNo, string request, ref long retCode)
         {
-            Console.WriteLine("ANSWER " + DateTime.Now.ToString("HH:mm:ss.fff") + " " + procNo);
             lock (Requests)
                 Requests.Add(new KeyValuePair<long, string>(procNo, request));
             switch (procNo)
@@ -85,7 +84,6 @@ namespace InAdmin.Tests
 
         public int GetSnStr(ref string snStr, string pubKeyClient, ref string errMsg)
         {
-            Console.WriteLine("GETSN " + DateTime.Now.ToString("HH:mm:ss.fff"));
             clientPubKey = pubKeyClient;
             snStr = "20240101000000000001";
             return 1;
@@ -129,11 +127,10 @@ namespace InAdmin.Tests
     /// <summary>
     /// Hosts TestServer, sets the client's data folder (registry value DataPath, where the options
     /// component reads it) beside the test assembly, points its MsgComp\config.ini at TestServer and
-    /// at an HTTP proxy on this machine that answers
-    /// the client's status file with "msg:" (no message), and runs InAdmin's screens on one UI
-    /// thread. A watcher answers the dialogs as a user would: frmExport is accepted as it is
-    /// preset, every other dialog (message boxes, the client's error dialog) is closed and its
-    /// text kept.
+    /// at an HTTP proxy on this machine that answers the client's status file with "msg:" (no
+    /// message), and runs InAdmin's screens on one UI thread. A watcher answers the dialogs as a
+    /// user would: frmExport is accepted as it is preset, every other dialog (message boxes, the
+    /// client's error dialog) is closed and its text kept.
     /// </summary>
     public class InAdminFixture : IDisposable
     {
@@ -145,11 +142,8 @@ namespace InAdmin.Tests
         private Control invoker;
         private bool stopWatching;
 
-        [System.Runtime.InteropServices.DllImport("libc")] static extern int dup2(int a, int b);
-        [System.Runtime.InteropServices.DllImport("libc")] static extern int open(string p, int f, int m);
         public InAdminFixture()
         {
-            dup2(open("/tmp/inadmin-stdout.txt", 0x41 | 0x200, 420), 1);
             MsgCompClient.Tools tools = new MsgCompClient.Tools();
             string configPath = tools.GetConfigPath();
             if (File.Exists(configPath)) File.Delete(configPath);
@@ -170,11 +164,7 @@ namespace InAdmin.Tests
             binding.ReaderQuotas.MaxStringContentLength = int.MaxValue;
             host = new ServiceHost(Server, new Uri("http://127.0.0.1:" + wcfPort + "/MsgCompWCFSvc"));
             host.AddServiceEndpoint(typeof(MsgCompWCFSvc.Itf), binding, "");
-            host.Description.Behaviors.Find<System.ServiceModel.Description.ServiceDebugBehavior>().HttpHelpPageEnabled = false;
             host.Open();
-            // Under Mono a request that waits for "100 Continue" now and then never reaches the
-            // self-hosted service, and the client waits for its timeout; the body goes at once.
-            ServicePointManager.Expect100Continue = false;
             Start(ServeProxy);
 
             ManualResetEvent ready = new ManualResetEvent(false);
@@ -213,17 +203,18 @@ namespace InAdmin.Tests
             return old;
         }
 
-        private static Thread Start(ThreadStart run)
+        private static void Start(ThreadStart run)
         {
             Thread th = new Thread(run);
             th.IsBackground = true;
             th.SetApartmentState(ApartmentState.STA);
             th.Start();
-            return th;
         }
 
         /// <summary>
         /// Runs the action on the UI thread (at once when called there) and passes on its exception.
+        /// Under Mono a WCF reply is now and then lost, and the message client waits for its send
+        /// timeout (five minutes) and asks again; the wait here is longer than that.
         /// </summary>
         public void Ui(Action action)
         {
@@ -238,7 +229,7 @@ namespace InAdmin.Tests
                 try { action(); }
                 catch (Exception ex) { err = ex; }
             });
-            if (!done.AsyncWaitHandle.WaitOne(60000)) throw new TimeoutException("The UI thread did not answer within a minute.");
+            if (!done.AsyncWaitHandle.WaitOne(TimeSpan.FromMinutes(10))) throw new TimeoutException("The UI thread did not answer within ten minutes.");
             if (err != null) throw new Exception("On the UI thread: " + err.Message, err);
         }
 
