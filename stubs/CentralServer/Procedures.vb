@@ -45,6 +45,7 @@ Public Class Procedures
     ''' <summary>
     ''' The user takes its name from the request's usrnme and its id from that name, so the same
     ''' name always gets the same id. A request without a name is refused.
+    ''' The answer takes the form of the request (elements or attributes), as each client reads its own.
     ''' </summary>
     Private Function Login(ByVal xml As String, ByRef retCode As Long, ByVal snStr As String) As String
         Dim req As New Manager(xml)
@@ -55,7 +56,7 @@ Public Class Procedures
             Return "Invalid Login"
         End If
 
-        Dim res As New Manager()
+        Dim res As New Manager(req.XMLVersion)
         res.AddTable("result")
         For Each fld As String In New String() {"usrid", "treeid", "prename", "name", "email", "inavtype", "isSuperAdm", "dwnld", "srch", "lsdwnld", "pubKey"}
             res.AddField(fld)
