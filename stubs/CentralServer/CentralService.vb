@@ -20,6 +20,12 @@ Public Class CentralService
     Private snCnt As Long = 0
     Private ReadOnly meProcedures As New Procedures()
 
+    Public ReadOnly Property Procedures() As Procedures
+        Get
+            Return meProcedures
+        End Get
+    End Property
+
     Public Sub New()
         ServerCryption.CrteKeyPair(pubKeySvr, pvtKeySvr)
         pubKeySvrTme = DateTime.Now.ToString("yyyyMMddHHmmss")

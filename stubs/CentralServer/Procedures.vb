@@ -1,10 +1,11 @@
 ' Stands in for the central message server (the maker's, absent): its answers to the numbered
 ' requests. The login gets a user made from the request's name, which stays logged in on the
 ' request's session; the session lookup (InGetUseridBySession) gets the id of that user. The option
-' requests get empty option lists, a batch (request manager) gets one answer per request, and every
-' other procedure an empty well-formed result, the root RN of the server's results that the parts
-' read (RN/topapp, RN/years...) with nothing in it. The procedures the client hands to its intern server
-' never come here.
+' requests get empty option lists, but for the image server's address (PatDownloadURL) when one is
+' set: the network options then turn the new image server on at it. A batch (request manager) gets
+' one answer per request, and every other procedure an empty well-formed result: the root RN of the
+' server's results with nothing in it, and for the top applicants (AnlTopApp) the RN/topapp that
+' they read. The procedures the client hands to its intern server never come here.
 Imports IxsaLix.Data.XML
 
 Public Class Procedures
@@ -17,6 +18,10 @@ Public Class Procedures
     Private Const SBONetworkOptions As Long = 133
     Private Const InGetUseridBySession As Long = 158
     Private Const RequestManagerUtf8Send As Long = 160
+    Private Const AnlTopApp As Long = 141
+
+    ' The image server's address that the network options hand out; none when empty.
+    Public PatDownloadURL As String = ""
 
     ' Session string to the id of the user logged in on it.
     Private ReadOnly sessionUsers As New Dictionary(Of String, Long)
@@ -31,12 +36,16 @@ Public Class Procedures
         Select Case procNo Mod 2000
             Case SBOLogin, SBOPortableLogin
                 Return Login(xml, retCode, snStr)
-            Case SBOUserOptions, SBONetworkOptions
-                Return Options(xml)
+            Case SBOUserOptions
+                Return Options(xml, "")
+            Case SBONetworkOptions
+                Return Options(xml, PatDownloadURL)
             Case SBORequestManager, RequestManagerUtf8Send
                 Return Batch(xml, snStr)
             Case InGetUseridBySession
                 Return SessionUser(xml)
+            Case AnlTopApp
+                Return "<RN><topapp/></RN>"
             Case Else
                 Return "<RN/>"
         End Select
@@ -113,9 +122,10 @@ Public Class Procedures
     End Function
 
     ''' <summary>
-    ''' A request (action 16) gets an empty option list; an upload (action 15) an empty result.
+    ''' A request (action 16) gets an option list, empty but for UseNewImageServer and
+    ''' PatDownloadURL when an image server's address is given; an upload (action 15) an empty result.
     ''' </summary>
-    Private Shared Function Options(ByVal xml As String) As String
+    Private Shared Function Options(ByVal xml As String, ByVal patDownloadURL As String) As String
         Dim req As New Manager(xml)
         Dim res As New Manager()
         If req.IsValid AndAlso req.SetTable("info") AndAlso req.ValNum("action") = 16 Then
@@ -123,6 +133,16 @@ Public Class Procedures
             res.AddField("name")
             res.AddField("type")
             res.AddField("value")
+            If patDownloadURL <> "" Then
+                res.AddNew()
+                res.ValStr("name") = "UseNewImageServer"
+                res.ValNum("type") = 1
+                res.ValStr("value") = "True"
+                res.AddNew()
+                res.ValStr("name") = "PatDownloadURL"
+                res.ValNum("type") = 4
+                res.ValStr("value") = patDownloadURL
+            End If
         End If
         Return res.Source
     End Function

@@ -3,7 +3,8 @@
 ' http://Hostname:WcfPort/MsgCompWCFSvc with the client's binding (WSHttpBinding without security)
 ' and over .NET Remoting at http://Hostname:Port/MsgCompServer. The maker's status file, which the
 ' client fetches through the proxy that the same section names (ProxyName, ProxyPort), is answered
-' by a StatusProxy there.
+' by a StatusProxy there. The image server's address, a network option of the maker's server, is
+' the setting PatDownloadURL of the section [NetworkOptions].
 Imports System.ServiceModel
 Imports System.Runtime.Remoting
 Imports System.Runtime.Remoting.Channels
@@ -29,9 +30,10 @@ Public Class Server
         End Get
     End Property
 
-    Public Shared Function Start(ByVal hostname As String, ByVal wcfPort As Integer, ByVal remotingPort As Integer, Optional ByVal proxyName As String = "", Optional ByVal proxyPort As Integer = 0) As Server
+    Public Shared Function Start(ByVal hostname As String, ByVal wcfPort As Integer, ByVal remotingPort As Integer, Optional ByVal proxyName As String = "", Optional ByVal proxyPort As Integer = 0, Optional ByVal patDownloadURL As String = "") As Server
         Dim svr As New Server()
         Dim service As New CentralService()
+        service.Procedures.PatDownloadURL = patDownloadURL
         svr.meAddress = "http://" & hostname & ":" & wcfPort.ToString & "/MsgCompWCFSvc"
         svr.meHost = New ServiceHost(service, New Uri(svr.meAddress))
         svr.meHost.AddServiceEndpoint(GetType(ISecureSyncService), CreateBinding(), "")
@@ -52,11 +54,13 @@ Public Class Server
     End Function
 
     ''' <summary>
-    ''' Hostname, WcfPort, Port, ProxyName and ProxyPort from the [Client] section of a config.ini.
+    ''' Hostname, WcfPort, Port, ProxyName and ProxyPort from the [Client] section of a config.ini,
+    ''' PatDownloadURL from its [NetworkOptions].
     ''' </summary>
     Public Shared Function Start(ByVal configIni As String) As Server
-        Dim ini As IxsaLix.IniSection = IxsaLix.IniFile.Open(configIni).CreateSection("Client")
-        Return Start(ini.ValStr("Hostname"), CInt(IniNumber(ini, "WcfPort")), CInt(IniNumber(ini, "Port")), ini.ValStr("ProxyName"), CInt(IniNumber(ini, "ProxyPort")))
+        Dim iniFile As IxsaLix.IniFile = IxsaLix.IniFile.Open(configIni)
+        Dim ini As IxsaLix.IniSection = iniFile.CreateSection("Client")
+        Return Start(ini.ValStr("Hostname"), CInt(IniNumber(ini, "WcfPort")), CInt(IniNumber(ini, "Port")), ini.ValStr("ProxyName"), CInt(IniNumber(ini, "ProxyPort")), iniFile.CreateSection("NetworkOptions").ValStr("PatDownloadURL"))
     End Function
 
     Private Shared Function IniNumber(ByVal ini As IxsaLix.IniSection, ByVal keyword As String) As String
