@@ -39,7 +39,8 @@ Public Module Program
             Case "PdfExport" : Call New InExport.PdfExportStarter().Export(Members(args), meUser.Id)
             Case "WordExport" : Dim we As New WordExport.FormExportSetting : WordExport.FormExportSetting.g_WordExportDlg = we : we.SetDocIdsAndUsrId(Ids(args(1)), MemIds(args(2)), meUser) : screen = we
             Case "ImageDownload" : OpenImageDownload(args)
-            Case "AutoAppClass" : CreateObject("AutoAppClass.AutoAppClassInterface").ShowAssTermMergeDlg(If(args.Length > 1, args(1), ""))
+            Case "AutoAppClass" : If args.Length > 1 Then INavOptions.SimpleInterface.Default.InitParam("InvNavPath") = args(1)
+                CreateObject("AutoAppClass.AutoAppClassInterface").ShowAssTermMergeDlg(If(args.Length > 1, args(1), ""))
             Case "FulltextViewer" : Dim ft As Object = CreateObject("BELTETO.FulltextViewer.Itf") : ft.SetText(args(1), args(2), args(3), args(4)) : ft.Show(False, True)
             Case "QueryEditor" : Call New SyntaxHighlighting.Editor().ShowEditor(args(1)) : Console.WriteLine(args(1))
             Case "FieldHistory" : Dim pf As New InPubField.Itf With {.DatabasePath = args(1)}, v As String = "" : pf.Init(meUser.Id) : If pf.GetPrevVersion(CLng(args(2)), CLng(args(3)), v) Then Console.WriteLine(v)
@@ -197,6 +198,7 @@ Public Module Program
         meImageDownload = CType(CreateObject("QualeVo.ComInterface"), QualeVo.ComInterface)
         meImageDownload.SetUserId(CInt(meUser.Id))
         meImageDownload.setFlags(QualeVo.ComInterface.eFlags.OM_PUBLIC)
+        IO.Directory.CreateDirectory(args(1))
         meImageDownload.setFolders("FILEBASED_TIF", args(1))
 
         Dim lst As New QualeVo.Common.myXml

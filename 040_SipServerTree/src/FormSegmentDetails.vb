@@ -202,14 +202,14 @@ Public Class FormSegmentDetails
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        ' Hide ends the modal dialog without sending anything.
-        Hide()
+        ' Close ends the modal dialog without sending anything.
+        Close()
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         UploadToServer()
-        ' The upload runs synchronously before the form is hidden.
-        Hide()
+        ' The upload runs synchronously before the form is closed.
+        Close()
     End Sub
 
 #Region "Search"

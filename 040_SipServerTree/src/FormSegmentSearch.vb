@@ -66,16 +66,16 @@ Public Class FormSegmentSearch
         If (e.RowIndex > -1) Then
             SelectedId = ctrlSearchList.Rows.ItemByIndex(e.RowIndex).Key
             IsOK = True
-            Me.Hide()
+            Me.Close()
         End If
     End Sub
 
     ''' <summary>
-    ''' Closing is cancelled and the form only hidden, which still ends ShowDialog; the instance
-    ''' stays alive so the caller can read IsOK and SelectedId afterwards.
+    ''' Closing a modal dialog only ends ShowDialog, which keeps the instance, so the caller can
+    ''' read IsOK and SelectedId afterwards; any other closing is cancelled and the form hidden.
     ''' </summary>
     Private Sub Me_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        e.Cancel = True
-        Me.Hide()
+        e.Cancel = Not Me.Modal
+        If e.Cancel Then Me.Hide()
     End Sub
 End Class

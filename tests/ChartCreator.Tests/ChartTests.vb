@@ -118,31 +118,6 @@ Public Class ChartTests
 #Region "Top classes"
 
     ''' <summary>
-    ''' The classification data beside the program (IPCSelect's file "IPC", built from an IpcSelect
-    ''' database): A01B 5/00 and under it A01B 5/02.
-    ''' </summary>
-    Private Shared Sub CreateIpcDataFile()
-        Dim dbPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "chartcreator_ipcselect.db")
-        If IO.File.Exists(AppDomain.CurrentDomain.BaseDirectory & "\IPC") Then Return
-        If IO.File.Exists(dbPath) Then IO.File.Delete(dbPath)
-        Dim cn As New Connector
-        cn.CreateDb(dbPath)
-        cn.Execute("create table sgtterm (id integer, parid integer, txt text, c1 text, c2 text, c3 text, c4 text, c5 text, c6 text, c7 text, c8 text, " &
-                   "c9 text, c10 text, c11 text, c12 text, c13 text, c14 text, c15 text, isIpc integer, isEcla integer, isIco integer, isCPC integer)")
-        cn.Execute("insert into sgtterm values (100001, 100000, 'A HUMAN NECESSITIES', 'A','-','-','-','-','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100002, 100001, 'A01 AGRICULTURE', 'A','1','-','-','-','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100003, 100002, 'A01B SOIL WORKING', 'A','1','B','-','-','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100004, 100003, 'A01B 5/00  Ploughs with rolling non-driven tools', 'A','1','B','5','0','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Execute("insert into sgtterm values (100005, 100004, 'A01B 5/02  Ploughs with discs', 'A','1','B','5','2','-','-','-','-','-','-','-','-','-','-', 1,0,0,1)")
-        cn.Close()
-
-        Dim data As New IPCSelect.FileIPCData
-        data.OpenForWrite(AppDomain.CurrentDomain.BaseDirectory & "\IPC")
-        data.CreateList(dbPath)
-        data.CloseFile()
-    End Sub
-
-    ''' <summary>
     ''' The top IPC classes of the server's reply are listed in its order with their names; the
     ''' ticked ones are charted.
     ''' </summary>

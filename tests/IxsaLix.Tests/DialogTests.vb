@@ -55,20 +55,29 @@ Public Class DialogTests
         Assert.Equal(DialogResult.No, result)
     End Sub
 
+    ''' <summary>
+    ''' The click ends the modal dialog and gives the window behind it back to the user.
+    ''' </summary>
     <Fact>
     Public Sub DialogBox_ReportsTheClickedButton()
         Dim dlg As DialogBox = Nothing
         Dim clicked As Object = Nothing
+        Dim ownerEnabled As Boolean = False
         RunAndPress(Of DialogBox)(
             Sub()
+                Dim owner As New Form
+                owner.Show()
                 dlg = New DialogBox
                 AddHandler dlg.ButtonClick, Sub(sender, btn) clicked = btn
                 dlg.ShowYesNo("Save the changes?", "Question")
+                ownerEnabled = owner.Enabled
+                owner.Close()
             End Sub,
             Sub(d) d.Buttons.No.PerformClick())
         Assert.Same(dlg.Buttons.No, dlg.ClickedButton)
         Assert.Same(dlg.Buttons.No, clicked)
         Assert.Equal("Question", dlg.Caption)
+        Assert.True(ownerEnabled)
     End Sub
 
     <Fact>

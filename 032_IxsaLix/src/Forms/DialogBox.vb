@@ -371,7 +371,7 @@ Public Class DialogBox
         ' With HideOnButtonClick False, a click does not end ShowDialog, and the dialog stays open
         ' until hidden or closed.
         If meHideOnButtonClick Then
-            Me.Hide()
+            Me.Close()
         End If
     End Sub
 
@@ -399,13 +399,13 @@ Public Class DialogBox
 #Region "Cosmetics"
 
     ''' <summary>
-    ''' Closing is always cancelled and the form is only hidden, so one instance can be shown again
-    ''' and again. Closing it from the title bar ends ShowDialog and leaves ClickedButton at
-    ''' Buttons.None.
+    ''' Closing a modal dialog only ends ShowDialog, which keeps the form; any other closing is
+    ''' cancelled and the form is hidden, so one instance can be shown again and again. Closing it
+    ''' from the title bar ends ShowDialog and leaves ClickedButton at Buttons.None.
     ''' </summary>
     Private Sub DialogBox_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        e.Cancel = True
-        MyBase.Hide()
+        e.Cancel = Not Me.Modal
+        If e.Cancel Then MyBase.Hide()
 
     End Sub
 

@@ -194,7 +194,7 @@ Partial Friend Class fDwnldOverview
             Dim sStat As String
             Clipboard.Clear()
             For Each oLI In lvPatents.Items
-                sStat = oLI.SubItems(2).Text
+                sStat = lvPatents.getCellData(oLI, DwnldListView.COL_PROGRESS)
                 ' Matches the status column's displayed text against the current language strings,
                 ' so this depends on the list showing text from the same language table.
                 If sStat = Language.getTxt(2080) Or sStat = Language.getTxt(2081) Then
