@@ -156,6 +156,9 @@ Public Class QualeVoTests
                    GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
                        .Invoke(lv, New Object() {New MouseEventArgs(MouseButtons.Right, 1, r.X + 5, r.Y + r.Height \ 2, 0)})
                    Dim cm As ContextMenuStrip = lv.ContextMenuStrip
+                   ' a canceled row is no longer loading: it can be retried, not paused
+                   Assert.Null(cm.Items("cmItemPause"))
+                   Assert.NotNull(cm.Items("cmItemReload"))
                    GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
                        .Invoke(cm, New Object() {New ToolStripItemClickedEventArgs(cm.Items("cmItemRemove"))})
                End Sub)
