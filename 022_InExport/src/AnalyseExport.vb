@@ -9,6 +9,28 @@ Imports IxsaLix.Forms
 Public Class AnalyseExport
 
     ''' <summary>
+    ''' The header row of a table with one column per label (a year, a country, a status): column 1
+    ''' is blank, the labels fill columns 2 onward and "ALL" comes last.
+    ''' </summary>
+    Public Function LabelHeaders(ByVal labels As IEnumerable) As Row
+
+        Dim createStyle As New EditCellValues()
+        Dim colCount As Integer = 2
+        Dim row As New Row()
+
+        row.Append(createStyle.CreateNumericOrTextCell("", 1, True))
+
+        For Each lbl In labels
+            row.Append(createStyle.CreateNumericOrTextCell(lbl, colCount, True))
+            colCount += 1
+        Next
+
+        row.Append(createStyle.CreateNumericOrTextCell("ALL", colCount, True))
+
+        Return row
+    End Function
+
+    ''' <summary>
     ''' Create replaces any file already at filepath, and a file locked by another program surfaces
     ''' as the IOException below.
     ''' </summary>

@@ -68,7 +68,7 @@ Public Class ApplicantExport
         Dim sheetData As SheetData = New SheetData
         Dim yearLst As List(Of Long) = GetYears(lst)
 
-        sheetData.Append(ColumnHeaders(yearLst))
+        sheetData.Append(export.LabelHeaders(yearLst))
         InsertRows(lst, yearLst, sheetData)
         export.CreateExcelFile(filePath, sheetData, yearLst.Count + 2, "Applicant")
 
@@ -90,27 +90,6 @@ Public Class ApplicantExport
         Next
         yearLst.Sort()
         Return yearLst
-    End Function
-
-    ''' <summary>
-    ''' Column 1 is blank, years fill columns 2 onward and "ALL" comes last.
-    ''' </summary>
-    Private Function ColumnHeaders(ByVal yearLst As List(Of Long)) As Row
-
-        Dim createStyle As New EditCellValues()
-        Dim colCount As Integer = 2
-        Dim row As New Row()
-
-        row.Append(createStyle.CreateNumericOrTextCell("", 1, True))
-
-        For Each yy In yearLst
-            row.Append(createStyle.CreateNumericOrTextCell(yy, colCount, True))
-            colCount += 1
-        Next
-
-        row.Append(createStyle.CreateNumericOrTextCell("ALL", colCount, True))
-
-        Return row
     End Function
 
     ''' <summary>

@@ -35,7 +35,7 @@ Public Class ChartExport
         Dim sheetData As SheetData = New SheetData
         Dim lblLst As List(Of String) = GetLabels(chrt)
 
-        sheetData.Append(ColumnHeaders(lblLst))
+        sheetData.Append(export.LabelHeaders(lblLst))
         InsertRows(chrt, lblLst, isCummulated, sheetData)
         export.CreateExcelFile(filePath, sheetData, lblLst.Count + 2, "Chart")
 
@@ -71,27 +71,6 @@ Public Class ChartExport
             Next
         Next
         Return lblLst
-    End Function
-
-    ''' <summary>
-    ''' Column 1 is blank, the point labels fill columns 2 onward and "ALL" comes last.
-    ''' </summary>
-    Private Function ColumnHeaders(ByVal lblLst As List(Of String)) As Row
-
-        Dim createStyle As New EditCellValues()
-        Dim colCount As Integer = 2
-        Dim row As New Row()
-
-        row.Append(createStyle.CreateNumericOrTextCell("", 1, True))
-
-        For Each lbl In lblLst
-            row.Append(createStyle.CreateNumericOrTextCell(lbl, colCount, True))
-            colCount += 1
-        Next
-
-        row.Append(createStyle.CreateNumericOrTextCell("ALL", colCount, True))
-
-        Return row
     End Function
 
     ''' <summary>
