@@ -3,12 +3,13 @@
 ' request's session; the session lookup (InGetUseridBySession) gets the id of that user. The option
 ' requests get empty option lists, but for the image server's address (PatDownloadURL) when one is
 ' set: the network options then turn the new image server on at it. A batch (request manager) gets
-' one answer per request, and every other procedure an empty well-formed result: the root RN of the
-' server's results with nothing in it, and for the top applicants (AnlTopApp) the RN/topapp that
-' they read. The procedures the client hands to its intern server never come here.
+' one answer per request. The data requests are answered from the documents file, and what the
+' client stores is kept per user while the stand-in runs (the Procedures.*.vb files); every other
+' procedure gets an empty well-formed result, the root RN of the server's results with nothing in
+' it. The procedures the client hands to its intern server never come here.
 Imports IxsaLix.Data.XML
 
-Public Class Procedures
+Partial Public Class Procedures
 
     ' The request numbers of ServerObject.Type that get an answer of their own.
     Private Const SBOLogin As Long = 9
@@ -18,10 +19,13 @@ Public Class Procedures
     Private Const SBONetworkOptions As Long = 133
     Private Const InGetUseridBySession As Long = 158
     Private Const RequestManagerUtf8Send As Long = 160
-    Private Const AnlTopApp As Long = 141
 
     ' The image server's address that the network options hand out; none when empty.
     Public PatDownloadURL As String = ""
+
+    ' The documents file (its setting DocumentsFile): the tables of the document download's reply
+    ' (Family, Biblio, Title, ...) and which members stand in which result set and segment.
+    Public Documents As New Manager()
 
     ' Session string to the id of the user logged in on it.
     Private ReadOnly sessionUsers As New Dictionary(Of String, Long)
@@ -44,10 +48,18 @@ Public Class Procedures
                 Return Batch(xml, snStr)
             Case InGetUseridBySession
                 Return SessionUser(xml)
-            Case AnlTopApp
-                Return "<RN><topapp/></RN>"
             Case Else
-                Return "<RN/>"
+                Dim usrId As Long = 0
+                SyncLock sessionUsers
+                    sessionUsers.TryGetValue(snStr, usrId)
+                End SyncLock
+                Dim res As String = AnswerDocuments(procNo Mod 2000, xml)
+                If res Is Nothing Then res = AnswerAnalyses(procNo Mod 2000, xml)
+                If res Is Nothing Then res = AnswerUserData(procNo Mod 2000, xml, usrId)
+                If res Is Nothing Then res = AnswerSegments(procNo Mod 2000, xml, usrId)
+                If res Is Nothing Then res = AnswerEvaluation(procNo Mod 2000, xml, usrId)
+                If res Is Nothing Then res = "<RN/>"
+                Return res
         End Select
     End Function
 
