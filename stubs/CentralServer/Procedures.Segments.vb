@@ -1,4 +1,4 @@
-' Stands in for the central message server (the maker's, absent): the segment tree (50), InAdmin's segments, groups and permissions, the network info (159), the document links (135).
+' Stands in for the central message server (the maker's, absent): the segment tree (50), InAdmin's segments, groups and their permissions.
 Imports IxsaLix.Data.XML
 
 Partial Public Class Procedures

@@ -57,6 +57,7 @@ Partial Public Class Procedures
                 If res Is Nothing Then res = AnswerAnalyses(procNo Mod 2000, xml)
                 If res Is Nothing Then res = AnswerUserData(procNo Mod 2000, xml, usrId)
                 If res Is Nothing Then res = AnswerSegments(procNo Mod 2000, xml, usrId)
+                If res Is Nothing Then res = AnswerNetwork(procNo Mod 2000, xml, usrId)
                 If res Is Nothing Then res = AnswerEvaluation(procNo Mod 2000, xml, usrId)
                 If res Is Nothing Then res = "<RN/>"
                 Return res
