@@ -62,19 +62,14 @@ Public Class PatentViewFixture
         Docs = New DocumentServer(New SipUserServer.Itf(IO.Path.Combine(DataDir, "userdata.db"), user))
         SimpleInterface.SetInternServerObject(Docs)
         SimpleInterface.SetInternServerServices(New Integer() {81, 58, 134, 127, 144, ServerObject.Type.C_DATADOWNLOAD, ServerObject.Type.SBOSetMemberStats})
-        ' The first request makes the user database; then what the central server's network info
-        ' puts there (its stand-in sends none): the user and the patent family of document 101.
+        ' The first request makes the user database, with the user that the central server's network
+        ' info puts there; then what its family replies put there (its stand-in has no documents
+        ' file here): the patent family of document 101.
         Docs.ExecuteProcess(127, ServerDocComment.GetCmtStatListXML(user.Id))
         Dim db As New IxsaLix.Data.Database.Connector
         db.UseOpenedConnections = False
         db.Connect(IO.Path.Combine(DataDir, "userdata.db"))
-        Dim rs As IxsaLix.Data.Database.RecordSet = db.GetRecordSet("select usrnme, usrid, email from Usr")
-        rs.AddNew()
-        rs.Value("usrnme") = "tester"
-        rs.Value("usrid") = user.Id
-        rs.Value("email") = "tester@localhost"
-        rs.Close()
-        rs = db.GetRecordSet("select docid, memid, famid, cc, docno, kd from InPatInfo")
+        Dim rs As IxsaLix.Data.Database.RecordSet = db.GetRecordSet("select docid, memid, famid, cc, docno, kd from InPatInfo")
         rs.AddNew()
         rs.Value("docid") = 101
         rs.Value("memid") = 201

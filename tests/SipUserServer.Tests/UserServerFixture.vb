@@ -83,15 +83,15 @@ Public Class UserServerFixture
     End Function
 
     ''' <summary>
-    ''' What the central server's network info and family replies put into a user database (its
-    ''' stand-in sends none): the tester as super admin of network 4, and two patent families.
+    ''' The tester, whom the central server's network info puts into network 4, made its super
+    ''' admin, and what the family replies put into a user database (its stand-in has no documents
+    ''' file here): two patent families.
     ''' </summary>
     Public Sub SeedNetwork(ByVal dbPath As String)
         Dim db As New Connector
         db.UseOpenedConnections = False
         db.Connect(dbPath)
-        AddRows(db, "InUsrTree", "usrid, treeid, issuperadmin", {User.Id, 4, 1})
-        AddRows(db, "Usr", "usrid, usrnme, email", {User.Id, "tester", "tester@localhost"})
+        db.Execute("update InUsrTree set issuperadmin = 1 where treeid = 4 and usrid = " & User.Id)
         AddRows(db, "InPatInfo", "docid, memid, famid, cc, docno, kd",
                 {101, 201, 301, "EP", "1000001", "A1"}, {102, 202, 301, "US", "2000002", "B2"}, {103, 203, 302, "DE", "3000003", "A1"})
         db.Close()
