@@ -85,7 +85,7 @@ Partial Public Class Procedures
         Next
         res.AddNew()
         res.ValNum("usrid") = UserId(name)
-        res.ValNum("treeid") = 0
+        res.ValNum("treeid") = TreeId(name)
         res.ValStr("prename") = ""
         res.ValStr("name") = name
         res.ValStr("email") = ""
