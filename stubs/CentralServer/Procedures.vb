@@ -1,8 +1,9 @@
 ' Stands in for the central message server (the maker's, absent): its answers to the numbered
 ' requests. The login gets a user made from the request's name, which stays logged in on the
 ' request's session; the session lookup (InGetUseridBySession) gets the id of that user. The option
-' requests get empty option lists, but for the image server's address (PatDownloadURL) when one is
-' set: the network options then turn the new image server on at it. A batch (request manager) gets
+' requests get the options the client uploaded for that user or network (the login's reply those of
+' the user), and the network options the image server's address (PatDownloadURL) when one is set:
+' they then turn the new image server on at it. A batch (request manager) gets
 ' one answer per request. The data requests are answered from the documents file, and what the
 ' client stores is kept per user while the stand-in runs (the Procedures.*.vb files); every other
 ' procedure gets an empty well-formed result, the root RN of the server's results with nothing in
@@ -41,9 +42,9 @@ Partial Public Class Procedures
             Case SBOLogin, SBOPortableLogin
                 Return Login(xml, retCode, snStr)
             Case SBOUserOptions
-                Return Options(xml, "")
+                Return Options(SBOUserOptions, xml, "")
             Case SBONetworkOptions
-                Return Options(xml, PatDownloadURL)
+                Return Options(SBONetworkOptions, xml, PatDownloadURL)
             Case SBORequestManager, RequestManagerUtf8Send
                 Return Batch(xml, snStr)
             Case InGetUseridBySession
@@ -95,6 +96,7 @@ Partial Public Class Procedures
         res.ValBool("srch") = False
         res.ValBool("lsdwnld") = False
         res.ValStr("pubKey") = ""
+        LoginOptions(res)
         SyncLock sessionUsers
             sessionUsers(snStr) = UserId(name)
         End SyncLock
@@ -134,14 +136,52 @@ Partial Public Class Procedures
         Return id + 1
     End Function
 
+    ' The uploaded options: "procNo/usrid/treeid" of the request to name to {type, value}.
+    Private ReadOnly storedOptions As New Dictionary(Of String, Dictionary(Of String, String()))
+    ' The users logged in while the stand-in runs: id to {name, treeid}.
+    Private ReadOnly knownUsers As New Dictionary(Of Long, String())
+
     ''' <summary>
-    ''' A request (action 16) gets an option list, empty but for UseNewImageServer and
-    ''' PatDownloadURL when an image server's address is given; an upload (action 15) an empty result.
+    ''' The login's reply (its result row filled) gets the user's options; the user is known from now on.
     ''' </summary>
-    Private Shared Function Options(ByVal xml As String, ByVal patDownloadURL As String) As String
+    Private Sub LoginOptions(ByVal res As Manager)
+        SyncLock storedOptions
+            knownUsers(res.ValNum("usrid")) = New String() {res.ValStr("name"), res.ValNum("treeid").ToString}
+        End SyncLock
+        Dim key As String = SBOUserOptions & "/" & res.ValNum("usrid") & "/0"
+        res.AddTable("optionList")
+        res.AddField("name")
+        res.AddField("type")
+        res.AddField("value")
+        AddOptions(res, key, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' An upload (action 15: optionList name, type, value) is kept for the request's usrid or treeid;
+    ''' a request (action 16) gets the kept options that it names (all with allOptions) in its
+    ''' optionList, and UseNewImageServer and PatDownloadURL when an image server's address is given.
+    ''' </summary>
+    Private Function Options(ByVal procNo As Long, ByVal xml As String, ByVal patDownloadURL As String) As String
         Dim req As New Manager(xml)
         Dim res As New Manager()
-        If req.IsValid AndAlso req.SetTable("info") AndAlso req.ValNum("action") = 16 Then
+        If Not req.IsValid OrElse Not req.SetTable("info") Then Return res.Source
+        Dim key As String = procNo & "/" & req.ValNum("usrid") & "/" & req.ValNum("treeid")
+        Dim action As Long = req.ValNum("action")
+        Dim names As List(Of String) = If(req.ValBool("allOptions"), Nothing, New List(Of String))
+        If req.SetTable("optionList") Then
+            While Not req.EOF
+                Dim name As String = req.ValStr("name").Trim.ToLower
+                If names IsNot Nothing Then names.Add(name)
+                If action = 15 AndAlso req.Value("type") <> "" Then
+                    SyncLock storedOptions
+                        If Not storedOptions.ContainsKey(key) Then storedOptions(key) = New Dictionary(Of String, String())
+                        storedOptions(key)(name) = New String() {req.Value("type"), req.Value("value")}
+                    End SyncLock
+                End If
+                req.MoveNext()
+            End While
+        End If
+        If action = 16 Then
             res.AddTable("optionList")
             res.AddField("name")
             res.AddField("type")
@@ -156,9 +196,26 @@ Partial Public Class Procedures
                 res.ValNum("type") = 4
                 res.ValStr("value") = patDownloadURL
             End If
+            AddOptions(res, key, names)
         End If
         Return res.Source
     End Function
+
+    ''' <summary>
+    ''' A row in res's optionList for each option kept under key that names holds (each, if Nothing).
+    ''' </summary>
+    Private Sub AddOptions(ByVal res As Manager, ByVal key As String, ByVal names As List(Of String))
+        SyncLock storedOptions
+            If Not storedOptions.ContainsKey(key) Then Return
+            For Each opt As KeyValuePair(Of String, String()) In storedOptions(key)
+                If names IsNot Nothing AndAlso Not names.Contains(opt.Key) Then Continue For
+                res.AddNew()
+                res.Value("name") = opt.Key
+                res.Value("type") = opt.Value(0)
+                res.Value("value") = opt.Value(1)
+            Next
+        End SyncLock
+    End Sub
 
     ''' <summary>
     ''' Each row of RequestList (id, key, xmlReq, procNo) gets a row in ResponseList with its key,
