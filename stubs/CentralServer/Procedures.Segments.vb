@@ -193,17 +193,7 @@ Partial Public Class Procedures
     ''' A table with the fields flds (comma list) and one row a value list, in the fields' order.
     ''' </summary>
     Private Shared Sub AddRows(ByVal res As Manager, ByVal tab As String, ByVal flds As String, ByVal rows As IEnumerable(Of Object()))
-        Dim names() As String = flds.Split(","c)
-        res.AddTable(tab)
-        For Each fld As String In names
-            res.AddField(fld)
-        Next
-        For Each row As Object() In rows
-            res.AddNew()
-            For i As Integer = 0 To names.Length - 1
-                res.ValStr(names(i)) = CStr(row(i))
-            Next
-        Next
+        AddRows(res, tab, flds.Split(","c), rows)
     End Sub
 
 End Class
