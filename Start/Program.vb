@@ -6,7 +6,7 @@ Imports SipServerComm
 ''' options, logs the saved user in at the central server, hands the user-data procedures to the
 ''' user server in this process and opens the screen that the first argument names (ids as comma
 ''' lists; a document as cc,docNo,kd):
-'''   Start.exe PatentView docId memId
+'''   Start.exe PatentView docId memId [cc,docNo,kd] | MemDataDownload memIds
 '''   Start.exe SegmentTree | Options | OptionDialog | AutoAppClass [dbFile]
 '''   Start.exe TopApplicants svrTabId [True] | TopIpc svrTabId | TopCpc svrTabId
 '''   Start.exe Analyse CountriesPerYear|ApplicantsPerYear|Segments|Evaluation|Classification svrTabId startYear endYear [segment or tree id]
@@ -46,6 +46,7 @@ Public Module Program
             Case "FieldHistory" : Dim pf As New InPubField.Itf With {.DatabasePath = args(1)}, v As String = "" : pf.Init(meUser.Id) : If pf.GetPrevVersion(CLng(args(2)), CLng(args(3)), v) Then Console.WriteLine(v)
             Case "SearchConverter" : Dim sc As New cSearchConverter.Itf : sc.Init(args(1)) : Array.ForEach(sc.ConvertSearch(CLng(args(2))).fields.GetSortedList, Sub(f) Console.WriteLine(f.xmlCond))
             Case "QuickXml" : Dim qx As New QuickXml.Itf : qx.Init(args(2)) : Console.WriteLine(qx.XmlToDb(args(1)))
+            Case "MemDataDownload" : MemberDownload(Array.ConvertAll(args(1).Split(","c), Function(s) CInt(s)))
         End Select
         If screen Is Nothing Then Return
 
@@ -98,6 +99,9 @@ Public Module Program
         If dbPath = "" Then dbPath = opt.AppDataPath & "\userdata.db"
         SimpleInterface.SetInternServerObject(New SipUserServer.Itf(dbPath, meUser))
         SimpleInterface.SetInternServerServices(Array.ConvertAll(svrOpt.GetValStr("InternServerServices", "81,58,134,127,144").Split(","c), Function(s) CInt(s)))
+
+        ' The page cache of the image download (%TEMP%\INAV_TEMP\IMAGE), made anew as the host did.
+        Call New INavOptions.TempDirectory().CreateDirectory()
     End Sub
 
 #Region " PatentView "
@@ -106,8 +110,8 @@ Public Module Program
     Private meCommentInit As Boolean = False
 
     ''' <summary>
-    ''' The patent view on the document docId, memId; the start ends when the view is closed (it
-    ''' only hides itself).
+    ''' The patent view on the document docId, memId [cc,docNo,kd]; the start ends when the view is
+    ''' closed (it only hides itself).
     ''' </summary>
     Public Function OpenPatentView(ByVal args() As String) As Form
         mePatentView = New SipPatentView.Itf
@@ -116,9 +120,8 @@ Public Module Program
 
         Dim vp As New SipPatentView.ViewParameter
         If args.Length > 2 Then
-            vp.Patent = New SipPatentMember
-            vp.Patent.DocId = CLng(args(1))
-            vp.Patent.MemId = CLng(args(2))
+            Dim p() As String = If(args.Length > 3, args(3), ",,").Split(","c)
+            vp.Patent = New SipPatentMember(CLng(args(2)), CLng(args(1)), p(0), p(1), p(2))
         End If
         mePatentView.UpdateView(vp)
         Return mePatentView.Form
@@ -143,6 +146,34 @@ Public Module Program
                 CommentHistory.frmComment.SetData(actPat.CC, actPat.DocNo, actPat.KD, "", actPat.DocId, actPat.MemId, actPat.FamId, meUser)
                 CommentHistory.frmComment.Show()
         End Select
+    End Sub
+
+#End Region
+
+#Region " MemDataDownload "
+
+    ''' <summary>
+    ''' The member data download (027) of the members memIds: their family, biblio and segment
+    ''' parts queued; what DownloadReady hands over is printed, a line a part.
+    ''' </summary>
+    Public Sub MemberDownload(ByVal memIds() As Integer)
+        Dim itf As New MemDataDownload.Itf, done As New Threading.ManualResetEvent(False)
+        ' The request names the user's language, which the host had loaded.
+        LngSelect.LocalisationDb.Load(INavOptions.ExtendedInterface.Default.LanguageDbPath)
+        itf.Init(meUser.Id)
+        AddHandler itf.DownloadReady, Sub(lst, opt)
+                                          For Each m As MemDataDownload.Member In lst.Values
+                                              Dim b As MemDataDownload.BiblioValue = m.Parameters(MemDataDownload.DownloadParameterType.Biblio).Value
+                                              If b IsNot Nothing Then Console.WriteLine(m.Id & " biblio: filed " & b.Filed.ToString("yyyy-MM-dd") & ", published " & b.Published.ToString("yyyy-MM-dd") & ", legal state " & b.LegalState)
+                                              Dim f As MemDataDownload.MemberValue = m.Parameters(MemDataDownload.DownloadParameterType.Family).Value
+                                              If f IsNot Nothing Then Console.WriteLine(m.Id & " family: " & String.Join(", ", f.List.Values.Select(Function(p) p.CC & " " & p.DocNo & " " & p.KD & " (" & p.MemId & ")")))
+                                              Dim sg As MemDataDownload.SegmentValue = m.Parameters(MemDataDownload.DownloadParameterType.Segment).Value
+                                              If sg IsNot Nothing Then Console.WriteLine(m.Id & " segments: " & String.Join(", ", sg.List.Select(Function(v) v(0).ToString)))
+                                          Next
+                                          done.Set()
+                                      End Sub
+        itf.AddMember(memIds, MemDataDownload.DownloadParameterType.Family Or MemDataDownload.DownloadParameterType.Biblio Or MemDataDownload.DownloadParameterType.Segment)
+        done.WaitOne()
     End Sub
 
 #End Region
