@@ -20,8 +20,7 @@ Public Class CreateRowsAndHeader
     Dim addFldCnt As Integer
 
     ''' <summary>
-    ''' Maps an additional field Id to the column position chosen for its header. InsertRow
-    ''' reads it so the field's content cell uses the same position.
+    ''' Maps an additional field Id to the position that orders its header among the others.
     ''' </summary>
     Dim addFldPos As New Dictionary(Of Long, Long)
 
@@ -126,11 +125,7 @@ Public Class CreateRowsAndHeader
                     cell = edt.CreateNumericOrTextCell(dr(columnName).ToString, m_colIdx, False)
 
                 ElseIf edt.AddFldSelected(columnName, addFldLst) Then
-                    Dim ad As SipServerComm.AdditionalField = edt.GetAddFld(columnName.ToString, addFldLst)
-                    ' The position comes from addFldPos, filled while building the header, not
-                    ' from m_colIdx. A field missing from addFldPos throws
-                    ' KeyNotFoundException, which is caught below.
-                    cell = edt.CreateTextCell(dr(columnName).ToString, addFldPos(ad.Id), False)
+                    cell = edt.CreateTextCell(dr(columnName).ToString, m_colIdx, False)
 
                     addFldCnt += 1
                 Else
@@ -167,10 +162,11 @@ Public Class CreateRowsAndHeader
     End Function
 
     ''' <summary>
-    ''' Builds the header row with fixed positions: DocNo 1, Images 2, Title 3, Abstract 4,
+    ''' Builds the header row in a fixed order: DocNo 1, Images 2, Title 3, Abstract 4,
     ''' Filed 5, Published 6, Opposition 7, Applicant 8, Inventor 9, Legal Status 10, IPC 11,
     ''' CPC 12, Segment 13, Priority Doc. 14, Citation 15, PDF-Link 16, FamId 17, Patent Family
-    ''' 18, then corporate abstract, comment and additional-field columns.
+    ''' 18, then corporate abstract, comment and additional-field columns; the shown headers
+    ''' stand in consecutive columns.
     ''' </summary>
     Public Function AddColumnHeaders(ByVal dt As DataTable, ByVal addFldLst As List(Of SipServerComm.AdditionalField)) As Row
         'create column header
@@ -581,7 +577,7 @@ Public Class CreateRowsAndHeader
                     End If
                     ' An additional field's position is colCnt + 4 + SubType. For example, a
                     ' field that is the 20th non-empty table column (colCnt 19), with
-                    ' corporate abstract and document comments shown (SubType 3 + 4), lands at
+                    ' corporate abstract and document comments shown (SubType 3 + 4), is ordered at
                     ' 19 + 4 + 7 = 30. Dictionary.Add throws on a repeated field Id, so each
                     ' Id can be registered only once per instance.
                     addFldPos.Add(edt.GetAddFld(dc.ColumnName, addFldLst).Id, colCnt + 4 + SubType)
@@ -598,9 +594,9 @@ Public Class CreateRowsAndHeader
 
             End If
         Next
-        ' Header cells are emitted in ascending position order, and m_columnNameList is filled
-        ' in that same order. CreateContentRow walks that list, so content cells line up with
-        ' the headers only because both follow this sorted order.
+        ' Header cells are emitted in ascending position order, each in the next column, and
+        ' m_columnNameList is filled in that same order. CreateContentRow walks that list and
+        ' puts its cells in the next column too, so content cells line up with the headers.
         Dim orderdict As List(Of Integer) = (inheaderDic.Keys).ToList
         orderdict.Sort()
         For Each i As Integer In orderdict
@@ -608,6 +604,7 @@ Public Class CreateRowsAndHeader
 
                 If i.Equals(key) Then
                     m_columnNameList.Add(inheaderDic(key).CellValue.InnerText)
+                    inheaderDic(key).CellReference = edt.GetColumnName(m_columnNameList.Count)
 
                     row.Append(inheaderDic(key))
                     If inheaderDic(key).CellValue.InnerText = "Legal Status" Then

@@ -78,6 +78,12 @@ Public Class ExcelExportTests
         Assert.Equal({"DocNo", "Title", "Published", "Applicant"}, rows(0))
         Assert.Equal({"US 7654321 B2", "Valve", DateText(#6/1/2021#), "Initech"}, rows(1))
         Assert.Equal({"EP 1234567 A1", "Pump", DateText(#3/1/2020#), "ACME," & Environment.NewLine & "Umbrella"}, rows(2))
+        ' each header stands in the column of its cells
+        Using doc As SpreadsheetDocument = SpreadsheetDocument.Open(path, False)
+            For Each r As Row In doc.WorkbookPart.WorksheetParts.First().Worksheet.Descendants(Of Row)()
+                Assert.Equal({"A", "B", "C", "D"}, r.Elements(Of Cell)().Select(Function(c) c.CellReference.Value).ToArray())
+            Next
+        End Using
         ' the ticks are kept as the user's options, one flag a column: 1 title, 7 applicant, 10
         ' published (4 to 6, rank and status, are not among the columns that "all" clears)
         Dim optStr As String = Nothing
