@@ -174,8 +174,14 @@ Public Module Program
                 Dim a As New SIPGraphicalAnalyse.TopSegments : meAnalyse = a
                 a.Build(CLng(args(5)), startYear, endYear, False, False, dte)
             Case "Evaluation"
+                ' The result set's families and years from the central server, which holds the
+                ' result set (AnlTopEv goes there for them only); their evaluation from the user server.
                 Dim a As New SIPGraphicalAnalyse.TopEvaluation : meAnalyse = a
-                a.Start(CLng(args(5)), True, dte, Nothing, startYear, endYear)
+                Dim intern() As Integer = Enumerable.Range(0, 200).Where(Function(p) SimpleInterface.UseInternProxy(p)).ToArray
+                SimpleInterface.SetInternServerServices(intern.Where(Function(p) p <> ServerObject.Type.AnlTopEv).ToArray)
+                Dim famYears() As IxsaLix.Types.Analyse.FamYear = a.GetFamYear(startYear, endYear, dte, Nothing)
+                SimpleInterface.SetInternServerServices(intern)
+                a.StartUserServerPerYear(famYears)
             Case "Classification"
                 Dim a As New SIPGraphicalAnalyse.TopClassification : meAnalyse = a
                 a.StartIpcPerYear(False, startYear, endYear, True, dte, 100, Nothing)

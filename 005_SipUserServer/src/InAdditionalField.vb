@@ -88,6 +88,8 @@ Partial Public Class InAdditionalField
             Case 2
             Case 3 '"Set"
                 err = SetFieldValue(usrid, treeId, fldId, docId, fldVal, stId)
+            Case 6 '"GetHistory"
+                outStr = GetFieldHistory(treeId, fldId, docId)
             Case 17 '"GetFieldList"
                 outStr = GetFieldDefinitionList(usrid, treeId)
             Case 18 '"GetDistinctVal"
@@ -444,6 +446,52 @@ Partial Public Class InAdditionalField
         cmd.Parameters.AddWithValue("@usrId", usrId.ToString)
         cmd.ExecuteNonQuery()
     End Sub
+
+    ''' <summary>
+    ''' The history of the field fieldId on the document docId (of all where 0): the tree's fields
+    ''' (fieldlist) and the values that each Set kept in InDocFieldDataHstr (fieldvalues).
+    ''' </summary>
+    Private Function GetFieldHistory(ByVal treeId As Long, ByVal fieldId As Long, ByVal docId As Long) As String
+        Dim rn As New IxsaLix.Data.XML.Manager
+        Dim cmd As New SQLite.SQLiteCommand("CREATE TABLE IF NOT EXISTS InDocFieldDataHstr (FldId NUMBER, DocId NUMBER, Val TEXT, LModTime DATE, LModUser NUMBER)", DB.Connection.DBConnection)
+        Dim reader As SQLite.SQLiteDataReader
+
+        cmd.ExecuteNonQuery()
+        cmd.Parameters.AddWithValue("@treeId", treeId)
+        cmd.Parameters.AddWithValue("@fieldId", fieldId)
+        cmd.Parameters.AddWithValue("@docId", docId)
+
+        rn.AddTable("fieldlist")
+        rn.AddField("id")
+        rn.AddField("name")
+        cmd.CommandText = "SELECT fldid, name FROM indocfield WHERE treeid = @treeId AND (@fieldId = 0 OR fldid = @fieldId)"
+        reader = cmd.ExecuteReader
+        Do While reader.Read
+            rn.AddNew()
+            rn.ValStr("id") = reader("fldid").ToString
+            rn.ValStr("name") = reader("name").ToString
+        Loop
+        reader.Close()
+
+        rn.AddTable("fieldvalues")
+        For Each fld As String In New String() {"id", "docid", "value", "lmodusername", "lmodtime"}
+            rn.AddField(fld)
+        Next
+        cmd.CommandText = "SELECT h.fldid, h.docid, h.val, h.lmodtime, u.usrnme FROM InDocFieldDataHstr h JOIN indocfield f ON f.fldid = h.fldid " &
+            "LEFT JOIN usr u ON u.usrid = h.lmoduser WHERE f.treeid = @treeId AND (@fieldId = 0 OR h.fldid = @fieldId) AND (@docId = 0 OR h.docid = @docId)"
+        reader = cmd.ExecuteReader
+        Do While reader.Read
+            rn.AddNew()
+            rn.ValStr("id") = reader("fldid").ToString
+            rn.ValStr("docid") = reader("docid").ToString
+            rn.ValStr("value") = reader("val").ToString
+            rn.ValStr("lmodusername") = reader("usrnme").ToString
+            rn.ValDate("lmodtime") = reader.GetDateTime(3)
+        Loop
+        reader.Close()
+
+        Return rn.Source
+    End Function
 
     Private Function GetFieldList(ByVal usrId As Long, ByVal treeId As Long, ByVal actLclDate As DateTime, _
                                   ByVal idLstType As Long, ByVal docLst() As Long, ByVal noRootNode As Boolean) As String

@@ -3,8 +3,8 @@ Imports IxsaLix.Data.XML
 Imports IxsaLix.Diagnostics
 
 ''' <summary>
-''' Worker of Itf: sends the XMLRequest requests to the server (process 116, InAdditionalField)
-''' and reads the answers; writes the update data (SetSvrDataForUpdate) to the device's database.
+''' Worker of Itf: sends the XMLRequest requests to the user server's InAdditionalField (process
+''' 134, InAddFldNew) and reads the answers; writes the update data (SetSvrDataForUpdate) to the device's database.
 ''' Answers carry the tables of the user server's additional fields: fieldlist (id, name),
 ''' fieldvalues (id, docid, value, lmoduserid, lmodusername, lmodtime), info (actdate), and
 ''' urllist, grouplist for the URL and permission requests.
@@ -17,7 +17,7 @@ Public Class AdditionalFields
 
     Private Function SendRequest(ByVal inXml As String, ByRef outXml As String, ByRef outRetId As Long, ByRef retMsg As String) As Boolean
         Try
-            SipServerComm.SimpleInterface.ExecuteProcess(SipServerComm.ServerObject.Type.InAdditionalField, inXml, outXml, outRetId)
+            SipServerComm.SimpleInterface.ExecuteProcess(SipServerComm.ServerObject.Type.InAddFldNew, inXml, outXml, outRetId)
             If outRetId < 0 Then
                 retMsg = "Server error " & outRetId.ToString
                 Return False

@@ -170,12 +170,12 @@ Public Class ServerObject
     ''' <summary>
     ''' Other names that the calling parts use for the requests above.
     ''' </summary>
-    SBOGETNetComments = SetLeadFamData
+    SBOGETNetComments = InSetFields
     SBOSetMemberStats = InAdditionalField
     pms_ApplGrp = UserAss
     ClassAssGroup = UserAss
     UserOption = SBOUserOptions
-    comments = InCmt
+    comments = InSetFields
     newComments = InCmt
     lockpatent = InCmtEdit
     Member = InCmtEdit

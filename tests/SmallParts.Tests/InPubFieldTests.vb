@@ -2,7 +2,7 @@ Imports IxsaLix.Data.Database
 Imports IxsaLix.Data.XML
 
 ''' <summary>
-''' The publication field history (023): Itf.GetPrevVersion asks the server (process 116) for the
+''' The publication field history (023): Itf.GetPrevVersion asks the user server (process 134) for the
 ''' history and shows it in frmHistory with the documents of the device database (SQLite).
 ''' </summary>
 Public Class InPubFieldTests
@@ -46,7 +46,7 @@ Public Class InPubFieldTests
 
     <Fact>
     Public Sub HistoryValueIsChosenInFrmHistory()
-        Dim server As InternServer = InternServer.Register(AddressOf HistoryAnswer, 116)
+        Dim server As InternServer = InternServer.Register(AddressOf HistoryAnswer, 134)
         Dim itf As New InPubField.Itf
         itf.Init(7)
         itf.DatabasePath = CreateDeviceDb()
