@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports IxsaLix.Data.XML
 Imports SipServerComm
 
 ''' <summary>
@@ -93,12 +92,7 @@ Public Class JoinsTests
 
     <Fact>
     Public Sub Evaluation_DrawsTheResultSetsFamiliesByTheirStatus()
-        ' the stand-in's documents file: result set 55 with a member of family 303 (2019) and of 302 (2020)
-        Dim host As ServiceModel.ServiceHost = GetType(CentralServer.Server).GetField("meHost", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fx.Central)
-        CType(host.SingletonInstance, CentralServer.CentralService).Procedures.Documents = New Manager(
-            "<RN><Family TabVersion='1'><row><docId>104</docId><memId>204</memId><famId>303</famId><pubDat>20190502</pubDat></row>" &
-            "<row><docId>103</docId><memId>203</memId><famId>302</famId><pubDat>20200203</pubDat></row></Family>" &
-            "<ResultSet TabVersion='1'><row><svrTabId>55</svrTabId><memId>204</memId></row><row><svrTabId>55</svrTabId><memId>203</memId></row></ResultSet></RN>")
+        ' the fixture's documents file: result set 55 with a member of family 303 (2019) and of 302 (2020)
         Sql(IO.Path.Combine(fx.DataDir, "userdata.db"), "insert or replace into InDocCmtStat (treeid, statid, txt, clr, val) values (1, 11, 'Relevant', 0, 1)",
             "insert or replace into InPatInfo values (104, 204, 303, 'EP', '1000003', 'A1')")
         fx.Docs.FailComment = False

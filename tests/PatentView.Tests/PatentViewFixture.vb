@@ -43,7 +43,12 @@ Public Class PatentViewFixture
         tools.SetIniVal("config.ini", "Client", "ProxyPort", proxyPort, configPath)
         Call New MsgCompClient.MySettings().ClearSettings()
         MsgCompClient.Session.snStr = ""
-        Central = CentralServer.Server.Start("127.0.0.1", wcfPort, 0, "127.0.0.1", proxyPort)
+        ' the stand-in's documents file: result set 55 with a member of family 303 (2019) and of 302 (2020)
+        Dim docsFile As String = IO.Path.Combine(DataDir, "documents.xml")
+        IO.File.WriteAllText(docsFile, "<RN><Family TabVersion='1'><row><docId>104</docId><memId>204</memId><famId>303</famId><pubDat>20190502</pubDat></row>" &
+            "<row><docId>103</docId><memId>203</memId><famId>302</famId><pubDat>20200203</pubDat></row></Family>" &
+            "<ResultSet TabVersion='1'><row><svrTabId>55</svrTabId><memId>204</memId></row><row><svrTabId>55</svrTabId><memId>203</memId></row></ResultSet></RN>")
+        Central = CentralServer.Server.Start("127.0.0.1", wcfPort, 0, "127.0.0.1", proxyPort, "", docsFile)
 
         Dim ready As New Threading.ManualResetEvent(False)
         ui = New Threading.Thread(Sub()
