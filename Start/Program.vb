@@ -9,7 +9,7 @@ Imports SipServerComm
 '''   Start.exe PatentView docId memId [cc,docNo,kd] | MemDataDownload memIds
 '''   Start.exe SegmentTree | Options | OptionDialog | AutoAppClass [dbFile]
 '''   Start.exe TopApplicants svrTabId [True] | TopIpc svrTabId | TopCpc svrTabId
-'''   Start.exe Analyse CountriesPerYear|ApplicantsPerYear|Segments|Evaluation|Classification svrTabId startYear endYear [segment or tree id]
+'''   Start.exe Analyse CountriesPerYear|ApplicantsPerYear|Segments|Evaluation|Classification svrTabId startYear endYear [segment id]
 '''   Start.exe ExcelExport docIds memIds | WordExport docIds memIds | PdfExport document...
 '''   Start.exe ImageDownload cacheFolder document...
 '''   Start.exe CommentMerge pwDbPath | FieldHistory dbPath fieldId docId

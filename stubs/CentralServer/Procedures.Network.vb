@@ -1,4 +1,5 @@
-' Stands in for the central message server (the maker's, absent): the user's network info (159) and the document links (135).
+' Stands in for the central message server (the maker's, absent): the user's network info (159), the families of members
+' (129 and 159, as the family chart and 005 ask them) and the document links (135).
 ' Every user logged in belongs to one network, the tree NetworkTree; the links are kept while the stand-in runs.
 Imports IxsaLix.Data.XML
 
@@ -6,6 +7,7 @@ Partial Public Class Procedures
 
     Private Const SBODocumentLink As Long = 135
     Private Const SipServerObject As Long = 159
+    Private Const SBOGetNetworkInfo As Long = 129
     ' The network (tree) of every user; 4 is the tree that the user server's config template names.
     Public Const NetworkTree As Long = 4
 
@@ -29,13 +31,13 @@ Partial Public Class Procedures
     ''' </summary>
     Private Function AnswerNetwork(ByVal procNo As Long, ByVal xml As String, ByVal usrId As Long) As String
         Dim req As New Manager(xml)
-        If (procNo <> SipServerObject AndAlso procNo <> SBODocumentLink) OrElse Not req.SetTable("info") Then Return Nothing
+        If (procNo <> SipServerObject AndAlso procNo <> SBODocumentLink AndAlso procNo <> SBOGetNetworkInfo) OrElse Not req.SetTable("info") Then Return Nothing
         Dim action As Long = req.ValNum("action")
         Dim res As New Manager()
         SyncLock networkUsers
             If procNo = SipServerObject AndAlso action = 1 Then
                 NetworkInfo(req, usrId, res)
-            ElseIf procNo = SipServerObject Then
+            ElseIf procNo <> SBODocumentLink Then
                 FamilyMembers(req, res)
             ElseIf action = 2 Then
                 AddLinks(res, links.Where(Function(l) CLng(l(1)) = req.ValNum("docid")))
