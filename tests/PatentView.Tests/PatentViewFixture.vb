@@ -20,7 +20,9 @@ Public Class PatentViewFixture
     Public ReadOnly BaseDir As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly DataDir As String = IO.Path.Combine(BaseDir, "iNavData")
     Private ReadOnly oldDataPath As Object = SetDataPath(DataDir)
-    Public ReadOnly Central As CentralServer.Server
+    ' The central server's stand-in runs as a program of its own, as by the README: a WCF service in
+    ' the test's own process now and then leaves the client's first call without a reply under Mono.
+    Private ReadOnly central As Process
     Public ReadOnly Docs As DocumentServer
     Public ReadOnly DialogTexts As New List(Of String)
     Private ui As Threading.Thread
@@ -48,7 +50,19 @@ Public Class PatentViewFixture
         IO.File.WriteAllText(docsFile, "<RN><Family TabVersion='1'><row><docId>104</docId><memId>204</memId><famId>303</famId><pubDat>20190502</pubDat></row>" &
             "<row><docId>103</docId><memId>203</memId><famId>302</famId><pubDat>20200203</pubDat></row></Family>" &
             "<ResultSet TabVersion='1'><row><svrTabId>55</svrTabId><memId>204</memId></row><row><svrTabId>55</svrTabId><memId>203</memId></row></ResultSet></RN>")
-        Central = CentralServer.Server.Start("127.0.0.1", wcfPort, 0, "127.0.0.1", proxyPort, "", docsFile)
+        tools.SetIniVal("config.ini", "Client", "Port", 0, configPath)
+        tools.SetIniVal("config.ini", "NetworkOptions", "DocumentsFile", "../documents.xml", configPath)
+        central = Process.Start(New ProcessStartInfo("mono", """" & IO.Path.Combine(BaseDir, "CentralServer.exe") & """ """ & IO.Path.Combine(DataDir, "MsgComp", "config.ini") & """") With {.UseShellExecute = False})
+        Dim until As Date = Date.Now.AddSeconds(30)
+        While Date.Now < until
+            Try
+                Using c As New Net.Sockets.TcpClient("127.0.0.1", wcfPort)
+                End Using
+                Exit While
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(200)
+            End Try
+        End While
 
         Dim ready As New Threading.ManualResetEvent(False)
         ui = New Threading.Thread(Sub()
@@ -143,7 +157,7 @@ Public Class PatentViewFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         stopWatching = True
-        Central.Stop()
+        central.Kill()
         SetDataPath(oldDataPath)
     End Sub
 
