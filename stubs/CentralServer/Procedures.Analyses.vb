@@ -107,7 +107,7 @@ Partial Public Class Procedures
         If req.SetTable("DateType") AndAlso req.ValBool("isFiled") Then dte = "filed"
         If req.SetTable("DateType") AndAlso req.ValBool("isPrio") Then dte = "priofiled"
         Dim docs As New Manager(Documents.Source)
-        Dim inSet As New HashSet(Of Long)(AnlRows(docs, "ResultSet", "svrTabId", "memId").Where(Function(r) Val(r(0)) = svrTabId).Select(Function(r) CLng(Val(r(1)))))
+        Dim inSet As HashSet(Of Long) = ResultSetMembers(docs, svrTabId)
         Dim prio As Dictionary(Of String, String) = AnlRows(docs, "Biblio", "docId", "priofiled").GroupBy(Function(r) r(0)).ToDictionary(Function(g) g.Key, Function(g) g.First()(1))
         Dim lst As New List(Of AnlMember)
         For Each r As String() In AnlRows(docs, "Family", "memId", "docId", "famId", "cc", dte)

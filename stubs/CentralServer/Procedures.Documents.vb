@@ -120,6 +120,20 @@ Partial Public Class Procedures
     End Function
 
     ''' <summary>
+    ''' The members of the result set svrTabId (the documents file's ResultSet).
+    ''' </summary>
+    Private Shared Function ResultSetMembers(ByVal doc As Manager, ByVal svrTabId As Long) As HashSet(Of Long)
+        Dim lst As New HashSet(Of Long)
+        If doc.IsValid AndAlso doc.SetTable("ResultSet") Then
+            While Not doc.EOF
+                If doc.ValNum("svrTabId") = svrTabId Then lst.Add(doc.ValNum("memId"))
+                doc.MoveNext()
+            End While
+        End If
+        Return lst
+    End Function
+
+    ''' <summary>
     ''' The families of the documents file's members whose field key is in ids.
     ''' </summary>
     Private Shared Function MemberFamIds(ByVal doc As Manager, ByVal key As String, ByVal ids As HashSet(Of Long)) As HashSet(Of Long)

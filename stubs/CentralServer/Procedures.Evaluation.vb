@@ -20,13 +20,7 @@ Partial Public Class Procedures
         Dim dateField As String = If(req.SetTable("DateType") AndAlso req.ValBool("isFiled"), "filed", "pubDat")
 
         Dim docs As New Manager(Documents.Source)
-        Dim members As New HashSet(Of Long)
-        If docs.SetTable("ResultSet") Then
-            Do Until docs.EOF
-                If docs.ValNum("svrTabId") = svrTabId Then members.Add(docs.ValNum("memId"))
-                docs.MoveNext()
-            Loop
-        End If
+        Dim members As HashSet(Of Long) = ResultSetMembers(docs, svrTabId)
         Dim years As New SortedDictionary(Of Long, Integer)
         If docs.SetTable("Family") Then
             Do Until docs.EOF

@@ -65,8 +65,8 @@ Partial Public Class Procedures
         Dim tree As Long = req.ValNum("treeid")
         If tree = 0 AndAlso (networkUsers.ContainsKey(UserId(req.ValStr("usrnme"))) OrElse networkUsers.ContainsKey(usrId)) Then tree = NetworkTree
         Dim members As IEnumerable(Of Long) = If(tree = NetworkTree, networkUsers.Keys.ToList, New List(Of Long))
-        AddTable(res, "InUsrTree", {"usrid", "treeid", "issuperadmin"}, members.Select(Function(id) New Object() {id, tree, 0}))
-        AddTable(res, "Usr", {"usrid", "usrnme", "nme", "prenme", "email"}, members.Select(Function(id) New Object() {id, networkUsers(id), networkUsers(id), "", ""}))
+        AddRows(res, "InUsrTree", {"usrid", "treeid", "issuperadmin"}, members.Select(Function(id) New Object() {id, tree, 0}))
+        AddRows(res, "Usr", {"usrid", "usrnme", "nme", "prenme", "email"}, members.Select(Function(id) New Object() {id, networkUsers(id), networkUsers(id), "", ""}))
     End Sub
 
     ''' <summary>
@@ -95,7 +95,7 @@ Partial Public Class Procedures
                 End While
             End If
         Next
-        AddTable(res, "Family", {"docId", "memId", "famId", "cc", "docno", "kd"}, rows)
+        AddRows(res, "Family", {"docId", "memId", "famId", "cc", "docno", "kd"}, rows)
     End Sub
 
     ''' <summary>
@@ -103,7 +103,7 @@ Partial Public Class Procedures
     ''' the documents file) and the users who made and changed them.
     ''' </summary>
     Private Sub AddLinks(ByVal res As Manager, ByVal shown As IEnumerable(Of Object()))
-        AddTable(res, "DocumentLink", {"id", "docid", "crusr", "lmodusr", "crtme", "lmodtme", "title", "dest", "info"}, shown)
+        AddRows(res, "DocumentLink", {"id", "docid", "crusr", "lmodusr", "crtme", "lmodtme", "title", "dest", "info"}, shown)
         Dim docIds As New HashSet(Of Long)(shown.Select(Function(l) CLng(l(1))))
         Dim docs As New Manager(Documents.Source)
         Dim rows As New List(Of Object())
@@ -113,22 +113,9 @@ Partial Public Class Procedures
                 docs.MoveNext()
             End While
         End If
-        AddTable(res, "docIdinfo", {"docid", "cc", "docno", "kd"}, rows)
+        AddRows(res, "docIdinfo", {"docid", "cc", "docno", "kd"}, rows)
         Dim usrIds As IEnumerable(Of Long) = shown.SelectMany(Function(l) {CLng(l(2)), CLng(l(3))}).Distinct.Where(Function(id) networkUsers.ContainsKey(id)).ToList
-        AddTable(res, "user", {"usrid", "usrnme", "prenme", "nme", "email"}, usrIds.Select(Function(id) New Object() {id, networkUsers(id), "", networkUsers(id), ""}))
-    End Sub
-
-    Private Shared Sub AddTable(ByVal res As Manager, ByVal name As String, ByVal fields() As String, ByVal rows As IEnumerable(Of Object()))
-        res.AddTable(name)
-        For Each f As String In fields
-            res.AddField(f)
-        Next
-        For Each row As Object() In rows.ToList
-            res.AddNew()
-            For i As Integer = 0 To fields.Length - 1
-                If TypeOf row(i) Is Date Then res.ValDate(fields(i)) = CDate(row(i)) Else res.ValStr(fields(i)) = CStr(row(i))
-            Next
-        Next
+        AddRows(res, "user", {"usrid", "usrnme", "prenme", "nme", "email"}, usrIds.Select(Function(id) New Object() {id, networkUsers(id), "", networkUsers(id), ""}))
     End Sub
 
 End Class

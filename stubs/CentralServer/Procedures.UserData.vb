@@ -54,12 +54,12 @@ Partial Public Class Procedures
                     SetPms(g.TreePms, TreeOf(usrId), req.ValNum("netpms"))
                     AddRows(res, "assgroup", {"id", "status"}, {New Object() {lastAgid, "CREATED"}})
                 Case 6, 7 ' applicants (assrel auid) or terms (assterm atid) added
-                    For Each id As Long In Ids(req, If(req.ValNum("action") = 6, "assrel", "assterm"), If(req.ValNum("action") = 6, "auid", "atid"))
+                    For Each id As Long In ListIds(req, If(req.ValNum("action") = 6, "assrel", "assterm"), If(req.ValNum("action") = 6, "auid", "atid"))
                         If g IsNot Nothing AndAlso Not g.Auids.Contains(id) Then g.Auids.Add(id)
                     Next
                     AddRows(res, "status", {"status"}, {New Object() {If(g Is Nothing, "NOT FOUND", "OK")}})
                 Case 18 ' applicants removed
-                    Dim gone As List(Of Long) = Ids(req, "ass", "auid")
+                    Dim gone As HashSet(Of Long) = ListIds(req, "ass", "auid")
                     If g IsNot Nothing Then g.Auids.RemoveAll(Function(a) gone.Contains(a))
                     AddRows(res, "status", {"status"}, {New Object() {If(g Is Nothing, "NOT FOUND", "REMOVED")}})
                 Case 10 ' renamed, with the network's rights
@@ -154,32 +154,12 @@ Partial Public Class Procedures
     End Sub
 
     ''' <summary>
-    ''' The ids in the field of a table of the request.
-    ''' </summary>
-    Private Shared Function Ids(ByVal req As Manager, ByVal table As String, ByVal field As String) As List(Of Long)
-        Dim lst As New List(Of Long)
-        If req.SetTable(table) Then
-            While Not req.EOF
-                lst.Add(req.ValNum(field))
-                req.MoveNext()
-            End While
-        End If
-        Return lst
-    End Function
-
-    ''' <summary>
     ''' The applicants of the documents file by auId: {name, families in all, families in result set
     ''' svrTabId}.
     ''' </summary>
     Private Function Applicants(ByVal svrTabId As Long) As Dictionary(Of Long, Object())
         Dim docs As New Manager(Documents.Source)
-        Dim members As New HashSet(Of Long)
-        If docs.SetTable("ResultSet") Then
-            While Not docs.EOF
-                If docs.ValNum("svrTabId") = svrTabId Then members.Add(docs.ValNum("memId"))
-                docs.MoveNext()
-            End While
-        End If
+        Dim members As HashSet(Of Long) = ResultSetMembers(docs, svrTabId)
         Dim famOf As New Dictionary(Of Long, Long)
         Dim inSet As New HashSet(Of Long)
         If docs.SetTable("Family") Then
@@ -211,17 +191,17 @@ Partial Public Class Procedures
     End Function
 
     ''' <summary>
-    ''' A table of the fields with a row for each array of values.
+    ''' A table of the fields with a row for each array of values (a date as the client reads dates).
     ''' </summary>
     Private Shared Sub AddRows(ByVal res As Manager, ByVal table As String, ByVal fields() As String, ByVal rows As IEnumerable(Of Object()))
         res.AddTable(table)
         For Each f As String In fields
             res.AddField(f)
         Next
-        For Each r As Object() In rows
+        For Each r As Object() In rows.ToList
             res.AddNew()
             For i As Integer = 0 To fields.Length - 1
-                res.Value(fields(i)) = CStr(r(i))
+                If TypeOf r(i) Is Date Then res.ValDate(fields(i)) = CDate(r(i)) Else res.Value(fields(i)) = CStr(r(i))
             Next
         Next
     End Sub

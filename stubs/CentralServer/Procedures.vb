@@ -54,12 +54,13 @@ Partial Public Class Procedures
                 SyncLock sessionUsers
                     sessionUsers.TryGetValue(snStr, usrId)
                 End SyncLock
-                Dim res As String = AnswerDocuments(procNo Mod 2000, xml)
-                If res Is Nothing Then res = AnswerAnalyses(procNo Mod 2000, xml)
-                If res Is Nothing Then res = AnswerUserData(procNo Mod 2000, xml, usrId)
-                If res Is Nothing Then res = AnswerSegments(procNo Mod 2000, xml, usrId)
-                If res Is Nothing Then res = AnswerNetwork(procNo Mod 2000, xml, usrId)
-                If res Is Nothing Then res = AnswerEvaluation(procNo Mod 2000, xml, usrId)
+                Dim p As Long = procNo Mod 2000
+                Dim res As String = AnswerDocuments(p, xml)
+                If res Is Nothing Then res = AnswerAnalyses(p, xml)
+                If res Is Nothing Then res = AnswerUserData(p, xml, usrId)
+                If res Is Nothing Then res = AnswerSegments(p, xml, usrId)
+                If res Is Nothing Then res = AnswerNetwork(p, xml, usrId)
+                If res Is Nothing Then res = AnswerEvaluation(p, xml, usrId)
                 If res Is Nothing Then res = "<RN/>"
                 Return res
         End Select
