@@ -461,6 +461,17 @@ Partial Public Class SipSimpleView
         End If
     End Sub
 
+    ' Mono's check box cell toggles itself as well on a click on its box (and on the space key), in an edit that it
+    ' begins though users never edit here. That edit is dropped, so that the toggle of OnCellClick stands.
+    Protected Overrides Sub OnCellContentClick(ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+        MyBase.OnCellContentClick(e)
+        Dim cell As IDataGridViewEditingCell = TryCast(Rows(e.RowIndex).Cells(e.ColumnIndex), DataGridViewCheckBoxCell)
+        If cell IsNot Nothing AndAlso EditMode = DataGridViewEditMode.EditProgrammatically Then
+            cell.EditingCellValueChanged = False
+            CancelEdit()
+        End If
+    End Sub
+
     Protected Overrides Sub OnScroll(ByVal e As System.Windows.Forms.ScrollEventArgs)
         MyBase.OnScroll(e)
     End Sub
