@@ -649,6 +649,12 @@ Namespace Controls
             End Get
             Set(ByVal value As String)
                 TextBox.Rtf = value
+                ' The RTF's last \par ends its text (on Windows, and Mono's own Rtf writes it so), but Mono's
+                ' RichTextBox reads it as one more line feed: that line feed is taken off again.
+                If TextBox.Text.EndsWith(vbLf) AndAlso value.TrimEnd("}"c, " "c, ControlChars.Cr, ControlChars.Lf).EndsWith("\par") Then
+                    TextBox.Select(TextBox.TextLength - 1, 1)
+                    TextBox.SelectedText = ""
+                End If
             End Set
         End Property
 
