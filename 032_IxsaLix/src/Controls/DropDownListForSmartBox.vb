@@ -24,6 +24,30 @@ Public Class DropDownListForSmartBox
     End Sub
 
 
+    ''' <summary>
+    ''' Windows routes the keys typed while the list is shown to the list's window and gives them
+    ''' back once it is hidden. Mono hands them to PreProcessMessage only, drops them, and leaves
+    ''' them with the list until it is dismissed. So a key-down the base leaves goes on to wndProc
+    ''' (a Backspace as the key-up it waits for), and a list that the key hid is dismissed (Escape).
+    ''' </summary>
+    Public Overrides Function PreProcessMessage(ByRef msg As Message) As Boolean
+        Dim done As Boolean = MyBase.PreProcessMessage(msg)
+        If done Or msg.Msg <> 256 Then Return done
+        If msg.WParam = 8 Then msg.Msg = 257
+        wndProc(msg)
+        If Not Visible Then ProcessDialogKey(Keys.Escape)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Windows opens no list without items (its Opening starts cancelled); Mono opens an empty
+    ''' one, which then takes the keys.
+    ''' </summary>
+    Protected Overrides Sub OnOpening(ByVal e As System.ComponentModel.CancelEventArgs)
+        e.Cancel = (Items.Count = 0)
+        MyBase.OnOpening(e)
+    End Sub
+
     Public Event BackSpaceDown()
     Public Event WndProcKeyDown(ByVal m As Message)
     ''' <summary>
