@@ -17,7 +17,7 @@ Public Class SmartTextBoxTests
     ''' <summary>
     ''' The box as 047's search has it: the designers' empty RTF and caret, the applicants' names.
     ''' The keys go one by one through the program's message loop (Application.Run), as a user's
-    ''' keys do: the list opens at "g", the further keys come while it is shown, and Enter picks
+    ''' keys do: the list opens at "b", the further keys (a space and a period among them) come while it is shown, and Enter picks
     ''' its name.
     ''' </summary>
     <Fact>
@@ -32,7 +32,7 @@ Public Class SmartTextBoxTests
                         Dim box As New SmartTextBox With {.Bounds = New Rectangle(10, 10, 300, 23), .Multiline = True}
                         box.Rtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031{\fonttbl{\f0\fnil\fcharset0 Verdana;}}" & vbCrLf & "\viewkind4\uc1\pard\f0\fs17\par" & vbCrLf & "}" & vbCrLf
                         box.SelectionStart = 0
-                        box.ItemList = New List(Of String) From {"Alpha Motors GmbH", "Gamma Materials AG"}
+                        box.ItemList = New List(Of String) From {"Alpha Motors GmbH", "Beta Robotics Inc."}
                         frm.Controls.Add(box)
                         ' A menu that an earlier test closed still holds Mono's keyboard: a menu of
                         ' the test's own takes it, and a click on its item gives it back.
@@ -48,7 +48,7 @@ Public Class SmartTextBoxTests
                                 menu.Show(frm, Point.Empty)
                                 menu.Items(0).PerformClick()
                             End Sub)
-                        For Each key As Char In "gamma"
+                        For Each key As Char In "beta robotics inc."
                             steps.Enqueue(Sub() SendKeys.Send(key))
                         Next
                         steps.Enqueue(
@@ -73,11 +73,11 @@ Public Class SmartTextBoxTests
             End Sub)
         th.SetApartmentState(Global.System.Threading.ApartmentState.STA)
         th.Start()
-        Assert.True(th.Join(30000), "the screen did not finish")
+        Assert.True(th.Join(60000), "the screen did not finish")
         If failure IsNot Nothing Then Throw New Exception("the screen failed", failure)
 
-        Assert.Equal("gamma", typed)
-        Assert.Equal("Gamma Materials AG", picked)
+        Assert.Equal("beta robotics inc.", typed)
+        Assert.Equal("Beta Robotics Inc.", picked)
     End Sub
 
 End Class

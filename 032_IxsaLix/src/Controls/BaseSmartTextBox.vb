@@ -121,6 +121,8 @@ Public Class BaseSmartTextBox
                 keyString = Convert.ToChar(",")
                 keyCode = Keys.Oemcomma
             End If
+        ElseIf keyCode = Keys.OemPeriod Then
+            keyString = "."
         ElseIf keyCode = Keys.NumPad0 Then
             keyString = "0"
         ElseIf keyCode = Keys.NumPad1 Then
@@ -160,8 +162,9 @@ Public Class BaseSmartTextBox
 
         Dim keyString As String = ""
 
-        ' Key codes 186, 192 and 222 are inserted as the characters given here. Other codes insert
-        ' nothing in this handler.
+        ' Key codes 186, 192 and 222 are inserted as the characters given here, and the space, which the
+        ' list's own KeyDown (SipContextMenu's check toggle) never passes on. Other codes insert nothing here.
+        If m.WParam = New IntPtr(32) Then keyString = " "
         If m.WParam = New IntPtr(186) Then keyString = "ü"
         If m.WParam = New IntPtr(192) Then keyString = "ö"
         If m.WParam = New IntPtr(222) Then keyString = "ä"
