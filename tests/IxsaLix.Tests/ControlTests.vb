@@ -25,7 +25,7 @@ Public Class ControlTests
     ''' <summary>
     ''' Runs work on its own STA thread, as a program's screen runs on its UI thread.
     ''' </summary>
-    Private Shared Sub RunOnUiThread(work As Action)
+    Friend Shared Sub RunOnUiThread(work As Action)
         Dim failure As Exception = Nothing
         Dim th As New Global.System.Threading.Thread(
             Sub()

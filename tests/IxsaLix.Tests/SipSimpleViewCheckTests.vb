@@ -19,40 +19,31 @@ Public Class SipSimpleViewCheckTests
 
     <Fact>
     Public Sub ClickOnCheckBox_TicksItAndTheNextClickUnticksIt()
-        Dim failure As Exception = Nothing
-        Dim th As New Global.System.Threading.Thread(
+        ControlTests.RunOnUiThread(
             Sub()
-                Try
-                    Using frm As New Form With {.Width = 400, .Height = 300}
-                        Dim view As New ClickedView With {.Dock = DockStyle.Fill}
-                        view.Columns.Add(New DataGridViewCheckBoxColumn With {.Name = "use"})
-                        view.Columns.Add("cc", "CC")
-                        view.Rows.Add(Nothing, "DE")
-                        view.Rows.Add(Nothing, "JP")
-                        frm.Controls.Add(view)
-                        frm.Show()
-                        Application.DoEvents()
-                        Dim box As Rectangle = view.GetCellDisplayRectangle(0, 1, False)
-                        Dim centre As New Point(box.X + box.Width \ 2, box.Y + box.Height \ 2)
+                Using frm As New Form With {.Width = 400, .Height = 300}
+                    Dim view As New ClickedView With {.Dock = DockStyle.Fill}
+                    view.Columns.Add(New DataGridViewCheckBoxColumn With {.Name = "use"})
+                    view.Columns.Add("cc", "CC")
+                    view.Rows.Add(Nothing, "DE")
+                    view.Rows.Add(Nothing, "JP")
+                    frm.Controls.Add(view)
+                    frm.Show()
+                    Application.DoEvents()
+                    Dim box As Rectangle = view.GetCellDisplayRectangle(0, 1, False)
+                    Dim centre As New Point(box.X + box.Width \ 2, box.Y + box.Height \ 2)
 
-                        ' EndEdit is what the list's leaving (a click on Ok) does with an edit left open.
-                        view.ClickAt(centre)
-                        view.EndEdit()
-                        Assert.True(CBool(view.Rows(1).Cells(0).EditedFormattedValue), "the first click did not tick the box")
-                        Assert.True(CBool(view.Rows(1).Cells(0).Value))
-                        view.ClickAt(centre)
-                        view.EndEdit()
-                        Assert.False(CBool(view.Rows(1).Cells(0).EditedFormattedValue), "the second click did not untick the box")
-                        Assert.False(CBool(view.Rows(1).Cells(0).Value))
-                    End Using
-                Catch ex As Exception
-                    failure = ex
-                End Try
+                    ' EndEdit is what the list's leaving (a click on Ok) does with an edit left open.
+                    view.ClickAt(centre)
+                    view.EndEdit()
+                    Assert.True(CBool(view.Rows(1).Cells(0).EditedFormattedValue), "the first click did not tick the box")
+                    Assert.True(CBool(view.Rows(1).Cells(0).Value))
+                    view.ClickAt(centre)
+                    view.EndEdit()
+                    Assert.False(CBool(view.Rows(1).Cells(0).EditedFormattedValue), "the second click did not untick the box")
+                    Assert.False(CBool(view.Rows(1).Cells(0).Value))
+                End Using
             End Sub)
-        th.SetApartmentState(Global.System.Threading.ApartmentState.STA)
-        th.Start()
-        Assert.True(th.Join(30000), "the screen did not finish")
-        If failure IsNot Nothing Then Throw New Exception("the screen failed", failure)
     End Sub
 
 End Class

@@ -24,57 +24,48 @@ Public Class SmartTextBoxTests
     Public Sub KeysTypedWhileTheListIsShown_StayInTheBox_AndEnterPutsInTheName()
         Dim typed As String = Nothing
         Dim picked As String = Nothing
-        Dim failure As Exception = Nothing
-        Dim th As New Global.System.Threading.Thread(
+        ControlTests.RunOnUiThread(
             Sub()
-                Try
-                    Using frm As New Form With {.Width = 400, .Height = 200}
-                        Dim box As New SmartTextBox With {.Bounds = New Rectangle(10, 10, 300, 23), .Multiline = True}
-                        box.Rtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031{\fonttbl{\f0\fnil\fcharset0 Verdana;}}" & vbCrLf & "\viewkind4\uc1\pard\f0\fs17\par" & vbCrLf & "}" & vbCrLf
-                        box.SelectionStart = 0
-                        box.ItemList = New List(Of String) From {"Alpha Motors GmbH", "Beta Robotics Inc."}
-                        frm.Controls.Add(box)
-                        ' A menu that an earlier test closed still holds Mono's keyboard: a menu of
-                        ' the test's own takes it, and a click on its item gives it back.
-                        Dim menu As New ContextMenuStrip
-                        menu.Items.Add("x")
-                        Dim steps As New Queue(Of Action)
-                        steps.Enqueue(
-                            Sub()
-                                Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
-                                XSetInputFocus(display, frm.Handle, 2, IntPtr.Zero)
-                                XCloseDisplay(display)
-                                box.Focus()
-                                menu.Show(frm, Point.Empty)
-                                menu.Items(0).PerformClick()
-                            End Sub)
-                        For Each key As Char In "beta robotics inc."
-                            steps.Enqueue(Sub() SendKeys.Send(key))
-                        Next
-                        steps.Enqueue(
-                            Sub()
-                                typed = box.Text
-                                SendKeys.Send("{ENTER}")
-                            End Sub)
-                        steps.Enqueue(
-                            Sub()
-                                picked = box.Text
-                                frm.Close()
-                            End Sub)
-                        Using timer As New Windows.Forms.Timer With {.Interval = 500}
-                            AddHandler timer.Tick, Sub() steps.Dequeue()()
-                            AddHandler frm.Shown, Sub() timer.Start()
-                            Application.Run(frm)
-                        End Using
+                Using frm As New Form With {.Width = 400, .Height = 200}
+                    Dim box As New SmartTextBox With {.Bounds = New Rectangle(10, 10, 300, 23), .Multiline = True}
+                    box.Rtf = "{\rtf1\ansi\ansicpg1252\deff0\deflang1031{\fonttbl{\f0\fnil\fcharset0 Verdana;}}" & vbCrLf & "\viewkind4\uc1\pard\f0\fs17\par" & vbCrLf & "}" & vbCrLf
+                    box.SelectionStart = 0
+                    box.ItemList = New List(Of String) From {"Alpha Motors GmbH", "Beta Robotics Inc."}
+                    frm.Controls.Add(box)
+                    ' A menu that an earlier test closed still holds Mono's keyboard: a menu of
+                    ' the test's own takes it, and a click on its item gives it back.
+                    Dim menu As New ContextMenuStrip
+                    menu.Items.Add("x")
+                    Dim steps As New Queue(Of Action)
+                    steps.Enqueue(
+                        Sub()
+                            Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+                            XSetInputFocus(display, frm.Handle, 2, IntPtr.Zero)
+                            XCloseDisplay(display)
+                            box.Focus()
+                            menu.Show(frm, Point.Empty)
+                            menu.Items(0).PerformClick()
+                        End Sub)
+                    For Each key As Char In "beta robotics inc."
+                        steps.Enqueue(Sub() SendKeys.Send(key))
+                    Next
+                    steps.Enqueue(
+                        Sub()
+                            typed = box.Text
+                            SendKeys.Send("{ENTER}")
+                        End Sub)
+                    steps.Enqueue(
+                        Sub()
+                            picked = box.Text
+                            frm.Close()
+                        End Sub)
+                    Using timer As New Windows.Forms.Timer With {.Interval = 500}
+                        AddHandler timer.Tick, Sub() steps.Dequeue()()
+                        AddHandler frm.Shown, Sub() timer.Start()
+                        Application.Run(frm)
                     End Using
-                Catch ex As Exception
-                    failure = ex
-                End Try
+                End Using
             End Sub)
-        th.SetApartmentState(Global.System.Threading.ApartmentState.STA)
-        th.Start()
-        Assert.True(th.Join(60000), "the screen did not finish")
-        If failure IsNot Nothing Then Throw New Exception("the screen failed", failure)
 
         Assert.Equal("beta robotics inc.", typed)
         Assert.Equal("Beta Robotics Inc.", picked)
