@@ -173,6 +173,11 @@ namespace InAdmin.Tests
             {
                 try
                 {
+                    // The client calls WCF on this thread and blocks it till the reply. Mono's HttpWebRequest,
+                    // begun here when the connection is ready at once, hands the reply on through this thread's
+                    // SynchronizationContext; WinForms' one would queue it to the blocked thread, which then
+                    // waits for the send timeout (five minutes). Without it the reply comes on the thread pool.
+                    WindowsFormsSynchronizationContext.AutoInstall = false;
                     invoker = new Control();
                     invoker.CreateControl();
                 }
@@ -213,8 +218,7 @@ namespace InAdmin.Tests
 
         /// <summary>
         /// Runs the action on the UI thread (at once when called there) and passes on its exception.
-        /// Under Mono a WCF reply is now and then lost, and the message client waits for its send
-        /// timeout (five minutes) and asks again; the wait here is longer than that.
+        /// The wait is longer than the message client's send timeout (five minutes).
         /// </summary>
         public void Ui(Action action)
         {
