@@ -20,8 +20,7 @@ Public Class PatentViewFixture
     Public ReadOnly BaseDir As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly DataDir As String = IO.Path.Combine(BaseDir, "iNavData")
     Private ReadOnly oldDataPath As Object = SetDataPath(DataDir)
-    ' The central server's stand-in runs as a program of its own, as by the README: a WCF service in
-    ' the test's own process now and then leaves the client's first call without a reply under Mono.
+    ' The central server's stand-in runs as a program of its own, as by the README.
     Private ReadOnly central As Process
     Public ReadOnly Docs As DocumentServer
     Public ReadOnly DialogTexts As New List(Of String)
@@ -66,8 +65,11 @@ Public Class PatentViewFixture
 
         Dim ready As New Threading.ManualResetEvent(False)
         ui = New Threading.Thread(Sub()
-                                      Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-                                      uiContext = Threading.SynchronizationContext.Current
+                                      ' The client's WCF calls run on this thread; under Mono their reply is now and then handed on
+                                      ' through the thread's SynchronizationContext, and WinForms' one would queue it to the blocked
+                                      ' thread till the send timeout (five minutes). So the context is kept for OnUi, not installed.
+                                      WindowsFormsSynchronizationContext.AutoInstall = False
+                                      uiContext = New WindowsFormsSynchronizationContext()
                                       ready.Set()
                                       Application.Run()
                                   End Sub)
