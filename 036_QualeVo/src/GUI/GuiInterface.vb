@@ -210,6 +210,16 @@ Namespace GUI
             m_oFrmObjLock.release()
         End Sub
 
+        'call only after successful call to checkAndLockForm. Called from another thread than the form's,
+        'it hands oCall to the form's thread, which runs such calls in the order they came, unlocks the
+        'form and returns True; the caller then exits. The caller waits for nothing.
+        Private Function postedToForm(ByVal oCall As Action) As Boolean
+            If Not m_oFrm.InvokeRequired Then Return False
+            m_oFrm.BeginInvoke(oCall)
+            unlockForm()
+            Return True
+        End Function
+
 #End Region 'Handling Access to Form Objects
 
         'We respect the user's display decisions and only set the window to visible if we were asked to 
@@ -251,11 +261,12 @@ Namespace GUI
 
         End Sub
 
-        Public Sub setDocProgress(ByRef docLoad As Double, ByRef docCnt As Integer, _
+        Public Sub setDocProgress(ByVal docLoad As Double, ByVal docCnt As Integer, _
                                   Optional ByVal caption As String = "", _
                                   Optional ByVal bPercentage As Boolean = True)
 
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(Sub() setDocProgress(docLoad, docCnt, caption, bPercentage)) Then Exit Sub
 
             'always make sure that the value is not larger than the maximum...
             Dim lCurVal As Double = 0
@@ -295,6 +306,7 @@ Namespace GUI
 
         Public Sub bringToFront()
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(AddressOf bringToFront) Then Exit Sub
             m_oFrm.Activate()
 
             unlockForm()
@@ -303,6 +315,7 @@ Namespace GUI
         Public Sub startListMultiEdit()
 
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(AddressOf startListMultiEdit) Then Exit Sub
 
             m_oInUpdateSection.WaitOne()
 
@@ -318,6 +331,7 @@ Namespace GUI
         Public Sub endListMultiEdit()
 
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(AddressOf endListMultiEdit) Then Exit Sub
 
             m_oInUpdateSection.WaitOne()
             Try
@@ -367,9 +381,10 @@ Namespace GUI
             End Get
         End Property
 
-        Public Sub updateDocEntry(ByRef oDocEty As DownloadDocument)
+        Public Sub updateDocEntry(ByVal oDocEty As DownloadDocument)
             If oDocEty Is Nothing Then Exit Sub
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(Sub() updateDocEntry(oDocEty)) Then Exit Sub
 
             m_oInUpdateSection.WaitOne()
             Try
@@ -400,6 +415,7 @@ Namespace GUI
         Public Sub updateDocEntries(ByVal oDocLst As List(Of ILoadListItem))
 
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(Sub() updateDocEntries(oDocLst)) Then Exit Sub
 
             m_oInUpdateSection.WaitOne()
             Try
@@ -437,6 +453,7 @@ Namespace GUI
             If m_bDocProgressLocked Then Exit Sub 'the doc progress is locked while processing a doc
 
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(Sub() updatePgLoad(iPgLoad)) Then Exit Sub
 
             Try
 
@@ -478,6 +495,7 @@ Namespace GUI
             If m_bDocProgressLocked Then Exit Sub 'the doc progress is locked while processing a doc
 
             If checkAndLockForm() = False Then Exit Sub
+            If postedToForm(Sub() updateDocLoad(docLoad, lLoadCount, lMaxDocCount)) Then Exit Sub
 
             m_oInUpdateSection.WaitOne()
 
