@@ -147,6 +147,11 @@ Namespace Download
                             ' Save and release it
                             If DorviRenGlob.dwnldManager.loadData.contains(oPat.oPat.relatedDoc) Then
                                 Me.handleResponse(oPat)
+                            Else
+                                ' The document left the manager's load list (canceled, paused or done) while
+                                ' this loader took it: it leaves this loader too, which would else ask for it
+                                ' again and again and stay active.
+                                m_oDwnld.loadData.deleteFromLoadlist(oPat.oPat, False)
                             End If
                             oPat.oPat.Loading = False  ' DONE
                             bDidSave = True
