@@ -185,6 +185,8 @@ Public Class QualeVoTests
         Finally
             h.StartServer()
         End Try
+        ' Retry once the failed load has ended, so the retry does not meet the failure's own list updates
+        Assert.True(HostFixture.WaitFor(Function() Not h.Host(Function() h.Com.isWorking())))
         ClickMenu("menRetry", "menRetryFailed")
         Assert.True(HostFixture.WaitFor(Function() Done("EP1000004A1")))
         Assert.Equal(2, Directory.GetFiles(h.CacheFolder, "EP1000004-A1-*.tif").Length)
