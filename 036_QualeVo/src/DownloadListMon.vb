@@ -48,11 +48,14 @@ Friend Class DictWrap : Inherits Dictionary(Of String, ILoadListItem)
         Set(ByVal value As Boolean)
             ' Replay happens only on a change from True to False. The flag is stored after the
             ' replay, so if a replayed Add throws on a duplicate key, the flag stays True and
-            ' the rest of the queue stays queued.
-            If m_bSuspendWrite And Not value Then
-                doSuspended()
-            End If
-            m_bSuspendWrite = value
+            ' the rest of the queue stays queued. The lock keeps a write of another thread from
+            ' being queued after the replay, where it would wait for the next suspension.
+            SyncLock m_oSuspended
+                If m_bSuspendWrite And Not value Then
+                    doSuspended()
+                End If
+                m_bSuspendWrite = value
+            End SyncLock
 
         End Set
     End Property
@@ -80,26 +83,32 @@ Friend Class DictWrap : Inherits Dictionary(Of String, ILoadListItem)
     End Function
     Public Shadows Function Remove(ByVal key As String) As Boolean
         Dim bRet As Boolean
-        If mustSuspend() Then
-            m_oSuspended.Enqueue(New Operation(Operation.tTyp.Remove, key, Nothing))
-        Else
-            MyBase.Remove(key)
-        End If
+        SyncLock m_oSuspended
+            If mustSuspend() Then
+                m_oSuspended.Enqueue(New Operation(Operation.tTyp.Remove, key, Nothing))
+            Else
+                MyBase.Remove(key)
+            End If
+        End SyncLock
         Return bRet
     End Function
     Public Overloads Sub Add(ByVal key As String, ByVal value As ILoadListItem)
-        If mustSuspend() Then
-            m_oSuspended.Enqueue(New Operation(Operation.tTyp.Add, key, value))
-        Else
-            MyBase.Add(key, value)
-        End If
+        SyncLock m_oSuspended
+            If mustSuspend() Then
+                m_oSuspended.Enqueue(New Operation(Operation.tTyp.Add, key, value))
+            Else
+                MyBase.Add(key, value)
+            End If
+        End SyncLock
     End Sub
     Public Overloads Sub Clear()
-        If mustSuspend() Then
-            m_oSuspended.Enqueue(New Operation(Operation.tTyp.Clear, "", Nothing))
-        Else
-            MyBase.Clear()
-        End If
+        SyncLock m_oSuspended
+            If mustSuspend() Then
+                m_oSuspended.Enqueue(New Operation(Operation.tTyp.Clear, "", Nothing))
+            Else
+                MyBase.Clear()
+            End If
+        End SyncLock
 
     End Sub
 End Class

@@ -147,10 +147,11 @@ Namespace Download
                             ' Save and release it
                             If DorviRenGlob.dwnldManager.loadData.contains(oPat.oPat.relatedDoc) Then
                                 Me.handleResponse(oPat)
-                            Else
+                            ElseIf m_oDwnld.loadData.contains(oPat.oPat) Then
                                 ' The document left the manager's load list (canceled, paused or done) while
                                 ' this loader took it: it leaves this loader too, which would else ask for it
-                                ' again and again and stay active.
+                                ' again and again and stay active. An answer of an earlier try leaves the
+                                ' item of a new try alone.
                                 m_oDwnld.loadData.deleteFromLoadlist(oPat.oPat, False)
                             End If
                             oPat.oPat.Loading = False  ' DONE
