@@ -112,7 +112,8 @@ Friend Class LoadData
 
         cLock = getReadOnlyLoadList()
 
-        If cLock.ContainsKey(sKey) Then oRes = cLock.Item(sKey) Else oRes = Nothing
+        ' TryGetValue: a key removed by another thread after a ContainsKey test would make Item throw.
+        If Not cLock.TryGetValue(sKey, oRes) Then oRes = Nothing
 
         ungetReadOnlyLoadList(cLock)
 
@@ -128,11 +129,7 @@ Friend Class LoadData
         Dim cLock As IDictionary(Of String, ILoadListItem) = getReadOnlyLoadList()
         Dim oLock2 As IDictionary(Of String, ILoadListItem) = getReadOnlyDoneList()
 
-        If cLock.ContainsKey(sKey) Then
-            oRes = cLock.Item(sKey)
-        ElseIf oLock2.ContainsKey(sKey) Then
-            oRes = oLock2.Item(sKey)
-        End If
+        If Not cLock.TryGetValue(sKey, oRes) Then oLock2.TryGetValue(sKey, oRes)
 
 
         ungetReadOnlyLoadList(cLock)
