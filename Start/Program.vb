@@ -22,6 +22,8 @@ Public Module Program
 
     Sub Main(ByVal args() As String)
         Application.EnableVisualStyles()
+        ' Mono queues the reply of a WCF call made on this thread to WinForms' context, so the waiting call would end only at its timeout.
+        WindowsFormsSynchronizationContext.AutoInstall = False
         Join()
 
         Dim screen As Form = Nothing
@@ -254,7 +256,7 @@ Public Module Program
         meImageDownload.startDwnld(lst.GetSource())
 
         ' The window's close comes as an event from the server's event thread.
-        Dim host As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+        Dim host As New WindowsFormsSynchronizationContext()
         AddHandler meImageDownload.VB6IFFORMCLOSED, Sub() host.Post(Sub(s) Application.ExitThread(), Nothing)
         Application.Run()
         meImageDownload.exitNow(True)

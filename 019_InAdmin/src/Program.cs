@@ -17,6 +17,8 @@ namespace InAdmin
         static void Main()
         {
             Application.EnableVisualStyles();
+            // Mono queues the reply of a WCF call made on this thread to WinForms' context, so the waiting call would end only at its timeout.
+            WindowsFormsSynchronizationContext.AutoInstall = false;
             Application.SetCompatibleTextRenderingDefault(false);
             Application.Run(new frmLogin());
         }
