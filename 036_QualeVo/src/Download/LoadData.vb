@@ -113,7 +113,7 @@ Friend Class LoadData
         cLock = getReadOnlyLoadList()
 
         ' TryGetValue: a key removed by another thread after a ContainsKey test would make Item throw.
-        If Not cLock.TryGetValue(sKey, oRes) Then oRes = Nothing
+        cLock.TryGetValue(sKey, oRes)
 
         ungetReadOnlyLoadList(cLock)
 
