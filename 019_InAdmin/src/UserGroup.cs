@@ -1270,6 +1270,7 @@ namespace InAdmin
         /// </summary>
         private Boolean IsAnyAdmin()
         {
+            User.usr = Person.GetPersonById(User.ID);
             foreach (Group g in User.usr.groups)
             {
                 System.Collections.ArrayList pms = Permission.GetPermissionsByGrp(g.id);

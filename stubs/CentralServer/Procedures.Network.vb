@@ -11,8 +11,10 @@ Partial Public Class Procedures
     ' The network (tree) of every user; 4 is the tree that the user server's config template names.
     Public Const NetworkTree As Long = 4
 
-    ' Id to name of the users logged in; the document links (id, docid, crusr, lmodusr, crtme, lmodtme, title, dest, info).
+    ' Id to name of the network's users (who join at the login) and of every user logged in while the
+    ' stand-in runs; the document links (id, docid, crusr, lmodusr, crtme, lmodtme, title, dest, info).
     Private ReadOnly networkUsers As New Dictionary(Of Long, String)
+    Private ReadOnly knownUsers As New Dictionary(Of Long, String)
     Private ReadOnly links As New List(Of Object())
     Private lastLinkId As Integer = 0
 
@@ -22,6 +24,7 @@ Partial Public Class Procedures
     Private Function UserTree(ByVal name As String) As Long
         SyncLock networkUsers
             networkUsers(UserId(name)) = name
+            knownUsers(UserId(name)) = name
         End SyncLock
         Return NetworkTree
     End Function
@@ -65,7 +68,7 @@ Partial Public Class Procedures
         Dim tree As Long = req.ValNum("treeid")
         If tree = 0 AndAlso (networkUsers.ContainsKey(UserId(req.ValStr("usrnme"))) OrElse networkUsers.ContainsKey(usrId)) Then tree = NetworkTree
         Dim members As IEnumerable(Of Long) = If(tree = NetworkTree, networkUsers.Keys.ToList, New List(Of Long))
-        AddRows(res, "InUsrTree", {"usrid", "treeid", "issuperadmin"}, members.Select(Function(id) New Object() {id, tree, 0}))
+        AddRows(res, "InUsrTree", {"usrid", "treeid", "issuperadmin"}, members.Select(Function(id) New Object() {id, tree, If(SuperAdmins.Contains(id), 1, 0)}))
         AddRows(res, "Usr", {"usrid", "usrnme", "nme", "prenme", "email"}, members.Select(Function(id) New Object() {id, networkUsers(id), networkUsers(id), "", ""}))
     End Sub
 

@@ -1,6 +1,6 @@
 ' Stands in for the central message server (the maker's, absent): the segment tree (50), its
 ' changes (add or move 55, details 75, delete 161), and InAdmin's users, groups and permissions
-' (61, 66, 68, 69, 110, 111). It keeps one tree, the tree id 0 that every login gets, in memory
+' (61, 66, 68, 69, 110, 111) with its user lookup (20) and registration (67). It keeps one tree, the tree id 0 that every login gets, in memory
 ' while it runs: its top segment, the segments sent, the groups with their users and rights, the
 ' users that logged in, and each user's own folder. A user gets the public segments on which one of
 ' his groups has a right (on the segment or a parent), their parents as missing segments, and his
@@ -49,6 +49,8 @@ Partial Public Class Procedures
                 Case 161 : Delete(req.ValNum("sgtid"))
                 Case 61 : Admin(res, usrId)
                 Case 66, 68, 69, 110, 111 : Group(procNo, req, res, usrId)
+                Case 20 : AddRows(res, "result", "usrid,usrnme,nme,prenme,email", KnownUser(req))
+                Case 67 : SetNetworkUsers(req)
                 Case Else : Return Nothing
             End Select
         End SyncLock
@@ -182,6 +184,41 @@ Partial Public Class Procedures
                 End If
             Case 111 : If g IsNot Nothing Then g.Name = req.ValStr("newname")
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' The user that the lookup's name (rstusrnme usrnme) gives among those who logged in, as a row.
+    ''' </summary>
+    Private Function KnownUser(ByVal req As Manager) As IEnumerable(Of Object())
+        req.SetTable("rstusrnme")
+        Dim id As Long = UserId(req.ValStr("usrnme")), name As String = Nothing
+        SyncLock networkUsers
+            If Not knownUsers.TryGetValue(id, name) Then Return {}
+        End SyncLock
+        Return {New Object() {id, name, name, "", ""}}
+    End Function
+
+    ''' <summary>
+    ''' The users of the value rows (usrid) put into the network users, or with isdrop taken out of
+    ''' them and of every group.
+    ''' </summary>
+    Private Sub SetNetworkUsers(ByVal req As Manager)
+        Dim isDrop As Boolean = req.ValBool("isdrop")
+        req.SetTable("value")
+        SyncLock networkUsers
+            While Not req.EOF
+                Dim id As Long = req.ValNum("usrid"), name As String = Nothing
+                If isDrop Then
+                    networkUsers.Remove(id)
+                    For Each g As Grp In grps.Values
+                        g.Users.Remove(id)
+                    Next
+                ElseIf knownUsers.TryGetValue(id, name) Then
+                    networkUsers(id) = name
+                End If
+                req.MoveNext()
+            End While
+        End SyncLock
     End Sub
 
     Private Function NewId() As Long

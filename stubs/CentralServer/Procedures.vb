@@ -28,6 +28,10 @@ Partial Public Class Procedures
     ' (Family, Biblio, Title, ...) and which members stand in which result set and segment.
     Public Documents As New Manager()
 
+    ' The ids of the user names that the setting SuperAdmins names: their login and the network
+    ' info make them super admins.
+    Public SuperAdmins As New HashSet(Of Long)
+
     ' Session string to the id of the user logged in on it.
     Private ReadOnly sessionUsers As New Dictionary(Of String, Long)
 
@@ -92,7 +96,7 @@ Partial Public Class Procedures
         res.ValStr("name") = name
         res.ValStr("email") = ""
         res.ValNum("inavtype") = 0
-        res.ValNum("isSuperAdm") = 0
+        res.ValNum("isSuperAdm") = If(SuperAdmins.Contains(UserId(name)), 1, 0)
         res.ValBool("dwnld") = False
         res.ValBool("srch") = False
         res.ValBool("lsdwnld") = False

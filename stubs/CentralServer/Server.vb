@@ -5,7 +5,8 @@
 ' client fetches through the proxy that the same section names (ProxyName, ProxyPort), is answered
 ' by a StatusProxy there. The image server's address, a network option of the maker's server, is
 ' the setting PatDownloadURL of the section [NetworkOptions]; the documents file that the data
-' requests are answered from, its setting DocumentsFile (a path relative to the config.ini).
+' requests are answered from, its setting DocumentsFile (a path relative to the config.ini); the
+' user names that are super admins, its setting SuperAdmins (a comma list, none when empty).
 Imports System.ServiceModel
 Imports System.Runtime.Remoting
 Imports System.Runtime.Remoting.Channels
@@ -31,10 +32,13 @@ Public Class Server
         End Get
     End Property
 
-    Public Shared Function Start(ByVal hostname As String, ByVal wcfPort As Integer, ByVal remotingPort As Integer, Optional ByVal proxyName As String = "", Optional ByVal proxyPort As Integer = 0, Optional ByVal patDownloadURL As String = "", Optional ByVal documentsFile As String = "") As Server
+    Public Shared Function Start(ByVal hostname As String, ByVal wcfPort As Integer, ByVal remotingPort As Integer, Optional ByVal proxyName As String = "", Optional ByVal proxyPort As Integer = 0, Optional ByVal patDownloadURL As String = "", Optional ByVal documentsFile As String = "", Optional ByVal superAdmins As String = "") As Server
         Dim svr As New Server()
         Dim service As New CentralService()
         service.Procedures.PatDownloadURL = patDownloadURL
+        For Each name As String In superAdmins.Split(","c).Where(Function(n) n.Trim.Length > 0)
+            service.Procedures.SuperAdmins.Add(Procedures.UserId(name))
+        Next
         If documentsFile <> "" Then service.Procedures.Documents = New IxsaLix.Data.XML.Manager(IO.File.ReadAllText(documentsFile))
         svr.meAddress = "http://" & hostname & ":" & wcfPort.ToString & "/MsgCompWCFSvc"
         svr.meHost = New ServiceHost(service, New Uri(svr.meAddress))
@@ -57,12 +61,12 @@ Public Class Server
 
     ''' <summary>
     ''' Hostname, WcfPort, Port, ProxyName and ProxyPort from the [Client] section of a config.ini,
-    ''' PatDownloadURL and DocumentsFile from its [NetworkOptions].
+    ''' PatDownloadURL, DocumentsFile and SuperAdmins from its [NetworkOptions].
     ''' </summary>
     Public Shared Function Start(ByVal configIni As String) As Server
         Dim iniFile As IxsaLix.IniFile = IxsaLix.IniFile.Open(configIni)
         Dim ini As IxsaLix.IniSection = iniFile.CreateSection("Client")
-        Return Start(ini.ValStr("Hostname"), CInt(IniNumber(ini, "WcfPort")), CInt(IniNumber(ini, "Port")), ini.ValStr("ProxyName"), CInt(IniNumber(ini, "ProxyPort")), iniFile.CreateSection("NetworkOptions").ValStr("PatDownloadURL"), DocumentsPath(configIni, iniFile.CreateSection("NetworkOptions").ValStr("DocumentsFile")))
+        Return Start(ini.ValStr("Hostname"), CInt(IniNumber(ini, "WcfPort")), CInt(IniNumber(ini, "Port")), ini.ValStr("ProxyName"), CInt(IniNumber(ini, "ProxyPort")), iniFile.CreateSection("NetworkOptions").ValStr("PatDownloadURL"), DocumentsPath(configIni, iniFile.CreateSection("NetworkOptions").ValStr("DocumentsFile")), iniFile.CreateSection("NetworkOptions").ValStr("SuperAdmins"))
     End Function
 
     Private Shared Function DocumentsPath(ByVal configIni As String, ByVal documentsFile As String) As String

@@ -194,6 +194,23 @@ namespace InAdmin.Tests
         }
 
         [Fact]
+        public void AddUserRightAfterTheLoadNeedsOnlyAGroupWithTheAdminRight()
+        {
+            // As after a start: no user checked yet, and the one logged in (11, in Admins) no super admin.
+            Static("User", "usr").SetValue(null, null);
+            Login("adler", "pw");
+            frmSgtAdmin adm = fx.Ui(() => Application.OpenForms.OfType<frmSgtAdmin>().Last());
+            DataGridView users = Get<DataGridView>(adm, "lstUsr");
+            int rows = fx.Ui(() => users.Rows.Count);
+            fx.Ui(() => Get<Button>(adm, "btnAddUser").PerformClick());
+            Assert.Equal(rows + 1, fx.Ui(() => users.Rows.Count));
+
+            // The empty name drops the row; the other tests go on as the super admin.
+            Type(users, "");
+            Login("admin", "pw");
+        }
+
+        [Fact]
         public void BigViewShowsTheGridsOfTheSelectedSegment()
         {
             frmSgtAdmin adm = Admin(2);

@@ -16,9 +16,9 @@ namespace InAdmin.Tests
 {
     /// <summary>
     /// The central server for the tests, on 127.0.0.1, with the client's key exchange: answers the
-    /// login, the tree (50), the rights (61) and a user lookup (20) with a small network in the
-    /// attribute form that InAdmin's MyXml reads, refuses a login without a name, and keeps every
-    /// request it gets.
+    /// login (a super admin for admin), the tree (50), the rights (61) and a user lookup (20) with a
+    /// small network in the attribute form that InAdmin's MyXml reads, refuses a login without a
+    /// name, and keeps every request it gets.
     /// </summary>
     [ServiceBehavior(InstanceContextMode = InstanceContextMode.Single, ConcurrencyMode = ConcurrencyMode.Multiple)]
     public class TestServer : MsgCompWCFSvc.Itf
@@ -45,7 +45,7 @@ namespace InAdmin.Tests
                         retCode = -1;
                         return "Invalid Login";
                     }
-                    return "<Search><result><COL usrid=\"11\" issuperadm=\"1\" /></result></Search>";
+                    return "<Search><result><COL usrid=\"11\" issuperadm=\"" + (request.Contains("usrnme=\"admin\"") ? "1" : "0") + "\" /></result></Search>";
                 case 50:
                     return "<Search><sgt>" +
                         "<COL id=\"1\" parid=\"100000001\" famcnt=\"10\" txt=\"All\" dsc=\"Every family\" cmt=\"\" />" +
