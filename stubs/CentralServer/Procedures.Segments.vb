@@ -1,8 +1,9 @@
 ' Stands in for the central message server (the maker's, absent): the segment tree (50), its
 ' changes (add or move 55, details 75, delete 161), and InAdmin's users, groups and permissions
-' (61, 66, 68, 69, 110, 111) with its user lookup (20) and registration (67). It keeps one tree, the tree id 0 that every login gets, in memory
-' while it runs: its top segment, the segments sent, the groups with their users and rights, the
-' users that logged in, and each user's own folder. A user gets the public segments on which one of
+' (61, 66, 68, 69, 110, 111) with its user lookup (20) and registration (67). It keeps one tree,
+' the tree id 0 that every login gets, in memory while it runs: its top segment, the segments sent,
+' the groups with their users and rights, the network's users (who join at the login and leave by
+' 67), and each user's own folder. A user gets the public segments on which one of
 ' his groups has a right (on the segment or a parent), their parents as missing segments, and his
 ' folder; InAdmin's tree request (without misspar) gets all public segments. The first user who
 ' asks for the tree's administration (61) becomes the member of its administrators' group, which
