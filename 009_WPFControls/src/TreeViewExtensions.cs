@@ -37,10 +37,11 @@ namespace WPFControls
             {
                 foreach (Object o in itemCollection)
                 {
-                    // Assumes every item at this level has a generated row; a collapsed or
-                    // virtualized parent gives null here, which throws and makes the whole search
-                    // return null.
+                    // An item at this level may have no generated row; a collapsed or
+                    // virtualized parent gives null here and is skipped.
                     TreeViewItem parentContainer = (TreeViewItem)parentItemContainerGenerator.ContainerFromItem(o);
+                    if (parentContainer == null)
+                        continue;
                     TreeViewItem child = (TreeViewItem)parentContainer.ItemContainerGenerator.ContainerFromItem(item);
 
                     if (child != null)
