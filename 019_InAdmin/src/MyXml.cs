@@ -57,6 +57,7 @@ namespace InAdmin
 					}
 					actTab = actTab.NextSibling;
 				}
+				actTab = rt;
 			}
 			catch
 			{
@@ -135,7 +136,7 @@ namespace InAdmin
 			try
 			{
 				xDoc.LoadXml(iXmlStr);
-				rootNde = xDoc.FirstChild;
+				rootNde = xDoc.DocumentElement;
 			}
 			catch
 			{
