@@ -266,9 +266,9 @@ namespace InAdmin
             {
                 t.Text = e.Label;
                 // Strips a trailing count such as "(3)" from the edited label, so "Motors (3)" is
-                // saved as "Motors ". Only one digit is matched, so "(12)" stays. The length of
+                // saved as "Motors ". One or more digits are matched, so "(12)" is stripped too. The length of
                 // the last match is cut from the end of the label, wherever that match sits.
-                MatchCollection matches = Regex.Matches(t.Text, @"\(+[0-9]\)");
+                MatchCollection matches = Regex.Matches(t.Text, @"\(+[0-9]+\)");
                 if (matches.Count > 0)
                 {
                     t.Text = t.Text.Substring(0, t.Text.Length - matches[matches.Count - 1].Length);
@@ -324,6 +324,8 @@ namespace InAdmin
 
         private void sgtRemToolStripMenuItem_Click(object sender, EventArgs e)
         {
+            if (tcLst.SelectedNode == null || tcLst.SelectedNode.Parent == null)
+                return;
             long SgtId = long.Parse(tcLst.SelectedNode.Name);
             // The selected node must have a parent, so a top-level node cannot be deleted here.
             long ParSgtId = long.Parse(tcLst.SelectedNode.Parent.Name);
