@@ -176,10 +176,9 @@ namespace BrisaTor
       {
         m_oDoc.XmlResolver = null;
         m_oDoc.LoadXml(sXmlSrc);
-        // The first child is taken as the root, so XML that starts with a declaration or comment
-        // would give the wrong root.
-        m_oRootNde = m_oDoc.FirstChild;
+        m_oRootNde = m_oDoc.DocumentElement;
         m_oActRow = null;
+        m_oActTab = null;
         return true;
       }
       catch
