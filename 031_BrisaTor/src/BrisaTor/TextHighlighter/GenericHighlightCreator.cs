@@ -226,9 +226,9 @@ namespace BrisaTor.TextHighlighter
       for(ii = i - 1; ii >= 0; ii--)
       {                
         oInner = m_oFormats[ii];
-           // Sorting by end means a lower index with an end no later than oNext's lies outside it,
-           // or ties with it; the scan stops there.
-           if (oInner.iEnd <= oNext.iEnd)
+           // Sorting by end means a lower index that starts before oNext's start is not nested in it;
+           // the scan stops there.
+           if (oInner.iPos < oNext.iPos)
              ii = 0;
            else
            {
