@@ -162,11 +162,11 @@ namespace BrisaTor.TextHighlighter
 
       // Each term becomes one row with typ "wc"; the order of rows follows the dictionary's
       // enumeration.
-      foreach (GenericHighlightTerm oTerm in oTerms.Values)
+      foreach (string sKey in oTerms.Keys)
       {                
           oXml.addNew();
           oXml.setValue("typ", "wc");
-          oXml.setValue("data", oTerm.sTerm);        
+          oXml.setValue("data", sKey);        
       }
 
       return oXml.getSource();
