@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Net;
 
 namespace BrisaTor.TextHighlighter
 {
@@ -35,7 +36,7 @@ namespace BrisaTor.TextHighlighter
         if(!m_bDoEncode)
           return sText;
 
-        return base.formatHighlightedTextManual(sText);
+        return WebUtility.HtmlEncode(sText);
       }
 
       // text garantueed to not be null
@@ -45,7 +46,7 @@ namespace BrisaTor.TextHighlighter
         if (!m_bDoEncode)
           return sText;
 
-        return base.formatNonHighlightedTextManual(sText);
+        return WebUtility.HtmlEncode(sText);
       }
 
       /// <summary>
