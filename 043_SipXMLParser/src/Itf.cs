@@ -42,9 +42,10 @@ namespace SipXMLParser
         
         public bool SetSource(ref String inXML)
         {
-            // The previous document and every node in it are dropped, but actNode is not reset and
-            // may still point into the old tree.
+            // The previous document and every node in it are dropped, and the cursor is cleared
+            // with it.
             xDoc = new XmlDocument();
+            actNode = null;
             System.GC.Collect();
             return LoadXml(ref inXML);
         }
@@ -163,9 +164,8 @@ namespace SipXMLParser
 
         public void MoveRootNode()
         {
-            // FirstChild can be an XML declaration or a comment rather than the root element when
-            // the source starts with one.
-            actNode = xDoc.FirstChild;
+            // DocumentElement skips any XML declaration or comment that precedes the root element.
+            actNode = xDoc.DocumentElement;
         }
 
         public void MoveChildNode(String inNodeName)
