@@ -55,6 +55,7 @@ namespace WordExport.CreateWordDocument
             StyleParagraphProperties paragraph = new StyleParagraphProperties();
             // Spacing is in twentieths of a point, so 240 is 12 pt before and after.
             SpacingBetweenLines spacingParagraph = new SpacingBetweenLines(){ Before = "240", After = "240" };
+            paragraph.Append(spacingParagraph);
             StyleRunProperties styleRunProperties = new StyleRunProperties();
             // Theme fonts resolve to the document theme's major (heading) font. The ascii and
             // hAnsi slots cover Latin text, eastAsia covers CJK and cs covers complex scripts.
@@ -93,6 +94,7 @@ namespace WordExport.CreateWordDocument
 
             StyleParagraphProperties paragraph = new StyleParagraphProperties();
             SpacingBetweenLines spacingParagraph = new SpacingBetweenLines(){ Before = "240", After = "120" };
+            paragraph.Append(spacingParagraph);
 
             style.Append(styleName);
             style.Append(basedOn);
@@ -185,6 +187,7 @@ namespace WordExport.CreateWordDocument
             SpacingBetweenLines space = new SpacingBetweenLines() { After = "0", Line = "240", LineRule = LineSpacingRuleValues.Auto };
 
             paragraph.Append(tabs);
+            paragraph.Append(space);
             style.Append(paragraph);
 
             return style;
