@@ -128,10 +128,10 @@ namespace WordExport.CreateWordDocument
         {
             try
             {
-                // Every footer is added under the same relationship id.
-                FooterPart footerPart1 = mdp.AddNewPart<FooterPart>("FoId1");
+                // Each footer gets its own relationship id assigned by the package.
+                FooterPart footerPart1 = mdp.AddNewPart<FooterPart>();
                 GenerateFooter(footerPart1, txt);
-                return "FoId1";
+                return mdp.GetIdOfPart(footerPart1);
             }
             catch (Exception ex)
             {
@@ -187,7 +187,7 @@ namespace WordExport.CreateWordDocument
             Run run8 = new Run();
             run8.Append(RunProps());
             // NUMPAGES uses a simple field; MERGEFORMAT keeps the formatting across field updates.
-            run8.Append(new SimpleField() { Instruction = " NUMPAGES  \\* MERGEFORMAT" });
+            SimpleField simpleField1 = new SimpleField(run8) { Instruction = " NUMPAGES  \\* MERGEFORMAT" };
 
             paragraph1.Append(run1);
             paragraph1.Append(run2);
@@ -196,8 +196,8 @@ namespace WordExport.CreateWordDocument
             paragraph1.Append(run5);
             paragraph1.Append(run6);
             paragraph1.Append(run7);
-            paragraph1.Append(run8);
-            paragraph1.Append(paragraphProperties1);
+            paragraph1.Append(simpleField1);
+            paragraph1.PrependChild(paragraphProperties1);
 
             header.Append(paragraph1);
             headerPart.Header = header;
@@ -235,7 +235,7 @@ namespace WordExport.CreateWordDocument
 
             paragraph1.Append(run1);
             paragraph1.Append(run2);
-            paragraph1.Append(paragraphProperties1);
+            paragraph1.PrependChild(paragraphProperties1);
 
             // A second, empty paragraph in the subtitle style follows the footer line.
             Paragraph paragraph2 = new Paragraph();
