@@ -177,14 +177,15 @@ namespace WordExport.CreateWordDocument
       void DeleteDoubles(ref List<BELTETO.TextFormatting.FormatSection> sections)
       {
           // Because the list is sorted, sections with the same Start are next to each other.
-          // Removing index i moves the next entry into i and the loop then goes on to i+1, so of
-          // three sections with the same start, one of the duplicates stays.
+          // Removing index i moves the next entry into i, so i is stepped back to compare that
+          // entry again and only the last section with a given start stays.
           for (int i = 0; i < sections.Count(); i++)
           {
               //Wenn mehrere Abschnitte am gleichen Startpunkt anfangen, dann den ersten davon entfernen
               if(i<sections.Count()-1 && i<sections.Count() && sections[i].Start==sections[i+1].Start)
               {
                   sections.RemoveAt(i);
+                  i--;
               }
           }
       }
@@ -242,10 +243,10 @@ namespace WordExport.CreateWordDocument
           }
 
           //The color values must be given in hex
-          Color foreColor = new Color() { Val = (System.Convert.ToString(style.ForeColor.ToInt32(), 16)) };
+          Color foreColor = new Color() { Val = style.ForeColor.ToInt32().ToString("X6") };
           // A Clear pattern with Fill paints the background colour of the run; Color "auto" only
           // affects the pattern, which is unused.
-          Shading backColor = new Shading() {Val=ShadingPatternValues.Clear, Color="auto", Fill=(System.Convert.ToString(style.BackColor.ToInt32(), 16)) };
+          Shading backColor = new Shading() {Val=ShadingPatternValues.Clear, Color="auto", Fill=style.BackColor.ToInt32().ToString("X6") };
           
           run.Append(foreColor);
           run.Append(backColor);
