@@ -62,8 +62,8 @@ namespace WordExport.CreateWordDocument
           }
 
           // Add the run style to the run properties.
-          runProps.Append(rStyle);
-          runProps.Append(col);
+          runProps.PrependChild(rStyle);
+          runProps.InsertBefore(col, runProps.GetFirstChild<FontSize>());
 
           // Create the text element and 
           // assign it to the run.
