@@ -65,9 +65,9 @@ namespace WordExport.CreateWordDocument
 			// EMU units: 914400 per inch, so 152400 is 1/6 inch (12 pt) square.
 			Extent extent1 = new Extent() { Cx = 152400L, Cy = 152400L };
 			DocumentFormat.OpenXml.Drawing.Wordprocessing.EffectExtent effectExtent1 = new DocumentFormat.OpenXml.Drawing.Wordprocessing.EffectExtent() { LeftEdge = 0L, TopEdge = 0L, RightEdge = 0L, BottomEdge = 0L };
-			// Every icon gets docPr id 2, so repeated calls produce duplicate drawing ids in one
+			// The docPr id follows the caller's id, so distinct ids give distinct drawing ids in one
 			// document.
-			DocProperties docProperties1 = new DocProperties() { Id = (UInt32Value)2U, Name = "Png" + id.ToString(), Description = "PngDescription" };
+			DocProperties docProperties1 = new DocProperties() { Id = (UInt32Value)(uint)id, Name = "Png" + id.ToString(), Description = "PngDescription" };
 
 			// Throws UriFormatException if link is relative or malformed, before any part is added
 			// for this call.
