@@ -107,9 +107,9 @@ namespace WordExport.CreateWordDocument
             }
             if (Options.Word.ExportLegalStatus)
             {
-                table.Append(new Word.TableRow( /* Margin table */
+                table.Append( /* Margin table */
                         GridRow("", 2, 9298, (int)celCount)
-                        ));
+                        );
                 table.Append(
                         new Word.TableRow( 
                             TblCell(WordStrings.LegalStatus, tblCeLWidth, true),
@@ -135,10 +135,8 @@ namespace WordExport.CreateWordDocument
                 plural = WordStrings.ApplicantPlural;
                 header = WordStrings.Applicant;
 
-                table.Append(
-                        new Word.TableRow( /* Margin table */
+                table.Append( /* Margin table */
                             GridRow("", 2, 9298, (int)celCount)
-                        )
                     );
                 // When there are several entries, only the first row gets the plural label; header
                 // and plural are cleared after the first pass, so the later rows have an empty
@@ -185,10 +183,8 @@ namespace WordExport.CreateWordDocument
                 sPlural = WordStrings.InventorPlural;
                 sHeader = WordStrings.Inventor;
 
-                table.Append(
-                        new Word.TableRow( /* Margin table */
+                table.Append( /* Margin table */
                             GridRow("", 2, 9298, (int)celCount)
-                        )
                     );
                 // The inventor rows follow the same first-row-labelled pattern as the applicants.
                 foreach (string inventor in inv)
@@ -238,10 +234,8 @@ namespace WordExport.CreateWordDocument
                 
                 Paragraphs paragraphS = new Paragraphs();
 
-                table.Append(
-                        new Word.TableRow( /* Margin table */
+                table.Append( /* Margin table */
                             GridRow("", 2, 9298, (int)celCount)
-                        )
                     );
 
                 // dsRead.IPC holds both kinds of class. Anything that is not CPC is treated as
@@ -366,9 +360,9 @@ namespace WordExport.CreateWordDocument
                             )
                         );
 
-                    table.Append(new Word.TableRow(/* Margin table */
+                    table.Append(/* Margin table */
                         GridRow("", 5, 9500, (int)celCount)
-                        ));
+                        );
                 }
 
                 foreach (SipComm.SipPatentMember pat in members)
@@ -403,9 +397,9 @@ namespace WordExport.CreateWordDocument
                             )
                         );
 
-                    table.Append(new Word.TableRow(/* Margin table */
+                    table.Append(/* Margin table */
                         GridRow("", 4, 9500, (int)celCount)
-                        ));
+                        );
                 }
 
                 foreach (SipComm.SipPatentMember pat in members)
