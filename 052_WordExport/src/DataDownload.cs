@@ -275,13 +275,13 @@ namespace WordExport
             {
                 System.Collections.ArrayList lst = new System.Collections.ArrayList();
                 SegmentValue sv = (SegmentValue)m_currentDocument.Values[DownloadParameter.Segment];
-                // The loop stops one before the end, so the last entry of SgtList is never added.
-                for (int i = 0; i < sv.SgtList.Count-1; i++)
+                // Every entry of SgtList is added.
+                for (int i = 0; i < sv.SgtList.Count; i++)
                 {
                     lst.Add(sv.GetSgtPath(sv.SgtList[i]));
                 }
-                // The cap passed on is the full segment count, which is larger than the collected
-                // list. In effect, only the loop bound in GetSortedArrLst limits the output.
+                // The cap passed on is the full segment count, which equals the size of the
+                // collected list.
                 return GetSortedArrLst(lst, sv.SgtList.Count);
             }
         }
@@ -290,9 +290,9 @@ namespace WordExport
         {
             string retString = "";
             arrLst.Sort();
-            // Like the caller, this loop skips the last element after sorting. Each line is
+            // Every element is written after sorting. Each line is
             // followed by a newline, so the result ends with a newline unless it is empty.
-            for (int i = 0; i < arrLst.Count - 1; i++)
+            for (int i = 0; i < arrLst.Count; i++)
             {
                 retString += arrLst[i] + Environment.NewLine;
 
@@ -751,12 +751,14 @@ namespace WordExport
         /// <summary>
         /// Fills the latest document comment, the latest family comment and the comment with the
         /// highest status. The fields start as placeholders dated tick 0, so any real comment
-        /// replaces them. The fields are not reset, so results from earlier documents carry over
-        /// into later calls.
+        /// replaces them. The fields are reset on each call, so no result of an earlier document
+        /// carries over.
         /// </summary>
         public void SetDocFamHighCmt()
         {
             long maxValue = 0;
+            m_lastDocCmt = m_lastFamCmt = m_highValCmt = new DocumentComment(-1,-1,-1,-1,"",new DateTime(0),new User(-99,""),new DateTime(0),new User(-99,""));
+            m_lastDocCmtStat = m_lastFamCmtStat = m_highValCmtStat = "";
 
             FamilyValue fv = (FamilyValue)m_currentDocument.Values[DownloadParameter.Family];
 
