@@ -607,6 +607,9 @@ namespace WordExport
             Options.Word.exportFields = GetSelAddFlds().ToArray();
 
             List<string> sl = new List<string>();
+            Options.Word.LastDocCmt = false;
+            Options.Word.LastPatCmt = false;
+            Options.Word.HighDocCmt = false;
             // Only checked entries are processed. The three fixed entries set their own flags, and
             // every other checked text is passed on as a comment state to export.
             foreach (ToolStripMenuItem mi in ddbFlags.Items)
