@@ -199,12 +199,12 @@ Public Class xmlSearch
         GetSource = xDoc.InnerXml
     End Function
     Public Function GetFirstFieldXml() As String
-        Return xDoc.FirstChild.FirstChild.InnerXml
+        Return xDoc.DocumentElement.FirstChild.InnerXml
     End Function
 
     Public Sub SetSource(ByVal xmlSrc As String)
         xDoc.LoadXml(xmlSrc)
-        rootNde = xDoc.FirstChild
+        rootNde = xDoc.DocumentElement
         actNde = rootNde
     End Sub
     Public Sub SaveToFile(ByVal fName As String)

@@ -711,9 +711,9 @@ Public Class XML
             If withRootNode Then
                 Return meXDoc.InnerXml
             Else
-                ' Returns the inner XML of the first child, which leaves out the root's own tag
-                ' and attributes. Throws if the document has no children.
-                Return meXDoc.FirstChild.InnerXml
+                ' Returns the inner XML of the root element, which leaves out the root's own tag
+                ' and attributes. Throws if the document has no root.
+                Return meXDoc.DocumentElement.InnerXml
             End If
         End Function
 
@@ -747,9 +747,7 @@ Public Class XML
                 ' the source.
                 meXDoc.XmlResolver = Nothing
                 meXDoc.LoadXml(inXML)
-                ' FirstChild is taken as the root, so the source must begin with the root element
-                ' itself. A leading XML declaration or comment would be taken as the root instead.
-                meRootNode = meXDoc.FirstChild
+                meRootNode = meXDoc.DocumentElement
                 ' The version comes from the loaded root and overrides any version given earlier.
                 CheckXMLVersion()
                 meIsValid = True

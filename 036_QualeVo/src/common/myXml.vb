@@ -310,9 +310,7 @@ Namespace Common
         Try
             m_xDoc.XmlResolver = Nothing
             m_xDoc.LoadXml(xmlSrc)
-            ' Expects the root element to be the first node; an XML declaration before it would be
-            ' taken as the root.
-            m_rootNde = m_xDoc.FirstChild
+            m_rootNde = m_xDoc.DocumentElement
             If m_rootNde Is Nothing Then
                 Return False
             End If
@@ -345,7 +343,7 @@ Namespace Common
     Public Sub LoadFromFile(ByRef fName As String)
         m_xDoc.XmlResolver = Nothing
         m_xDoc.Load(fName)
-        m_rootNde = m_xDoc.FirstChild
+        m_rootNde = m_xDoc.DocumentElement
         ChkIsOld()
     End Sub
 
