@@ -270,7 +270,7 @@ ErrorExit:
         MsgBox("Error parsing Server String. " & vbCrLf & "Reason:" + vbCrLf + Err.Description)
     End Function
     ''' <summary>
-    ''' True when the first node has no SipVersion attribute. Any load or access error returns
+    ''' True when the root element has no SipVersion attribute. Any load or access error returns
     ''' False. The document is parsed here once more before the SAX pass.
     ''' </summary>
     Private Function isOldXml(ByVal xmlPath As String)
@@ -284,7 +284,7 @@ ErrorExit:
         Else
             xDoc.loadXML(xmlPath)
         End If
-        attr = xDoc.firstChild
+        attr = xDoc.documentElement
         If attr.attributes.getNamedItem("SipVersion") Is Nothing Then
             Return True
         Else

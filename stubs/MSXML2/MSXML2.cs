@@ -1,13 +1,12 @@
 // Stands in for MSXML2, Microsoft XML Core Services 6.0, a COM library that is not to be had here.
 // Only the types and members the project calls (008_QuickXml): the SAX reader with its content and
-// error handler interfaces, and the DOM document to look at the first node's attributes. The work
+// error handler interfaces, and the DOM document to look at the root element's attributes. The work
 // is handed on to System.Xml: the SAX reader walks an XmlReader and raises the handler's events,
 // the DOM document is an XmlDocument.
 // As in MSXML: whitespace inside the document element comes through characters; after a fatal
 // error no further events come and parse/parseURL raise it (COMException) to the caller; load and
-// loadXML return False on malformed input and leave the document empty; the XML declaration is
-// the first child and has attributes. No document locator is handed to the handlers (none of
-// them reads it).
+// loadXML return False on malformed input and leave the document empty. No document locator is
+// handed to the handlers (none of them reads it).
 using System;
 using System.IO;
 using System.Runtime.InteropServices;
@@ -173,9 +172,9 @@ namespace MSXML2
             return Load(d => d.LoadXml(bstrXML));
         }
 
-        public IXMLDOMNode firstChild
+        public IXMLDOMNode documentElement
         {
-            get { return Node.Of(doc.FirstChild); }
+            get { return Node.Of(doc.DocumentElement); }
         }
 
         private bool Load(Action<XmlDocument> loader)
@@ -207,22 +206,15 @@ namespace MSXML2
 
             public static Node Of(XmlNode node) { return node == null ? null : new Node(node); }
 
-            // Elements have attributes, and so has the XML declaration (version, encoding,
-            // standalone), as in MSXML; other nodes give Nothing.
+            // Elements have attributes; other nodes give Nothing.
             public IXMLDOMNamedNodeMap attributes
             {
-                get { return node.Attributes == null && !(node is XmlDeclaration) ? null : this; }
+                get { return node.Attributes == null ? null : this; }
             }
 
             public IXMLDOMNode getNamedItem(string name)
             {
-                var decl = node as XmlDeclaration;
-                if (decl == null) return Of(node.Attributes.GetNamedItem(name));
-                string value = name == "version" ? decl.Version : name == "encoding" ? decl.Encoding : name == "standalone" ? decl.Standalone : "";
-                if (string.IsNullOrEmpty(value)) return null;
-                XmlAttribute attr = decl.OwnerDocument.CreateAttribute(name);
-                attr.Value = value;
-                return Of(attr);
+                return Of(node.Attributes.GetNamedItem(name));
             }
         }
     }
