@@ -30,6 +30,18 @@ namespace BrisaTor.Tests
         }
 
         [Fact]
+        public void Highlight_SplitsATermThatLiesInsideAnother()
+        {
+            string rtf;
+            new Interface().Highlight("fuel cell here", "cell, fuel cell", out rtf);
+
+            // "fuel cell" keeps its format up to the inner "cell", which takes its own
+            Assert.Equal(
+                "\\cf1\\highlight4\\b fuel \\b0\\highlight0\\cf1 \\cf1\\highlight3\\b cell\\b0\\highlight0\\cf1  here }",
+                Body(rtf));
+        }
+
+        [Fact]
         public void HighlightC_UsesTheGivenFormatsAndWildcards()
         {
             string rtf;

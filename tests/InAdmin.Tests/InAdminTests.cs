@@ -194,6 +194,26 @@ namespace InAdmin.Tests
         }
 
         [Fact]
+        public void RenamedSegmentIsSentWithoutItsCountAndTheTopSegmentIsNotDeleted()
+        {
+            frmSgtAdmin adm = Admin(3);
+            TreeView tree = Get<TreeView>(adm, "tcLst");
+            TreeNode batteries = fx.Ui(() => tree.SelectedNode);
+            fx.Ui(() => Raise(tree, "OnAfterLabelEdit", new NodeLabelEditEventArgs(batteries, "Cells (2500)")));
+            // 75: the segment's details
+            Assert.Contains("<sgtid>3</sgtid><title>Cells </title>", fx.Server.Sent(75).Last());
+
+            // The delete entry on the top segment asks nothing and sends nothing.
+            int sent = fx.Server.Sent(50).Count;
+            fx.Ui(() =>
+            {
+                tree.SelectedNode = tree.Nodes[0];
+                Get<ToolStripMenuItem>(adm, "sgtRemToolStripMenuItem").PerformClick();
+            });
+            Assert.Equal(sent, fx.Server.Sent(50).Count);
+        }
+
+        [Fact]
         public void AddUserRightAfterTheLoadNeedsOnlyAGroupWithTheAdminRight()
         {
             // As after a start: no user checked yet, and the one logged in (11, in Admins) no super admin.

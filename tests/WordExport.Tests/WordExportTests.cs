@@ -88,6 +88,8 @@ namespace WordExport.Tests
             using (WordprocessingDocument doc = WordprocessingDocument.Open(path, false))
             {
                 paras = doc.MainDocumentPart.Document.Body.Descendants<Word.Paragraph>().Select(p => p.InnerText).ToList();
+                // the margin row above the applicants is a row of the table, not one inside another row
+                Assert.DoesNotContain(doc.MainDocumentPart.Document.Body.Descendants(), e => e.LocalName == "tr" && e.Parent.LocalName == "tr");
             }
             Assert.Contains("EP 1234567 A1 - Pump", paras);
             Assert.Contains("A pump that moves water.", paras);
