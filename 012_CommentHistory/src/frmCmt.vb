@@ -284,7 +284,7 @@ Public Class frmCmt
 
             Dim s As New DocCmtStatus
             If cmboBoxStat.SelectedKey.Trim.Length > 0 Then
-                s = CmtStatusList(CInt(cmboBoxStat.SelectedKey.ToString()))
+                s = CmtStatusList(CInt(cmboBoxStat.SelectedKey))
             End If
 
             Dim selectedRows As Integer = dataGridVwPatCmt.SelectedRows.Count
@@ -347,7 +347,7 @@ Public Class frmCmt
                 End If
                 ' SelectedKey holds the status Id as text, because each item's Name is set from
                 ' r.Id.
-                Dim s As DocCmtStatus = CmtStatusList(Convert.ToInt32(cmboBoxStat.SelectedKey.ToString()))
+                Dim s As DocCmtStatus = CmtStatusList(Convert.ToInt32(cmboBoxStat.SelectedKey))
                 ' Only statuses with Pms above 1 can be saved. They are also the only ones offered
                 ' in the list.
                 If s.Pms > 1 Then
