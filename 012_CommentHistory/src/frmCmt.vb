@@ -842,7 +842,6 @@ Public Class frmCmt
         End SyncLock
     End Sub
     Private Sub InitAddFldColumns(ByVal fldLst As AdditionalFieldList)
-        Dim ctrlLst As New List(Of Object)
         Dim maxId As Long = 0
         For Each fld As AdditionalField In fldLst.Values
             ' Each column gets an equal share of the form width, for example 1107 / 3 = 369. With
