@@ -293,7 +293,7 @@ Public Class frmCmt
                 dataGridVwPatCmt.ClearSelection()
                 ' The previous row is selected again only for a status with Pms above 2, the level
                 ' at which comments can be edited.
-                If s.Pms > 2 Then
+                If s.Pms > DocCmtStatPms.add Then
                     dataGridVwPatCmt.Rows(firstSelectedRow).Selected = True
                 End If
             End If
@@ -350,7 +350,7 @@ Public Class frmCmt
                 Dim s As DocCmtStatus = CmtStatusList(Convert.ToInt32(cmboBoxStat.SelectedKey))
                 ' Only statuses with Pms above 1 can be saved. They are also the only ones offered
                 ' in the list.
-                If s.Pms > 1 Then
+                If s.Pms > DocCmtStatPms.read Then
                     ' With no row selected a new comment is added. Otherwise the selected comment
                     ' is modified.
                     SetRow(Nothing, dataGridVwPatCmt.SelectedRows.Count = 0)
@@ -416,7 +416,7 @@ Public Class frmCmt
             Dim tmpCmtId As Long = dataGridVwPatCmt.RowsOrg(selectedRow).Cells("clmnCmtId").Value
             Dim cmt As DocumentComment = CommentList(tmpCmtId)
             ' The permission check uses the comment's current status, not the newly chosen one.
-            If CmtStatusList(cmt.StatId).Pms > 2 Then
+            If CmtStatusList(cmt.StatId).Pms > DocCmtStatPms.add Then
                 cmt.Comment = rTxtBxCmt.Text
                 cmt.StatId = newStatId
                 If ServerDocComment.ModifyComment(cmt.CmtId, cmt.StatId, cmt.Comment, User) Then
@@ -443,7 +443,7 @@ Public Class frmCmt
                 If e.ColumnIndex = dataGridVwPatCmt.Columns("clmnRem").Index Then
                     Dim cmtId As Long = dataGridVwPatCmt.RowsOrg(e.RowIndex).Cells("clmnCmtId").Value
                     Dim s As DocCmtStatus = CmtStatusList(CommentList(cmtId).StatId)
-                    If s.Pms > 2 Then
+                    If s.Pms > DocCmtStatPms.add Then
                         If ShowDeleteBox() Then
                             If ServerDocComment.RemoveComment(cmtId, User.Id) Then
                                 RaiseEvent DocCmtStatChanged(meFamId, meMemId, meDocId, cmtId, s, True)
@@ -480,7 +480,7 @@ Public Class frmCmt
 
             If CommentList.ContainsKey(cmtId) Then
                 Dim s As DocCmtStatus = CmtStatusList(CommentList(cmtId).StatId)
-                If s.Pms > 2 Then
+                If s.Pms > DocCmtStatPms.add Then
                     If docCmtIsFromLst Then
                         Exit Sub
                     End If
@@ -627,7 +627,7 @@ Public Class frmCmt
                 cmboBoxStat.SelectedKey = CStr(s.Id)
                 ' Text and status stay editable only for a status with Pms above 2. Lower levels
                 ' are shown read-only.
-                If s.Pms > 2 Then
+                If s.Pms > DocCmtStatPms.add Then
                     rTxtBxCmt.Select()
                     rTxtBxCmt.TextBox.Select(rTxtBxCmt.Text.Length, 0)
                     rTxtBxCmt.ReadOnly = False
@@ -668,7 +668,7 @@ Public Class frmCmt
             Dim cmtId As Long = dataGridVwPatCmt.RowsOrg(selectedRow).Cells("clmnCmtId").Value
 
             Dim s As DocCmtStatus = CmtStatusList(CommentList(cmtId).StatId)
-            If s.Pms > 2 Then
+            If s.Pms > DocCmtStatPms.add Then
                 If dataGridVwPatCmt.SelectedRows.Count < 1 Then
                     Exit Sub
                 End If
@@ -764,10 +764,10 @@ Public Class frmCmt
         cmboBoxStat.Items.Clear()
         Do Until r Is Nothing
             ' Statuses with Pms of 1 or less are not offered in the list.
-            If r.Pms > 1 Then
+            If r.Pms > DocCmtStatPms.read Then
                 Dim item As New LngSelect.LocalisedControls.ToolStripMenuItem(r.Text, GetStatImage(r, 16))
                 item.Name = r.Id.ToString()
-                item.Enabled = r.Pms > 1
+                item.Enabled = r.Pms > DocCmtStatPms.read
                 cmboBoxStat.Items.Add(item)
             End If
             r = list.Next
