@@ -132,7 +132,7 @@ Public Class DataDownload
     ''' </summary>
     Private Sub DownloadSeparate(ByVal usrId As Int64, ByVal docId As Int64, ByVal memId As Int64)
 
-        Dim lCmtList As DocCmtStatusList = ServerDocComment.GetCmtStatusList(usrId)
+        Dim lCmtStatList As DocCmtStatusList = ServerDocComment.GetCmtStatusList(usrId)
         Dim lTmpCmtList As DocCommentList = ServerDocComment.GetCommentList(docId, memId, usrId)
         Dim lCmt As String = ServerFamComment.GetComment(usrId, memId)
 
@@ -144,7 +144,7 @@ Public Class DataDownload
         If meCancelled Then Exit Sub
 
         RaiseEvent FamCmtReady(lCmt)
-        RaiseEvent DocCmtReady(lCmtList, lTmpCmtList)
+        RaiseEvent DocCmtReady(lCmtStatList, lTmpCmtList)
         RaiseEvent AddFldReady(lXMLFieldList)
 
     End Sub

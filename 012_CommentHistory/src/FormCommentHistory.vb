@@ -55,11 +55,11 @@ Public Class FormCommentHistory
     Private Sub THREAD_InitList(ByVal par As Object())
         Try
             ' par(0) holds the memId passed to InitList.
-            Dim lDocId As Int64 = CType(par(0), Int64)
+            Dim lMemId As Int64 = CType(par(0), Int64)
             Dim lFamId As Int64 = CType(par(1), Int64)
 
             Dim lHistoryList As FamCommentList = _
-                ServerDocComment.GetCommentHistory(lDocId, lFamId, meUser.Id)
+                ServerDocComment.GetCommentHistory(lMemId, lFamId, meUser.Id)
 
             Dim lCount As Int64 = 0
             For Each lItem As FamilyComment In lHistoryList
