@@ -58,7 +58,7 @@ Public Class SipSortArrowColumnHeaderCell
         left = inRect.Left + 5
         ' Vertically centred with CInt rounding. Height 22 and text height 13 give 11 - 6 = 5 px
         ' below the top, because 6.5 rounds to 6.
-        top = inRect.Top + CInt(CInt(height / 2) - CInt(CInt(CSng(size.Height) / CSng(2))))
+        top = inRect.Top + CInt(height / 2) - CInt(size.Height / 2)
         br = New SolidBrush(Me.OwningColumn.DefaultCellStyle.ForeColor)
         ' A fully transparent or empty column colour falls back to the grid's fore colour.
         If Me.OwningColumn.DefaultCellStyle.ForeColor.A = 0 Then
