@@ -43,13 +43,13 @@ Public Class Screen
 
   Public Shared ReadOnly Property HMM_PER_INCH() As Long
     Get
-      Return 2540
+      Return GlobalDeclarations.HMM_PER_INCH
     End Get
   End Property
 
   Public Shared ReadOnly Property TWIPS_PER_INCH() As Long
     Get
-      Return 1440
+      Return GlobalDeclarations.TWIPS_PER_INCH
     End Get
   End Property
 
@@ -103,8 +103,8 @@ Public Class Screen
         If DC.ToInt32() > 0 Then
           Glob.PIXEL_PER_INCH_H = Gdi32.GetDeviceCaps(DC, 88)
           Glob.PIXEL_PER_INCH_V = Gdi32.GetDeviceCaps(DC, 90)
-          Glob.TWIPS_PER_PIXEL_H = Glob.PIXEL_PER_INCH_H / 1440
-          Glob.TWIPS_PER_PIXEL_V = Glob.PIXEL_PER_INCH_V / 1440
+          Glob.TWIPS_PER_PIXEL_H = Glob.PIXEL_PER_INCH_H / GlobalDeclarations.TWIPS_PER_INCH
+          Glob.TWIPS_PER_PIXEL_V = Glob.PIXEL_PER_INCH_V / GlobalDeclarations.TWIPS_PER_INCH
           Glob.SCREEN_MM_H = Gdi32.GetDeviceCaps(DC, 4)
           Glob.SCREEN_MM_V = Gdi32.GetDeviceCaps(DC, 6)
           Glob.SCREEN_PIXEL_H = Gdi32.GetDeviceCaps(DC, 8)
