@@ -102,11 +102,10 @@ Public Class ImageList
         'We'll try to reduce huge images in background thread with time limit.
         Dim par() As Object = {iImg, maxSize, Nothing}
         Dim th67 As New Thread(AddressOf THREAD_CreateValidThumbnail)
-        Dim excThw As Boolean = False
         th67.Start(par)
         ' Waits at most 2000 ms; on timeout par(2) is still Nothing, so Nothing is returned and
         ' the worker is left running.
-        excThw = Not th67.Join(2000)
+        th67.Join(2000)
         Return CType(par(2), Image)
     End Function
 

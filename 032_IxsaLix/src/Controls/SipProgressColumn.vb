@@ -170,7 +170,6 @@ Public Class SipProgressCell
         clr3 = Constants.Colors.GetColor(Constants.Colors.ColorStyle.progressGray, Constants.MouseState.down, True)
         clr4 = Constants.Colors.GetColor(Constants.Colors.ColorStyle.progressGray, Constants.MouseState.down, False)
 
-        Dim brsh As SolidBrush
         ' The gray track is 2 px narrower and 1 px shorter than its rectangle: (1,4,98,17) gives
         ' (1,4,96,16).
         Dim backRect As Rectangle = New Rectangle(inRect.X, inRect.Y, inRect.Width - 2, inRect.Height - 1)

@@ -18,7 +18,6 @@ Namespace Tools
 
             Dim textAsChars() As Char = inText.ToCharArray
 
-            Dim myText As String
             Dim lenSep, idxStart, idxFound As Integer
 
             textBuffer = ""
@@ -109,13 +108,9 @@ Namespace Tools
         ''' is not split.
         ''' </summary>
         Public Shared Function WrapText(ByVal inText As String, ByVal inFont As Font, ByVal maxWidth As Integer) As String
-            Dim retText As String
-            Dim retTxtCnt As Integer
-
-
             Dim newLines As New ArrayList
 
-            Dim nextPos, lastPos As Integer
+            Dim nextPos As Integer
             Dim startPos As Integer = 0
             Dim stopPos As Integer = 0
             Dim lastStopPos As Integer = 0
@@ -241,7 +236,7 @@ Namespace Tools
         ''' </summary>
         Shared Function GetNextPos(ByRef inText As String, ByVal inSepArr() As Char, ByVal startPos As Integer, ByVal searchSep As Boolean, ByVal d As SearchDirection) As Integer
             Dim textAsChr() As Char = inText.ToCharArray
-            Dim stopPos, startPosLoop, stopPosLoop, stepPosLoop As Integer
+            Dim stopPos, startPosLoop, stopPosLoop As Integer
 
             stopPos = -1
             startPosLoop = 0
