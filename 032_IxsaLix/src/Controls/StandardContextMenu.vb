@@ -53,9 +53,9 @@ Inherits SipContextMenu
   End Function
 
   Private Function CreateItem(ByVal inText As String, ByVal key As Long) As ToolStripItem
-    Dim sioltMenu As New ToolStripMenuItem(CorrectText(inText))
-    sioltMenu.Name = GetStr(key)
-    Return sioltMenu
+    Dim menuItem As New ToolStripMenuItem(CorrectText(inText))
+    menuItem.Name = GetStr(key)
+    Return menuItem
   End Function
 
   Private Function CorrectText(ByVal inText As String) As String
