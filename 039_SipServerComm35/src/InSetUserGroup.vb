@@ -47,7 +47,7 @@ Public Class InSetUserGroup
         xmlMngr.AddField("usrid")
         xmlMngr.AddField("isdrop")
         xmlMngr.AddNew()
-        xmlMngr.ValNum("usrid") = CLng(Me.m_userId)
+        xmlMngr.ValNum("usrid") = Me.m_userId
         xmlMngr.ValBool("isdrop") = False
 
         xmlMngr.AddTable("value")

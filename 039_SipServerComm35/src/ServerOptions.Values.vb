@@ -419,7 +419,7 @@ Public Class ServerOptions
             ' to 4 writes the type number but no typeName or value.
             If withValue AndAlso Me.ContainsKey(key) Then
                 Dim tempOpt As ServerOption = MyBase.Item(key)
-                x.ValNum("type") = Convert.ToInt32(CInt(tempOpt.Type))
+                x.ValNum("type") = CInt(tempOpt.Type)
                 If tempOpt.Type = ServerOption.OptionType.BOOL Then
                     x.ValStr("typeName") = "BOOL"
                     x.ValBool("value") = tempOpt.ValBool
