@@ -902,7 +902,6 @@ Public Class UserAss
             If xmlMngr.SetTable("groups") = False Then
                 Throw New Exception("Server returned invalid xml")
             End If
-            Dim grDic As New Dictionary(Of Int64, GroupAndAss)
             While xmlMngr.EOF = False
                 Dim ispublic As Boolean = False
                 Dim id As Int64 = xmlMngr.ValNum("id")
