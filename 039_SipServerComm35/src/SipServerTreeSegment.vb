@@ -139,9 +139,9 @@ Public Class SipServerTreeSegment
                             ' A pms of -101 sets IsMyFolder and is replaced by 4. This must run
                             ' before the super-admin override so the folder flag is still
                             ' recorded.
-                            If sgt.Pms = -101 Then
+                            If sgt.Pms = SegmentPermission.xUserDef Then
                                 sgt.IsMyFolder = True
-                                sgt.Pms = 4
+                                sgt.Pms = SegmentPermission.Write
                             End If
 
                             ' For a super admin every segment gets pms 1024, including the user's
