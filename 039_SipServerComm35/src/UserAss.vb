@@ -381,9 +381,9 @@ Public Class UserAss
         Return mngr.Source
     End Function
     ''' <summary>
-    ''' Action 7 adds terms, one assterm row per atid, even though the loop variable is named auid.
+    ''' Action 7 adds terms, one assterm row per atid.
     ''' </summary>
-    Protected Function GetAtToGrpXml(ByVal userId As Int64, ByVal agid As Int64, ByVal auidlist As List(Of Int64)) As String
+    Protected Function GetAtToGrpXml(ByVal userId As Int64, ByVal agid As Int64, ByVal atidlist As List(Of Int64)) As String
         Dim mngr As New XML.Manager
         mngr.AddTable("info")
         mngr.AddField("usrid")
@@ -395,9 +395,9 @@ Public Class UserAss
         mngr.ValStr("agid") = agid
         mngr.AddTable("assterm")
         mngr.AddField("atid")
-        For Each auid As Int64 In auidlist
+        For Each atid As Int64 In atidlist
             mngr.AddNew()
-            mngr.ValNum("atid") = auid
+            mngr.ValNum("atid") = atid
         Next
         Return mngr.Source
     End Function
