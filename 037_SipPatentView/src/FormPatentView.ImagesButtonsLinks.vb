@@ -554,7 +554,7 @@ Partial Public Class FormPatentView
                 citTree = New SIPCitationTree.Itf
             End If
             If citTree.getStatus IsNot Nothing Then
-                citTree.changeStatus(CInt(meDocId), CType(8, Integer))
+                citTree.changeStatus(CInt(meDocId), 8)
             End If
 
             'set status in family table
@@ -573,7 +573,7 @@ Partial Public Class FormPatentView
                 citTree = New SIPCitationTree.Itf
             End If
             If citTree.getStatus IsNot Nothing Then
-                citTree.changeStatus(CInt(meDocId), CType(0, Integer))
+                citTree.changeStatus(CInt(meDocId), 0)
             End If
 
             'set status in family table
@@ -598,7 +598,7 @@ Partial Public Class FormPatentView
                 citTree = New SIPCitationTree.Itf
             End If
             If citTree.getStatus IsNot Nothing Then
-                citTree.changeStatus(CInt(meDocId), CType(24, Integer))
+                citTree.changeStatus(CInt(meDocId), 24)
             End If
 
             'set status in family table
@@ -617,9 +617,9 @@ Partial Public Class FormPatentView
                 ' The status sent after clearing not relevant depends on whether read is still
                 ' checked.
                 If btnRead.Checked Then
-                    citTree.changeStatus(CInt(meDocId), CType(8, Integer))
+                    citTree.changeStatus(CInt(meDocId), 8)
                 Else
-                    citTree.changeStatus(CInt(meDocId), CType(0, Integer))
+                    citTree.changeStatus(CInt(meDocId), 0)
                 End If
             End If
 

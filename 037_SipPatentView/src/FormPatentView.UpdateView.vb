@@ -71,7 +71,7 @@ Partial Public Class FormPatentView
 #If confVersion < 3 Then
         tabAddFld.MakeHeaderFlat = True
 #End If
-        tabAddFld.InitServer(CType(CType(Glob.User, Object), KeyNameType).Id)
+        tabAddFld.InitServer(Glob.User.Id)
         Me.SetDocCmtAddFldChange(False, True)
 
         InitControlText()
@@ -495,15 +495,13 @@ Partial Public Class FormPatentView
                 If Glob.User.LicenseIsHigher(SipLicense.NoColon) Then 'Limitation: hier muss man anpassen, weil eine doppelte Free-Lizenz herrscht
 
                     If foundValidSearch Then
-                        ' The cast to Object forces a reference comparison against each list
-                        ' control.
-                        If CType(ctrlDrpDwnButn, Object) Is lstApplicant Then
+                        If ctrlDrpDwnButn Is lstApplicant Then
                             Me.SetSearchButtonEnabled(True, btnAppToSarch)
                         End If
-                        If CType(ctrlDrpDwnButn, Object) Is lstInventor Then
+                        If ctrlDrpDwnButn Is lstInventor Then
                             Me.SetSearchButtonEnabled(True, btnInvToSarch)
                         End If
-                        If CType(ctrlDrpDwnButn, Object) Is lstIpc Then
+                        If ctrlDrpDwnButn Is lstIpc Then
                             Me.SetSearchButtonEnabled(True, btnIPCToSarch)
                         End If
                     End If

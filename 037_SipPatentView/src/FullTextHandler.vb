@@ -210,10 +210,10 @@ Public Class FullTextHandler
         Dim sr As New BELTETO.TextHighlighting.SearchFormattedTextWS
 
         If Not sr Is Nothing Then
-            DirectCast(sr, BELTETO.TextHighlighting.SearchFormattedText).Text = inText.Replace(vbLf, "{chr10}").Replace(vbCr, "{chr13}")
-            DirectCast(sr, BELTETO.TextHighlighting.SearchFormattedText).ClearResults(True)
-            DirectCast(sr, BELTETO.TextHighlighting.SearchFormattedText).NeedResearch = True
-            t = DirectCast(sr, BELTETO.TextHighlighting.SearchFormattedText).GetRtf
+            sr.Text = inText.Replace(vbLf, "{chr10}").Replace(vbCr, "{chr13}")
+            sr.ClearResults(True)
+            sr.NeedResearch = True
+            t = sr.GetRtf
         End If
 
         If t.Length = 0 Then t = ""

@@ -50,7 +50,7 @@ Public Class GlobalDeclarations
     ''' Draws the image onto a white bitmap of the same size, so transparent areas become white.
     ''' </summary>
     Public Function CreateBmp(ByVal img As Image) As Image
-        Dim imgNew As New Bitmap(CInt((img.Width)), CInt((img.Height)))
+        Dim imgNew As New Bitmap(img.Width, img.Height)
         Dim g As Graphics = Graphics.FromImage(imgNew)
 
         g.Clear(Color.White)

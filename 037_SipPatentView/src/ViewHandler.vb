@@ -364,11 +364,11 @@ Public Class ViewHandler
             Dim maxVal As Long = Long.MinValue
             Dim ico As Image = Nothing, txt As String = ""
             For Each mem As SipPatentMember In patLst.Values
-                For Each cmt As DocumentComment In CType(mem.DocCmtCmtList, Dictionary(Of Long, DocumentComment)).Values
+                For Each cmt As DocumentComment In mem.DocCmtCmtList.Values
                     ' Only comments whose status id exists in the same member's status list count.
                     ' On ties the first found is kept.
-                    If CType(mem.DocCmtStatList, Dictionary(Of Long, DocCmtStatus)).ContainsKey(cmt.StatId) Then
-                        Dim docStat As DocCmtStatus = CType(mem.DocCmtStatList, Dictionary(Of Long, DocCmtStatus)).Item(cmt.StatId)
+                    If mem.DocCmtStatList.ContainsKey(cmt.StatId) Then
+                        Dim docStat As DocCmtStatus = mem.DocCmtStatList.Item(cmt.StatId)
                         If docStat.Value > maxVal Then
                             maxVal = docStat.Value
                             ico = docStat.Icon
@@ -604,7 +604,7 @@ Public Class ViewHandler
     End Sub
 
     Private Sub SetActImage(pos As Integer)
-        DoRaiseEvent(New ImageChangeValue(CLng(pos)), EventType.ActImage)
+        DoRaiseEvent(New ImageChangeValue(pos), EventType.ActImage)
     End Sub
 
     Private Sub SetProg(val As Integer, max As Integer, isFailedOrCancelled As Boolean)
@@ -617,7 +617,7 @@ Public Class ViewHandler
 
     Private Sub SetImageAsync(img As Byte(), page As Long, pageCount As Long)
         Dim tSetImg As New System.Threading.Thread(AddressOf TH_SetImageAsync)
-        tSetImg.Start(New Object() {DirectCast(img, Object), DirectCast(page, Object), DirectCast(pageCount, Object)})
+        tSetImg.Start(New Object() {img, page, pageCount})
     End Sub
 
     Private Sub TH_SetImageAsync(par As Object())
