@@ -109,19 +109,19 @@ Public Class FamilyRTFTable
 
         ' A spacer goes only between two visible icons, so nothing trails the last one. Body
         ' rows use five spaces and the header uses three.
-        If ColumnVisible(20) Then
+        If ColumnVisible(Column.LS) Then
             cValLst2.Add(New Image(GlobMain.Glob.GetLSImage(pat.LegalStatus)))
-            If ColumnVisible(30) Or ColumnVisible(25) Then
+            If ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
                 cValLst2.Add(New Text("     "))
             End If
         End If
-        If ColumnVisible(30) Then
+        If ColumnVisible(Column.PDF) Then
             cValLst2.Add(New Image(My.Resources.Resources.PDF_20))
-            If ColumnVisible(25) Then
+            If ColumnVisible(Column.Lnk) Then
                 cValLst2.Add(New Text("     "))
             End If
         End If
-        If ColumnVisible(25) Then
+        If ColumnVisible(Column.Lnk) Then
             If pat.HasDocLinks Then
                 cValLst2.Add(New Image(My.Resources.Resources.File_20))
             Else
@@ -129,18 +129,18 @@ Public Class FamilyRTFTable
             End If
         End If
         ' Added under the same condition MakeColumns uses to create the column.
-        If ColumnVisible(20) Or ColumnVisible(30) Or ColumnVisible(25) Then
+        If ColumnVisible(Column.LS) Or ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
             row.Cells.Add(New Table.Cell(cValLst2.ToArray))
         End If
 
-        If ColumnVisible(35) Then
+        If ColumnVisible(Column.AppNo) Then
             row.Cells.Add(New Table.Cell(pat.AppNo))
         End If
-        If ColumnVisible(40) Then
+        If ColumnVisible(Column.Pub) Then
             ' The fixed yyyy-MM-dd format gives every date the same 10-character length.
             row.Cells.Add(New Table.Cell(pat.Published.ToString("yyyy-MM-dd")))
         End If
-        If ColumnVisible(50) Then
+        If ColumnVisible(Column.Filed) Then
             row.Cells.Add(New Table.Cell(pat.Filed.ToString("yyyy-MM-dd")))
         End If
 
@@ -269,52 +269,52 @@ Public Class FamilyRTFTable
         End If
 
         cValLst.Add(GetHeaderText("Document:"))
-        If sortId = 10 Then
+        If sortId = Column.Doc Then
             cValLst.Add(New Image(icoU))
         Else
             cValLst.Add(New Image(icoX))
         End If
         row.Cells.Add(New Table.Cell(cValLst.ToArray))
 
-        If ColumnVisible(20) Then
+        If ColumnVisible(Column.LS) Then
             cValLst2.Add(GetHeaderText("LS:"))
             ' Only LS carries a sort arrow inside the combined cell; PDF and Link have none.
-            cValLst2.Add(IIf(sortId = 20, New Image(icoU), New Image(icoX)))
-            If ColumnVisible(30) Or ColumnVisible(25) Then
+            cValLst2.Add(IIf(sortId = Column.LS, New Image(icoU), New Image(icoX)))
+            If ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
                 cValLst2.Add(New Text("   "))
             End If
         End If
-        If ColumnVisible(30) Then
+        If ColumnVisible(Column.PDF) Then
             cValLst2.Add(GetHeaderText("PDF:"))
-            If ColumnVisible(25) Then
+            If ColumnVisible(Column.Lnk) Then
                 cValLst2.Add(New Text("   "))
             End If
 
         End If
-        If ColumnVisible(25) Then
+        If ColumnVisible(Column.Lnk) Then
             cValLst2.Add(GetHeaderText("Link:"))
         End If
-        If ColumnVisible(20) Or ColumnVisible(30) Or ColumnVisible(25) Then
+        If ColumnVisible(Column.LS) Or ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
             row.Cells.Add(New Table.Cell(cValLst2.ToArray))
         End If
 
-        If ColumnVisible(35) Then
-            If sortId = 35 Then
+        If ColumnVisible(Column.AppNo) Then
+            If sortId = Column.AppNo Then
                 row.Cells.Add(New Table.Cell({New Text("App No:"), New Image(icoU)}))
             Else
                 row.Cells.Add(New Table.Cell({New Text("App No:"), New Image(icoX)}))
             End If
         End If
-        If ColumnVisible(40) Then
-            If sortId = 40 Then
+        If ColumnVisible(Column.Pub) Then
+            If sortId = Column.Pub Then
                 row.Cells.Add(New Table.Cell({GetHeaderText("Published:"), New Image(icoU)}))
             Else
                 row.Cells.Add(New Table.Cell({GetHeaderText("Published:"), New Image(icoX)}))
             End If
         End If
 
-        If ColumnVisible(50) Then
-            If sortId = 50 Then
+        If ColumnVisible(Column.Filed) Then
+            If sortId = Column.Filed Then
                 row.Cells.Add(New Table.Cell({GetHeaderText("Filed:"), New Image(icoU)}))
             Else
                 row.Cells.Add(New Table.Cell({GetHeaderText("Filed:"), New Image(icoX)}))
@@ -354,13 +354,13 @@ Public Class FamilyRTFTable
         Dim col50 As New Table.Column(2000)
 
         rtfTab.Columns.Add(col10)
-        If ColumnVisible(20) Or ColumnVisible(30) Or ColumnVisible(25) Then
+        If ColumnVisible(Column.LS) Or ColumnVisible(Column.PDF) Or ColumnVisible(Column.Lnk) Then
             rtfTab.Columns.Add(col2x)
-            mShownCols.Add(20)
+            mShownCols.Add(Column.LS)
         End If
-        If ColumnVisible(35) Then rtfTab.Columns.Add(col35) : mShownCols.Add(35)
-        If ColumnVisible(40) Then rtfTab.Columns.Add(col40) : mShownCols.Add(40)
-        If ColumnVisible(50) Then rtfTab.Columns.Add(col50) : mShownCols.Add(50)
+        If ColumnVisible(Column.AppNo) Then rtfTab.Columns.Add(col35) : mShownCols.Add(Column.AppNo)
+        If ColumnVisible(Column.Pub) Then rtfTab.Columns.Add(col40) : mShownCols.Add(Column.Pub)
+        If ColumnVisible(Column.Filed) Then rtfTab.Columns.Add(col50) : mShownCols.Add(Column.Filed)
 
         If fldLst.Count > 0 Then
             ' With 4 fields, (11000 - 2000 - 2000) / 4 = 1750. The divisor counts all fields,
@@ -415,7 +415,7 @@ Public Class FamilyRTFTable
 
                 ' When shown, the combined icon cell is column 2. It is appended unpadded
                 ' because its width is mostly images.
-                If c = 2 And mShownCols.Contains(20) Then
+                If c = 2 And mShownCols.Contains(Column.LS) Then
                     sb.Append(sVal)
                 Else
                     sb.Append(AccumulateText(sVal2, sVal, maxCellSze(c)))

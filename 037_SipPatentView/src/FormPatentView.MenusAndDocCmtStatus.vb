@@ -249,12 +249,12 @@ Partial Public Class FormPatentView
         meFullTextHandler.SetAddFldList(addFld)
 
         'Add standard options
-        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(20).ToString, "Legal Status"))
-        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(30).ToString, "PDF"))
-        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(25).ToString, "Link"))
-        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(35).ToString, Glob(2397)))
-        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(40).ToString, Glob(2750)))
-        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(50).ToString, Glob(2419)))
+        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(Column.LS).ToString, "Legal Status"))
+        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(Column.PDF).ToString, "PDF"))
+        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(Column.Lnk).ToString, "Link"))
+        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(Column.AppNo).ToString, Glob(2397)))
+        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(Column.Pub).ToString, Glob(2750)))
+        ViewToolStripMenuItem.Items.Add(GetToolItem(CInt(Column.Filed).ToString, Glob(2419)))
         ViewToolStripMenuItem.Items.Add(New ToolStripSeparator)
         'Add additional field options
         For Each fld As AdditionalField In addFld.Values

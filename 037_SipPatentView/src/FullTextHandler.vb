@@ -119,11 +119,11 @@ Public Class FullTextHandler
 
                 ' These family table headers become sort links, with the number as the sort key.
                 ' Additional fields use their own Id as the key.
-                linkList.Add(New SortLink(10, "Document:"))
-                linkList.Add(New SortLink(35, "App No:"))
-                linkList.Add(New SortLink(20, "LS:", "Legal Status"))
-                linkList.Add(New SortLink(40, "Published:"))
-                linkList.Add(New SortLink(50, "Filed:"))
+                linkList.Add(New SortLink(Column.Doc, "Document:"))
+                linkList.Add(New SortLink(Column.AppNo, "App No:"))
+                linkList.Add(New SortLink(Column.LS, "LS:", "Legal Status"))
+                linkList.Add(New SortLink(Column.Pub, "Published:"))
+                linkList.Add(New SortLink(Column.Filed, "Filed:"))
 
                 For Each addFld As SipServerComm.AdditionalField In meAddFldLst.Values
                     linkList.Add(New SortLink(CInt(addFld.Id), addFld.Name & ":"))

@@ -21,15 +21,15 @@ Public Class PatentComparer
         ' including None.
         Dim px As SipPatentMember = IIf(mOrder = SortOrder.Ascending, x, y), py As SipPatentMember = IIf(mOrder = SortOrder.Ascending, y, x)
 
-        If mSortId = 10 Then
+        If mSortId = Column.Doc Then
             Return px.FullName.CompareTo(py.FullName)
-        ElseIf mSortId = 35 Then
+        ElseIf mSortId = Column.AppNo Then
             Return px.AppNo.CompareTo(py.AppNo)
-        ElseIf mSortId = 20 Then
+        ElseIf mSortId = Column.LS Then
             Return px.LegalStatus.CompareTo(py.LegalStatus)
-        ElseIf mSortId = 40 Then
+        ElseIf mSortId = Column.Pub Then
             Return px.Published.CompareTo(py.Published)
-        ElseIf mSortId = 50 Then
+        ElseIf mSortId = Column.Filed Then
             Return px.Filed.CompareTo(py.Filed)
         Else
             ' A member without the field compares as "".

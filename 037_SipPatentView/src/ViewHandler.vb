@@ -63,7 +63,7 @@ Public Class ViewHandler
             If vp.Patent.FamId = meViewParameter.Patent.FamId Then
                 'when switching in the same family, the FamilyRTFTable is rebuilt, but the description, claim, assigne and classification informations are already correct 
                 Dim famTab As New FamilyRTFTable()
-                Dim rtfStr As String = famTab.CreateRTF(meDocId, meFamily, 10, SortOrder.Ascending)
+                Dim rtfStr As String = famTab.CreateRTF(meDocId, meFamily, Column.Doc, SortOrder.Ascending)
                 meFullText.SetText(rtfStr, FullTextType.Family)
                 sameFam = True
             End If
