@@ -61,7 +61,7 @@ Partial Class FormExcelExport
         Me.chkBxFiled = New LngSelect.LocalisedControls.CheckBox()
         Me.chkBxApp = New LngSelect.LocalisedControls.CheckBox()
         Me.GroupBox2 = New LngSelect.LocalisedControls.GroupBox()
-        Me.btnStatCmt = New LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl()
+        Me.btnStatCmt = New LngSelect.LocalisedControls.ToolStripDropDownButtonControl()
         Me.Label4 = New LngSelect.LocalisedControls.Label()
         Me.Label2 = New LngSelect.LocalisedControls.Label()
         Me.chkBxCorpAbst = New LngSelect.LocalisedControls.CheckBox()
@@ -611,7 +611,7 @@ Partial Class FormExcelExport
         Me.btnStatCmt.AllowDrag = False
         Me.btnStatCmt.BackColor = System.Drawing.Color.Transparent
         Me.btnStatCmt.BackgroundGradientStyle = System.Drawing.Drawing2D.LinearGradientMode.Vertical
-        Me.btnStatCmt.BackGroundStyle = IxsaLix.Controls.BrisaTortripDropDownButtonControl.SipToolButtonBGStyle.ReportLight
+        Me.btnStatCmt.BackGroundStyle = IxsaLix.Controls.ToolStripDropDownButtonControl.SipToolButtonBGStyle.ReportLight
         Me.btnStatCmt.ButtonStyle = CType(1024, IxsaLix.Controls.SipSimpleButton.SipSimpleButtonStyle)
         Me.btnStatCmt.ButtonText = ""
         Me.btnStatCmt.Checked = False
@@ -843,7 +843,7 @@ Partial Class FormExcelExport
     Friend WithEvents chkBxFamLegalStat As LngSelect.LocalisedControls.CheckBox
     Friend WithEvents colChk As System.Windows.Forms.DataGridViewCheckBoxColumn
     Friend WithEvents colAddFldName As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents btnStatCmt As LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl
+    Friend WithEvents btnStatCmt As LngSelect.LocalisedControls.ToolStripDropDownButtonControl
     Friend WithEvents btnPatFam As LngSelect.LocalisedControls.ToolStripMenuItem
     Friend WithEvents btnDoc As LngSelect.LocalisedControls.ToolStripMenuItem
     Friend WithEvents btnMaxEval As LngSelect.LocalisedControls.ToolStripMenuItem

@@ -128,7 +128,7 @@ Or obj.GetType().ToString().Equals("IxsaLix.Controls.SipSimpleView") Then
 
     Private Function IsMenuStrip(ByVal obj As Object) As Boolean
         If obj.GetType().ToString.Equals("System.Windows.Forms.MenuStrip") _
-       Or obj.GetType().ToString.Equals("Lngselect.localisedControls.BrisaTortripDropDownButtonControl") Then
+       Or obj.GetType().ToString.Equals("Lngselect.localisedControls.ToolStripDropDownButtonControl") Then
             Return True
         End If
         Return False

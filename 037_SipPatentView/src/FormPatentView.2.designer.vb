@@ -2,13 +2,13 @@ Partial Class FormPatentView
     Inherits IxsaLix.Forms.SipSimpleForm
 
     Friend WithEvents splitMain As System.Windows.Forms.SplitContainer
-    Friend WithEvents lstApplicant As LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl
+    Friend WithEvents lstApplicant As LngSelect.LocalisedControls.ToolStripDropDownButtonControl
     Friend WithEvents lblApplicant As LngSelect.LocalisedControls.Label
-    Friend WithEvents lstInventor As LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl
+    Friend WithEvents lstInventor As LngSelect.LocalisedControls.ToolStripDropDownButtonControl
     Friend WithEvents lblInventor As LngSelect.LocalisedControls.Label
     Friend WithEvents txtOpposition As System.Windows.Forms.RichTextBox
     Friend WithEvents lblOpposition As LngSelect.LocalisedControls.Label
-    Friend WithEvents lstIpc As LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl
+    Friend WithEvents lstIpc As LngSelect.LocalisedControls.ToolStripDropDownButtonControl
     Friend WithEvents lblIpc As LngSelect.LocalisedControls.Label
     Friend WithEvents txtFiled As System.Windows.Forms.RichTextBox
     Friend WithEvents lblFiled As LngSelect.LocalisedControls.Label
@@ -22,40 +22,40 @@ Partial Class FormPatentView
     Friend WithEvents prgImg As IxsaLix.Controls.SipProgressBar
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents pnlBottomBar As System.Windows.Forms.Panel
-    Friend WithEvents btnCheck As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnUp As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnDown As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnSep1 As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnNotRel As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnRead As LngSelect.LocalisedControls.BrisaTortripButtonControl
+    Friend WithEvents btnCheck As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnUp As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnDown As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnSep1 As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnNotRel As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnRead As LngSelect.LocalisedControls.ToolStripButtonControl
     Friend WithEvents pnlLeft As System.Windows.Forms.Panel
     Friend WithEvents txtPatentInfo As IxsaLix.Controls.SipFlatTextBox
     Friend WithEvents btnHLMenu As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents btnKeywordsMenu As LngSelect.LocalisedControls.SipSimpleButton
     Friend WithEvents Panel13 As System.Windows.Forms.Panel
-    Friend WithEvents btnIPCToSarch As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnAppToSarch As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnInvToSarch As LngSelect.LocalisedControls.BrisaTortripButtonControl
+    Friend WithEvents btnIPCToSarch As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnAppToSarch As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnInvToSarch As LngSelect.LocalisedControls.ToolStripButtonControl
     Friend WithEvents picLegStat As System.Windows.Forms.PictureBox
     Friend WithEvents picDownloadPdf As System.Windows.Forms.PictureBox
-    Friend WithEvents ViewToolStripMenuItem As LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl
-    Friend WithEvents ToolsToolStripMenuItem As LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl
+    Friend WithEvents ViewToolStripMenuItem As LngSelect.LocalisedControls.ToolStripDropDownButtonControl
+    Friend WithEvents ToolsToolStripMenuItem As LngSelect.LocalisedControls.ToolStripDropDownButtonControl
     Friend WithEvents btnFTLG As IxsaLix.Controls.SipDropDownButton
     Friend WithEvents mnuLine As System.Windows.Forms.Panel
     Friend WithEvents picDocLink As System.Windows.Forms.PictureBox
     Friend WithEvents pnlDocCmt As System.Windows.Forms.Panel
     Friend WithEvents splitDocCmt As System.Windows.Forms.Splitter
-    Friend WithEvents btnShowDocCmt As LngSelect.LocalisedControls.BrisaTortripButtonControl
+    Friend WithEvents btnShowDocCmt As LngSelect.LocalisedControls.ToolStripButtonControl
     Friend WithEvents pnlDocCmtButtons As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents txtDocCmt As IxsaLix.Controls.SipFlatTextBox
     Friend WithEvents lblDocCmt As LngSelect.LocalisedControls.Label
     Friend WithEvents lblAddFldTab As LngSelect.LocalisedControls.Label
     Friend WithEvents Panel17 As System.Windows.Forms.Panel
     Friend WithEvents pnlDocCmtTxtBtn As System.Windows.Forms.Panel
-    Friend WithEvents btnCnclDocCmt As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnSaveDocCmt As LngSelect.LocalisedControls.BrisaTortripButtonControl
+    Friend WithEvents btnCnclDocCmt As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnSaveDocCmt As LngSelect.LocalisedControls.ToolStripButtonControl
     Friend WithEvents tabAddFld As CommentHistory.AddFldTable
-    Friend WithEvents lstCpc As LngSelect.LocalisedControls.BrisaTortripDropDownButtonControl
+    Friend WithEvents lstCpc As LngSelect.LocalisedControls.ToolStripDropDownButtonControl
     Friend WithEvents tableLayoutMain As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents tableLayoutMenu As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents tableLayoutFiledPub As System.Windows.Forms.TableLayoutPanel

@@ -632,7 +632,7 @@ Partial Public Class FormPatentView
 
     End Sub
 
-    Private Sub SetButtonCheck(ByVal btn As LocalisedControls.BrisaTortripButtonControl, _
+    Private Sub SetButtonCheck(ByVal btn As LocalisedControls.ToolStripButtonControl, _
     ByVal isChecked As Boolean)
 
         If isChecked Then

@@ -99,13 +99,13 @@ Partial Public Class FormPatentView
         SaveSplitSettings()
     End Sub
 
-    Private Sub SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As IxsaLix.Controls.BrisaTortripButtonControl)
+    Private Sub SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As IxsaLix.Controls.ToolStripButtonControl)
         ' Invoke is synchronous and runs the update on the UI thread, so this can be called from
         ' worker threads.
         Invoke(New TwoParameterHandler(AddressOf INVOKE_SetSearchButtonEnabled), isEnabled, ctrl)
     End Sub
 
-    Private Sub INVOKE_SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As IxsaLix.Controls.BrisaTortripButtonControl)
+    Private Sub INVOKE_SetSearchButtonEnabled(ByVal isEnabled As Boolean, ctrl As IxsaLix.Controls.ToolStripButtonControl)
         ' Without a licence above level 4 the button is hidden and its enabled state is left
         ' untouched.
         If Not GlobMain.Glob.User.LicenseIsHigher(4) Then
@@ -447,9 +447,9 @@ Partial Public Class FormPatentView
         End While
     End Sub
 
-    Private Function CreateDocCmtStatButton(stat As DocCmtStatus) As IxsaLix.Controls.BrisaTortripButtonControl
+    Private Function CreateDocCmtStatButton(stat As DocCmtStatus) As IxsaLix.Controls.ToolStripButtonControl
         'Create Button
-        Dim newButton As New IxsaLix.Controls.BrisaTortripButtonControl
+        Dim newButton As New IxsaLix.Controls.ToolStripButtonControl
         'Set properties
         newButton.UseFixedBackColor = True
         newButton.BackColor = Color.White

@@ -76,7 +76,7 @@ Partial Public Class FormPatentView
     ''' Handles-clause handlers to it and detaches them from the previous one.
     ''' </summary>
     Private WithEvents mDocNoMenu As IxsaLix.Controls.SipContextMenu = Nothing
-    Private WithEvents btnShowAllImgBtn As IxsaLix.Controls.BrisaTortripButtonControl = Nothing
+    Private WithEvents btnShowAllImgBtn As IxsaLix.Controls.ToolStripButtonControl = Nothing
     Private meClickHandler As New MultipleCallHandler
 
     Private meFormLoadReady As Boolean = False

@@ -25,13 +25,13 @@ Partial Class FormServerTreeView
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormServerTreeView))
         Me.pnlTop = New System.Windows.Forms.Panel()
-        Me.btnHelp = New LngSelect.LocalisedControls.BrisaTortripButtonControl()
-        Me.btnShowOnStart = New LngSelect.LocalisedControls.BrisaTortripButtonControl()
-        Me.btnRefresh = New LngSelect.LocalisedControls.BrisaTortripButtonControl()
+        Me.btnHelp = New LngSelect.LocalisedControls.ToolStripButtonControl()
+        Me.btnShowOnStart = New LngSelect.LocalisedControls.ToolStripButtonControl()
+        Me.btnRefresh = New LngSelect.LocalisedControls.ToolStripButtonControl()
         Me.imgTreeImages = New System.Windows.Forms.ImageList(Me.components)
         Me.pnlOkCancel = New System.Windows.Forms.Panel()
-        Me.btnOK = New LngSelect.LocalisedControls.BrisaTortripButtonControl()
-        Me.btnCancel = New LngSelect.LocalisedControls.BrisaTortripButtonControl()
+        Me.btnOK = New LngSelect.LocalisedControls.ToolStripButtonControl()
+        Me.btnCancel = New LngSelect.LocalisedControls.ToolStripButtonControl()
         Me.treeMain = New PublicSegmentTreeView()
         Me.pnlTop.SuspendLayout()
         CType(Me.btnHelp, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -273,12 +273,12 @@ Partial Class FormServerTreeView
 
     End Sub
     Friend WithEvents pnlTop As System.Windows.Forms.Panel
-    Friend WithEvents btnRefresh As LngSelect.LocalisedControls.BrisaTortripButtonControl
+    Friend WithEvents btnRefresh As LngSelect.LocalisedControls.ToolStripButtonControl
     Friend WithEvents treeMain As SipServerTree.PublicSegmentTreeView
     Friend WithEvents imgTreeImages As System.Windows.Forms.ImageList
-    Friend WithEvents btnShowOnStart As LngSelect.LocalisedControls.BrisaTortripButtonControl
+    Friend WithEvents btnShowOnStart As LngSelect.LocalisedControls.ToolStripButtonControl
     Friend WithEvents pnlOkCancel As System.Windows.Forms.Panel
-    Friend WithEvents btnOK As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnCancel As LngSelect.LocalisedControls.BrisaTortripButtonControl
-    Friend WithEvents btnHelp As LngSelect.LocalisedControls.BrisaTortripButtonControl
+    Friend WithEvents btnOK As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnCancel As LngSelect.LocalisedControls.ToolStripButtonControl
+    Friend WithEvents btnHelp As LngSelect.LocalisedControls.ToolStripButtonControl
 End Class

@@ -24,9 +24,9 @@ Partial Class MosaicView
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.btnMinus = New IxsaLix.Controls.BrisaTortripButtonControl()
+        Me.btnMinus = New IxsaLix.Controls.ToolStripButtonControl()
         Me.Panel2 = New System.Windows.Forms.Panel()
-        Me.btnPlus = New IxsaLix.Controls.BrisaTortripButtonControl()
+        Me.btnPlus = New IxsaLix.Controls.ToolStripButtonControl()
         Me.pnlMosaic = New System.Windows.Forms.FlowLayoutPanel()
         Me.Panel1.SuspendLayout()
         CType(Me.btnMinus, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -137,8 +137,8 @@ Partial Class MosaicView
     End Sub
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
-    Friend WithEvents btnMinus As IxsaLix.Controls.BrisaTortripButtonControl
-    Friend WithEvents btnPlus As IxsaLix.Controls.BrisaTortripButtonControl
+    Friend WithEvents btnMinus As IxsaLix.Controls.ToolStripButtonControl
+    Friend WithEvents btnPlus As IxsaLix.Controls.ToolStripButtonControl
     Friend WithEvents pnlMosaic As System.Windows.Forms.FlowLayoutPanel
 
 End Class

@@ -31,15 +31,15 @@ Partial Class MultipageImage
         Me.lblActPos = New System.Windows.Forms.Label()
         Me.picImage = New IxsaLix.Controls.ZoomableImage()
         Me.pnlShowAllBtn = New System.Windows.Forms.Panel()
-        Me.btnShowAllBtn = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnCopyImg = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnSaveTiff = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnRotateRight = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnRotateLeft = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnLast = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnForward = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnBack = New IxsaLix.Controls.BrisaTortripButtonControl()
-        Me.btnFirst = New IxsaLix.Controls.BrisaTortripButtonControl()
+        Me.btnShowAllBtn = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnCopyImg = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnSaveTiff = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnRotateRight = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnRotateLeft = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnLast = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnForward = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnBack = New IxsaLix.Controls.ToolStripButtonControl()
+        Me.btnFirst = New IxsaLix.Controls.ToolStripButtonControl()
         Me.Panel1.SuspendLayout()
         Me.pnlShowAllBtn.SuspendLayout()
         CType(Me.btnShowAllBtn, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -426,20 +426,20 @@ Partial Class MultipageImage
     End Sub
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents picImage As IxsaLix.Controls.ZoomableImage
-    Friend WithEvents btnFirst As IxsaLix.Controls.BrisaTortripButtonControl
-    Friend WithEvents btnCopyImg As IxsaLix.Controls.BrisaTortripButtonControl
-    Friend WithEvents btnSaveTiff As IxsaLix.Controls.BrisaTortripButtonControl
+    Friend WithEvents btnFirst As IxsaLix.Controls.ToolStripButtonControl
+    Friend WithEvents btnCopyImg As IxsaLix.Controls.ToolStripButtonControl
+    Friend WithEvents btnSaveTiff As IxsaLix.Controls.ToolStripButtonControl
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
-    Friend WithEvents btnRotateRight As IxsaLix.Controls.BrisaTortripButtonControl
-    Friend WithEvents btnRotateLeft As IxsaLix.Controls.BrisaTortripButtonControl
+    Friend WithEvents btnRotateRight As IxsaLix.Controls.ToolStripButtonControl
+    Friend WithEvents btnRotateLeft As IxsaLix.Controls.ToolStripButtonControl
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
-    Friend WithEvents btnLast As IxsaLix.Controls.BrisaTortripButtonControl
-    Friend WithEvents btnForward As IxsaLix.Controls.BrisaTortripButtonControl
+    Friend WithEvents btnLast As IxsaLix.Controls.ToolStripButtonControl
+    Friend WithEvents btnForward As IxsaLix.Controls.ToolStripButtonControl
     Friend WithEvents lblCount As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents lblActPos As System.Windows.Forms.Label
-    Friend WithEvents btnBack As IxsaLix.Controls.BrisaTortripButtonControl
-    Public WithEvents btnShowAllBtn As IxsaLix.Controls.BrisaTortripButtonControl
+    Friend WithEvents btnBack As IxsaLix.Controls.ToolStripButtonControl
+    Public WithEvents btnShowAllBtn As IxsaLix.Controls.ToolStripButtonControl
     Public WithEvents pnlShowAllBtn As System.Windows.Forms.Panel
 
 End Class

@@ -36,7 +36,7 @@ Namespace Controls
         End Sub
 
         Protected Overridable Function CreateHeaderButton(ByVal ci As SipColumnInfo) As Control
-            Dim ret As New BrisaTortripButtonControl
+            Dim ret As New ToolStripButtonControl
             ret.Name = ci.Index.ToString
             ret.Text = ci.Text
             ret.UseFixedBackColor = True

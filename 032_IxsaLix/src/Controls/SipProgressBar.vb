@@ -126,7 +126,7 @@ Namespace Controls
     ''' <summary>
     ''' Status-strip version of the bar. It has no animation, and values are stored as given.
     ''' </summary>
-    Public Class BrisaTortripProgressBar
+    Public Class ToolStripProgressBar
         Inherits ToolStripStatusLabel
 
         Private meGreenPercent As Integer = 0

@@ -15,8 +15,8 @@ Public Class SipTabControl
     ''' </summary>
     Public Event TabClosing(ByVal tab As SipTabHeaderButton, ByRef cancel As Boolean)
     Public Event TabClosed(ByVal tab As SipTabHeaderButton)
-    Private WithEvents mBtnBack As New BrisaTortripButtonControl
-    Private WithEvents mBtnFrw As New BrisaTortripButtonControl
+    Private WithEvents mBtnBack As New ToolStripButtonControl
+    Private WithEvents mBtnFrw As New ToolStripButtonControl
     Private mNavigatePanel As New Panel
     Private mHeaderPanel As New Panel
     Private mBodyPanel As New Panel

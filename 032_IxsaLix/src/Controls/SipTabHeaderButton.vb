@@ -12,8 +12,8 @@ Public Class SipTabHeaderButton
     Public Event Closing(ByVal sender As SipTabHeaderButton)
 
     Public IsPlusButton As Boolean = False
-    Private WithEvents mButton As New BrisaTortripButtonControl
-    Private WithEvents mCloseButton As New BrisaTortripButtonControl
+    Private WithEvents mButton As New ToolStripButtonControl
+    Private WithEvents mCloseButton As New ToolStripButtonControl
     Private WithEvents mActPanel As New Panel
     Private WithEvents mLabel As New Label
     Private mActive As Boolean = False

@@ -1,15 +1,15 @@
 Namespace LocalisedControls
 
-    ''' <summary>
-    ''' Once LngId is set, both Text and ButtonText assignments are ignored.
-    ''' </summary>
-    Public Class BrisaTortripButtonControl
-        Inherits IxsaLix.Controls.BrisaTortripButtonControl
+    Public Class ToolStripDropDownButtonControl
+        Inherits IxsaLix.Controls.ToolStripDropDownButtonControl
         Implements ILocalisable
 
 #Region " Properties "
 
-        Protected m_lngId As Long
+        ''' <summary>
+        ''' VB names are case-insensitive, so m_lngid and m_lngId below are one field.
+        ''' </summary>
+        Protected m_lngid As Long
 
         Public Property LngId() As Long Implements ILocalisable.LngId
             Get
@@ -17,7 +17,7 @@ Namespace LocalisedControls
             End Get
             Set(ByVal Value As Long)
                 m_lngId = Value
-                ' Only Text receives the looked-up word. ButtonText keeps its previous value.
+                ' ID 0 or an unknown ID gives an empty Text.
                 MyBase.Text = LocalisationDb.GetLng(m_lngId)
 
             End Set
@@ -57,7 +57,7 @@ Namespace LocalisedControls
             End Get
 
             Set(ByVal Value As String)
-                ' ButtonText is locked by a nonzero ID, but it never sets the ID itself.
+                ' ButtonText is locked by a nonzero ID but is never used to find one.
                 If (m_lngId = 0) Then
                     MyBase.ButtonText = Value
                 End If

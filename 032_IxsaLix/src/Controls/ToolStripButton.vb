@@ -3,24 +3,24 @@ Imports System.Drawing.Design
 Imports IxsaLix.Controls.Constants.Colors
 
 Namespace Controls
-Public Class BrisaTortripButton
+Public Class ToolStripButton
     Inherits ToolStripControlHost
 
     Public Event Click(sender As Object, e As EventArgs)
 
     Sub New()
-        MyBase.New(New BrisaTortripButtonControl)
+        MyBase.New(New ToolStripButtonControl)
     End Sub
 
 
-    Private WithEvents orgCtrl As BrisaTortripButtonControl
+    Private WithEvents orgCtrl As ToolStripButtonControl
 
     ''' <summary>
     ''' Storing the hosted control in the WithEvents field here is what wires orgCtrl_Click.
     ''' ButtonImage depends on orgCtrl being set.
     ''' </summary>
     Protected Overrides Sub OnSubscribeControlEvents(ByVal control As Control)
-        orgCtrl = DirectCast(control, BrisaTortripButtonControl)
+        orgCtrl = DirectCast(control, ToolStripButtonControl)
     End Sub
 
     Public Property ButtonImage As Image
@@ -60,7 +60,7 @@ Public Class BrisaTortripButton
 
 End Class
 
-Public Class BrisaTortripButtonControl
+Public Class ToolStripButtonControl
     Inherits SipSimpleButton
 
     Private meIsForToolStrip As Boolean = True

@@ -1,15 +1,15 @@
 Namespace LocalisedControls
 
-    Public Class BrisaTortripDropDownButtonControl
-        Inherits IxsaLix.Controls.BrisaTortripDropDownButtonControl
+    ''' <summary>
+    ''' Once LngId is set, both Text and ButtonText assignments are ignored.
+    ''' </summary>
+    Public Class ToolStripButtonControl
+        Inherits IxsaLix.Controls.ToolStripButtonControl
         Implements ILocalisable
 
 #Region " Properties "
 
-        ''' <summary>
-        ''' VB names are case-insensitive, so m_lngid and m_lngId below are one field.
-        ''' </summary>
-        Protected m_lngid As Long
+        Protected m_lngId As Long
 
         Public Property LngId() As Long Implements ILocalisable.LngId
             Get
@@ -17,7 +17,7 @@ Namespace LocalisedControls
             End Get
             Set(ByVal Value As Long)
                 m_lngId = Value
-                ' ID 0 or an unknown ID gives an empty Text.
+                ' Only Text receives the looked-up word. ButtonText keeps its previous value.
                 MyBase.Text = LocalisationDb.GetLng(m_lngId)
 
             End Set
@@ -57,7 +57,7 @@ Namespace LocalisedControls
             End Get
 
             Set(ByVal Value As String)
-                ' ButtonText is locked by a nonzero ID but is never used to find one.
+                ' ButtonText is locked by a nonzero ID, but it never sets the ID itself.
                 If (m_lngId = 0) Then
                     MyBase.ButtonText = Value
                 End If

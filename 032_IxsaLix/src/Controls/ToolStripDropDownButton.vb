@@ -4,7 +4,7 @@ Imports System.Drawing.Design
 Imports IxsaLix.Controls.Constants.Colors
 
 Namespace Controls
-Public Class BrisaTortripDropDownButton
+Public Class ToolStripDropDownButton
     Inherits ToolStripControlHost
 
     Public Event Click(sender As Object, e As EventArgs)
@@ -14,7 +14,7 @@ Public Class BrisaTortripDropDownButton
     Public Event CheckClicked(sender As Object, e As ToolStripItemClickedEventArgs)
 
     Sub New()
-        MyBase.New(New BrisaTortripDropDownButtonControl)
+        MyBase.New(New ToolStripDropDownButtonControl)
     End Sub
 
     ''' <summary>
@@ -36,10 +36,10 @@ Public Class BrisaTortripDropDownButton
         SplitButton = 2
     End Enum
 
-    Private WithEvents orgCtrl As BrisaTortripDropDownButtonControl
+    Private WithEvents orgCtrl As ToolStripDropDownButtonControl
 
     Protected Overrides Sub OnSubscribeControlEvents(ByVal control As Control)
-        orgCtrl = DirectCast(control, BrisaTortripDropDownButtonControl)
+        orgCtrl = DirectCast(control, ToolStripDropDownButtonControl)
         ' The arrow is shown by default, matching the ToolItem default of ButtonStyle.
         orgCtrl.ShowArrow = True
     End Sub
@@ -107,7 +107,7 @@ Public Class BrisaTortripDropDownButton
             Return CType(orgCtrl.BackGroundStyle, SipToolButtonBGStyle)
         End Get
         Set(value As SipToolButtonBGStyle)
-            orgCtrl.BackGroundStyle = CType(value, BrisaTortripDropDownButtonControl.SipToolButtonBGStyle)
+            orgCtrl.BackGroundStyle = CType(value, ToolStripDropDownButtonControl.SipToolButtonBGStyle)
             orgCtrl.Refresh()
         End Set
     End Property
@@ -138,7 +138,7 @@ Public Class BrisaTortripDropDownButton
 End Class
 
 
-Public Class BrisaTortripDropDownButtonControl
+Public Class ToolStripDropDownButtonControl
     Inherits SipDropDownButton
 
     ''' <summary>
@@ -228,7 +228,7 @@ Public Class BrisaTortripDropDownButtonControl
     Protected Overrides Sub DrawBorder(g As Graphics)
         Dim isDown As Boolean = mDown Or FixedMStat = Constants.MouseState.down
         Dim isHover As Boolean = mHover Or FixedMStat = Constants.MouseState.hover
-        BrisaTortripButtonControl.DrawToolStripBorder(Me, g, isDown, isHover, meIsForToolStrip)
+        ToolStripButtonControl.DrawToolStripBorder(Me, g, isDown, isHover, meIsForToolStrip)
     End Sub
 
     Protected Overrides Sub DrawForeground(g As Graphics)
