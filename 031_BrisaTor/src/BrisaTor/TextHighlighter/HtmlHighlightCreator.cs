@@ -16,9 +16,9 @@ namespace BrisaTor.TextHighlighter
       protected override void getFormatStart(GenericFormatSection oFormat, out string sText, out int iMethod)
       {
           sText = String.Format("<span style=\"font-weight: {0}; color: {1}; background-color: {2};\">", 
-              (Object)(oFormat.oFormatter.bBold? "bold" : "normal"), 
-              (Object)getCssColor(oFormat.oFormatter.oForeColor), 
-              (Object)getCssColor(oFormat.oFormatter.oBackColor));
+              (oFormat.oFormatter.bBold? "bold" : "normal"), 
+              getCssColor(oFormat.oFormatter.oForeColor), 
+              getCssColor(oFormat.oFormatter.oBackColor));
  
           iMethod = 0;
       }
@@ -54,7 +54,7 @@ namespace BrisaTor.TextHighlighter
       /// </summary>
       private string getCssColor(Color oC)
       {
-        return String.Format("rgb({0},{1},{2})", (Object)oC.R, (Object)oC.G, (Object)oC.B);
+        return String.Format("rgb({0},{1},{2})", oC.R, oC.G, oC.B);
       }
     }
 }
