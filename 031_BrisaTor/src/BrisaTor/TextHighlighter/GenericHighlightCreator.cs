@@ -250,7 +250,7 @@ namespace BrisaTor.TextHighlighter
               if (oPrefix.iLen > 0)
               {
                 oOutFormats.Add(oPrefix);
-                lMinAddedPos = (long)Math.Min((long)lMinAddedPos, (long)oNext.iPos);
+                lMinAddedPos = Math.Min(lMinAddedPos, (long)oNext.iPos);
               }
 
               // Recurses so that spans nested deeper are split first; the returned index continues
@@ -266,7 +266,7 @@ namespace BrisaTor.TextHighlighter
       if (oAppender == null)
       {
         oOutFormats.Add(oNext);
-        lMinAddedPos = (long)Math.Min((long)lMinAddedPos, (long)oNext.iPos);
+        lMinAddedPos = Math.Min(lMinAddedPos, (long)oNext.iPos);
         return i;
       }
 
@@ -289,7 +289,7 @@ namespace BrisaTor.TextHighlighter
       if (oSuffix.iLen > 0)
         {
         oOutFormats.Add(oSuffix);
-        lMinAddedPos = (long)Math.Min((long)lMinAddedPos, (long)oNext.iPos);
+        lMinAddedPos = Math.Min(lMinAddedPos, (long)oNext.iPos);
       }
       
       return iSmallest;                
