@@ -98,7 +98,7 @@ namespace BrisaTor
 
     public void addNew()
     {
-      m_oActRow = (System.Xml.XmlNode)m_oTabAttr.CloneNode(true);
+      m_oActRow = m_oTabAttr.CloneNode(true);
       m_oActTab.AppendChild(m_oActRow);
     }
 
