@@ -109,7 +109,6 @@ namespace BrisaTor.TextHighlighter
       if(m_oFormats.Count == 0)
         return sText;
 
-      string sResult = "";
       int iLen = sText.Length;
 
       // The output is built with the external string builder; method codes 0, 1 and 2 choose how
