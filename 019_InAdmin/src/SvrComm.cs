@@ -135,9 +135,7 @@ namespace InAdmin
                 //--- Execute process 
                 //------------------------------------
                 iXmlStr = iXml.GetSource();
-                // Convert.ToInt64(66) is 66 as a long, which picks the overload that also returns
-                // the id shown in the error text.
-                if (!iConnect.ExcSvrProcess(Convert.ToInt64(66), iXmlStr, out rVal, out RetUsrId, false))
+                if (!iConnect.ExcSvrProcess(66, iXmlStr, out rVal, out RetUsrId, false))
                 {
                     //--- fetch error message ---
                     MsgBox.Show("Error", "Server error:\nid: " + RetUsrId.ToString() + ";\nmessage: " + rVal + ";");
@@ -357,7 +355,7 @@ namespace InAdmin
                 //--- Execute process 
                 //------------------------------------
                 iXmlStr = iXml.GetSource();
-                if (!iConnect.ExcSvrProcess(Convert.ToInt64(69), iXmlStr, out rVal, out RetUsrId,false))
+                if (!iConnect.ExcSvrProcess(69, iXmlStr, out rVal, out RetUsrId,false))
                 {
                     //--- fetch error message ---
                     MsgBox.Show("Error", "Server error:\nid: " + RetUsrId.ToString() + ";\nmessage: " + rVal + ";");

@@ -305,7 +305,7 @@ namespace InAdmin
                 long parentId = long.Parse(tcLst.SelectedNode.Name);
                 // Builds a local segment with id -99 under the selected parent. The name is typed
                 // into the tree, and tcLst_AfterLabelEdit sends it to the server.
-                SipServerSegment newSgt = new SipServerSegment((long)-99, parentId, "", "");
+                SipServerSegment newSgt = new SipServerSegment(-99, parentId, "", "");
                 Segment s = Segment.GetSegmentById(newSgt.Id);
                 s.id = -99;
                 s.name = "";
