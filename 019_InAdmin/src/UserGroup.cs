@@ -319,9 +319,8 @@ namespace InAdmin
                             // The loop breaks right away because the list it is walking has just
                             // changed.
                             G.Destroy();
-                            Group newGrp = G;
-                            newGrp.grpNme = cellVal;
-                            Group.allGroups.Add(newGrp);
+                            G.grpNme = cellVal;
+                            Group.allGroups.Add(G);
                             break;
                         }
                     }
@@ -1376,11 +1375,9 @@ namespace InAdmin
         }
         private Boolean IsUsrInGrp(long usrId, long grpId)
         {
-            bool retVal = false;
             Person p = Person.GetPersonById(usrId);
             Group g = Group.GetGroupById(grpId);
-            retVal = p.IsMemberOf(g);
-            return retVal;
+            return p.IsMemberOf(g);
         }
 
         /// <summary>
