@@ -647,13 +647,13 @@ namespace InAdmin
             DataGridViewCell cCell = grpLst.Rows[e.RowIndex].Cells[e.ColumnIndex];
             if (cCell.Value.ToString().Trim().Length > 0)
             {
-                long tmp = SvrComm.SetGrpNme(0, cCell.Value.ToString(), false);
+                long grpId = SvrComm.SetGrpNme(0, cCell.Value.ToString(), false);
                 
-                if (tmp != -1)
+                if (grpId != -1)
                 {
-                    grpLst.Rows[e.RowIndex].Cells[7].Value = tmp.ToString();
+                    grpLst.Rows[e.RowIndex].Cells[7].Value = grpId.ToString();
                     Group G = new Group();
-                    G.id = tmp;
+                    G.id = grpId;
                     G.grpNme = cCell.Value.ToString();
                     G.owner = Person.GetPersonById(User.ID);
                     Group.allGroups.Add(G);
@@ -1228,13 +1228,13 @@ namespace InAdmin
             }
             else
             {
-                TreeNode ParentSgtId = tLst.GetNode(tLst.ActSgtId);
-                if (ParentSgtId != null)
+                TreeNode nde = tLst.GetNode(tLst.ActSgtId);
+                if (nde != null)
                 {
-                    while (ParentSgtId.Parent != null)
+                    while (nde.Parent != null)
                     {
-                        ParentSgtId = ParentSgtId.Parent;
-                        if (IsAdminSgt(Convert.ToInt32(ParentSgtId.Name)))
+                        nde = nde.Parent;
+                        if (IsAdminSgt(Convert.ToInt32(nde.Name)))
                         {
                             r = true;
                             break;

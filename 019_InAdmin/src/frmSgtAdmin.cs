@@ -261,7 +261,7 @@ namespace InAdmin
             TreeNode t = e.Node;
             // The node Name holds the segment id. -99 marks the placeholder node that
             // sgtAddToolStripMenuItem_Click creates before the segment exists on the server.
-            long groupId = long.Parse(t.Name);
+            long sgtId = long.Parse(t.Name);
             if (e.Label != null)
             {
                 t.Text = e.Label;
@@ -273,20 +273,20 @@ namespace InAdmin
                 {
                     t.Text = t.Text.Substring(0, t.Text.Length - matches[matches.Count - 1].Length);
                 }
-                if (groupId == -99)
+                if (sgtId == -99)
                 {
-                    SvrComm.AddNewSegment(t.Text,groupId);
+                    SvrComm.AddNewSegment(t.Text,sgtId);
                     LoadData(long.Parse(tcLst.SelectedNode.Parent.Name));
                 }
                 else
                 {
-                    SvrComm.SetSegmentName(t.Text, groupId);
+                    SvrComm.SetSegmentName(t.Text, sgtId);
                     LoadData(long.Parse(tcLst.SelectedNode.Name)); 
                 }
             }
             // The placeholder is removed whether the edit was committed or cancelled (Label null).
             // A committed name comes back as a real node through the reload.
-            if (groupId == -99)
+            if (sgtId == -99)
                 t.Remove();
         }
 
