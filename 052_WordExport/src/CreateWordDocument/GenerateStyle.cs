@@ -19,7 +19,7 @@ namespace WordExport.CreateWordDocument
             styles.Append(Standart());
             styles.Append(Heading());
             styles.Append(UnderHeading());
-            styles.Append(FoodUnderHeadStyle());
+            styles.Append(SubtitleStyle());
             styles.Append(NormaleTable());
             styles.Append(TableCellStyle());
             styles.Append(TableStyle());
@@ -214,7 +214,7 @@ namespace WordExport.CreateWordDocument
             return style;
         }
 
-        private Style FoodUnderHeadStyle()
+        private Style SubtitleStyle()
         {
             Style style = new Style() { Type = StyleValues.Paragraph, StyleId = "Untertitel" };
 
