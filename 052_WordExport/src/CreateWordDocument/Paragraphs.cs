@@ -134,7 +134,7 @@ namespace WordExport.CreateWordDocument
                     else
                     {
                         paragraph.Append(bstartH);
-                        paragraph.Append(GetDocNoAbilities(docNo));
+                        paragraph.Append(GetDocNoRun(docNo));
                         paragraph.Append(bendD);
                     }
 
@@ -144,7 +144,7 @@ namespace WordExport.CreateWordDocument
             if (hyplink)
                 paragraph.Append(Hyperlink(uri, docNo, mdp));
             else
-                paragraph.Append(GetDocNoAbilities(docNo));
+                paragraph.Append(GetDocNoRun(docNo));
 
             return paragraph;
         }
@@ -159,11 +159,11 @@ namespace WordExport.CreateWordDocument
             // sides must advance in step.
             Hyperlink hpl = new Hyperlink() { History = true, Id = "hId" + m_linkId };
             m_linkId++;
-                                hpl.Append(GetDocNoAbilities(docNo));
+                                hpl.Append(GetDocNoRun(docNo));
             return hpl;
         }
 
-        private Run GetDocNoAbilities(String docNo)
+        private Run GetDocNoRun(String docNo)
         {
             Run run = new Run();
 
