@@ -31,14 +31,13 @@ namespace WordExport.CreateWordDocument
             Word.Table table = new Word.Table();
             table.AppendChild<Word.TableProperties>(TableProps());
 
-            long celCount;
+            long marginHeight;
             long tblCeLWidth;
             int HyperLw;
 
 
-            // celCount is used here as the height of the margin rows (80 twips), not as a number
-            // of cells.
-            celCount = 80;
+            // The margin rows are 80 twips high.
+            marginHeight = 80;
             tblCeLWidth = 2369;
 
             // HyperLw is the width of the value column. With a PDF link the value cell shrinks to
@@ -108,7 +107,7 @@ namespace WordExport.CreateWordDocument
             if (Options.Word.ExportLegalStatus)
             {
                 table.Append( /* Margin table */
-                        GridRow("", 2, 9298, (int)celCount)
+                        GridRow("", 2, 9298, (int)marginHeight)
                         );
                 table.Append(
                         new Word.TableRow( 
@@ -136,7 +135,7 @@ namespace WordExport.CreateWordDocument
                 header = WordStrings.Applicant;
 
                 table.Append( /* Margin table */
-                            GridRow("", 2, 9298, (int)celCount)
+                            GridRow("", 2, 9298, (int)marginHeight)
                     );
                 // When there are several entries, only the first row gets the plural label; header
                 // and plural are cleared after the first pass, so the later rows have an empty
@@ -184,7 +183,7 @@ namespace WordExport.CreateWordDocument
                 sHeader = WordStrings.Inventor;
 
                 table.Append( /* Margin table */
-                            GridRow("", 2, 9298, (int)celCount)
+                            GridRow("", 2, 9298, (int)marginHeight)
                     );
                 // The inventor rows follow the same first-row-labelled pattern as the applicants.
                 foreach (string inventor in inv)
@@ -235,7 +234,7 @@ namespace WordExport.CreateWordDocument
                 Paragraphs paragraphS = new Paragraphs();
 
                 table.Append( /* Margin table */
-                            GridRow("", 2, 9298, (int)celCount)
+                            GridRow("", 2, 9298, (int)marginHeight)
                     );
 
                 // dsRead.IPC holds both kinds of class. Anything that is not CPC is treated as
@@ -335,7 +334,7 @@ namespace WordExport.CreateWordDocument
         {
             Word.Table table = new Word.Table();
 
-            long celCount = 100;
+            long marginHeight = 100;
             long tblCeLWidth = 2200; /* 38 symbols */
             int moreMemberCount = 0;
 
@@ -361,7 +360,7 @@ namespace WordExport.CreateWordDocument
                         );
 
                     table.Append(/* Margin table */
-                        GridRow("", 5, 9500, (int)celCount)
+                        GridRow("", 5, 9500, (int)marginHeight)
                         );
                 }
 
@@ -398,7 +397,7 @@ namespace WordExport.CreateWordDocument
                         );
 
                     table.Append(/* Margin table */
-                        GridRow("", 4, 9500, (int)celCount)
+                        GridRow("", 4, 9500, (int)marginHeight)
                         );
                 }
 
@@ -457,17 +456,17 @@ namespace WordExport.CreateWordDocument
         {
             Word.Table table = new Word.Table();
 
-            long celCount = 9215;
+            long tableWidth = 9215;
             // A quarter of 9215 twips, with integer division, is 2303. The four header cells are
             // 2303, 1303, 2803 and 2803, which adds up to 9212.
-            long tblCeLWidth = celCount / 4;
+            long tblCeLWidth = tableWidth / 4;
 
 
 
             if (isSpaceNeeded)
             {
                 table.Append(   /* Margin table */
-                            GridRow("", 4, celCount, 150)
+                            GridRow("", 4, tableWidth, 150)
                         );
             }
 
@@ -481,7 +480,7 @@ namespace WordExport.CreateWordDocument
                 );
 
             table.Append(   /* Margin table */
-                        GridRow("", 4, celCount, 80)
+                        GridRow("", 4, tableWidth, 80)
                     );
 
             // The three special comment fields are compared by text value. When they match, the
@@ -491,25 +490,25 @@ namespace WordExport.CreateWordDocument
             {
                 // A grid span of 5 is used here while the header row has only 4 cells.
                 table.Append(
-                        GridRow(dsRead.LastDocCmtComment, 5, celCount, 0)
+                        GridRow(dsRead.LastDocCmtComment, 5, tableWidth, 0)
                     );
             }
             else if (Options.Word.LastDocCmt && comment.Comment == dsRead.lastFamCmtComment) /* Last comment of family */
             {
                 table.Append(
-                        GridRow(dsRead.lastFamCmtComment, 5, celCount, 0)
+                        GridRow(dsRead.lastFamCmtComment, 5, tableWidth, 0)
                     );
             }
             else if (Options.Word.LastDocCmt && comment.Comment == dsRead.highValCmtComment) /* High value comment */
             {
                 table.Append(
-                        GridRow(dsRead.highValCmtComment, 5, celCount, 0)
+                        GridRow(dsRead.highValCmtComment, 5, tableWidth, 0)
                     );
             }
             else
             {
                 table.Append(
-                        GridRow(comment.Comment, 5, celCount, 0)
+                        GridRow(comment.Comment, 5, tableWidth, 0)
                     );
             }
 
