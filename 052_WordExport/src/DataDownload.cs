@@ -921,9 +921,9 @@ namespace WordExport
                 {
                     SipImageDownload.Document doc = new SipImageDownload.Document(m_currentDocument.CC, m_currentDocument.DocNo, m_currentDocument.KD);
                     string errorMsg = "";
-                    // Despite its name, this flag is true while nothing has been found. It is
-                    // cleared on the first successful page download.
-                    bool imgAvailible = true;
+                    // This flag is true while nothing has been found. It is cleared on the first
+                    // successful page download.
+                    bool imgMissing = true;
                     if (doc.CheckAvailable(ref errorMsg))
                     {
                         // This check requires Figure > 0, while DownloadImages accepts 0, so a
@@ -936,13 +936,13 @@ namespace WordExport
                                 if (doc.DownloadImage(i, ref img))
                                 {
                                     srcImage = IxsaLix.Imaging.Graphics.CreateValidThumbnail(img, 250);
-                                    imgAvailible = false;
+                                    imgMissing = false;
                                     break;
                                 }
                             }
                         }
                     }
-                    if (imgAvailible)
+                    if (imgMissing)
                     {
                         srcImage = null;
                     }
