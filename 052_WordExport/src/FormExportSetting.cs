@@ -325,12 +325,12 @@ namespace WordExport
                 }
                 
                 
-                Thread xlsExportThread = null;
+                Thread wordExportThread = null;
                 // The export runs on its own thread so the UI thread stays free for the progress
                 // timer. m_exportThread keeps it so Cancel and closing can abort it.
-                xlsExportThread = new Thread(new ThreadStart(ThreadWordToExport));
-                m_exportThread = xlsExportThread;
-                xlsExportThread.Start();
+                wordExportThread = new Thread(new ThreadStart(ThreadWordToExport));
+                m_exportThread = wordExportThread;
+                wordExportThread.Start();
                 
                 try
                 {
