@@ -73,7 +73,7 @@ namespace WordExport.CreateWordDocument
                      para.Append( //erstter teil
                           new Run(
                           (runProps()),
-                          new  Text(txt.Substring(0, (int)sections[0].Start)) { Space = SpaceProcessingModeValues.Preserve})
+                          new  Text(txt.Substring(0, sections[0].Start)) { Space = SpaceProcessingModeValues.Preserve})
                           );
           }
           else
@@ -82,7 +82,7 @@ namespace WordExport.CreateWordDocument
               // the template's styles.
               para.Append( //erstter teil
                       new Run(
-                      new  Text(txt.Substring(0, (int)sections[0].Start)) { Space = SpaceProcessingModeValues.Preserve})
+                      new  Text(txt.Substring(0, sections[0].Start)) { Space = SpaceProcessingModeValues.Preserve})
                       );
           }
 
@@ -94,7 +94,7 @@ namespace WordExport.CreateWordDocument
                       //textstil, formatierung des textes //neuen formatstag verwenden
                       new Run(
                           (PropsConverter(sec)),
-                          new Text(txt.Substring((int)sec.Start, sec.Lenght)))
+                          new Text(txt.Substring(sec.Start, sec.Lenght)))
                       );
 
 
@@ -112,7 +112,7 @@ namespace WordExport.CreateWordDocument
                           para.Append(
                               new Run(
                               (runProps()),
-                              new Text(txt.Substring((int)sec.End, (int)sections[section].Start - (int)sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
+                              new Text(txt.Substring(sec.End, sections[section].Start - sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
                               );
 
                       }
@@ -120,7 +120,7 @@ namespace WordExport.CreateWordDocument
                       {
                           para.Append(
                               new Run(
-                              new Text(txt.Substring((int)sec.End, (int)sections[section].Start - (int)sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
+                              new Text(txt.Substring(sec.End, sections[section].Start - sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
                               );
 
                       }
@@ -135,14 +135,14 @@ namespace WordExport.CreateWordDocument
                           para.Append( //letzter teil
                               new Run(
                                   (runProps()),
-                                  new Text(txt.Substring((int)sec.End, (txt.Length - (int)sec.End))) { Space = SpaceProcessingModeValues.Preserve }) //damit der enter dazwischen gesetzt wird!
+                                  new Text(txt.Substring(sec.End, (txt.Length - sec.End))) { Space = SpaceProcessingModeValues.Preserve }) //damit der enter dazwischen gesetzt wird!
                               );
                       }
                       else
                       {
                           para.Append( //letzter teil
                               new Run(
-                              new Text(txt.Substring((int)sec.End, (txt.Length - (int)sec.End))) { Space = SpaceProcessingModeValues.Preserve }) //damit der enter dazwischen gesetzt wird!
+                              new Text(txt.Substring(sec.End, (txt.Length - sec.End))) { Space = SpaceProcessingModeValues.Preserve }) //damit der enter dazwischen gesetzt wird!
                               );
                       }
 
@@ -269,7 +269,7 @@ namespace WordExport.CreateWordDocument
             {
                 // Only Start decides the order, so sections with equal starts count as equal.
                 // List.Sort is not stable, so their order among each other is not kept.
-                if (((long)x.Start).CompareTo((long)y.Start) != 0)
+                if (x.Start.CompareTo(y.Start) != 0)
                 {
                     return x.Start.CompareTo(y.Start);
                 }

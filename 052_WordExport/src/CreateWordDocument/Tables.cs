@@ -300,7 +300,7 @@ namespace WordExport.CreateWordDocument
                 // Each row is added only if at least one symbol was collected. When one kind is
                 // enabled but has no symbols, its row is left out, while the margin row above
                 // still appears.
-                if (para_IPC.InnerText.ToString() != "")
+                if (para_IPC.InnerText != "")
                 {
                     table.Append(
                             new Word.TableRow(
@@ -310,7 +310,7 @@ namespace WordExport.CreateWordDocument
                         );
                 }
 
-                if(para_CPC.InnerText.ToString() != "")
+                if(para_CPC.InnerText != "")
                 {
                     table.Append(
                             new Word.TableRow(
