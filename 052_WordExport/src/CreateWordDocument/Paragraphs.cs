@@ -120,22 +120,19 @@ namespace WordExport.CreateWordDocument
                     // Start and end must carry the same Id for Word to pair them; m_directoryId is
                     // bumped only after both are built, so each bookmark gets its own Id.
                     BookmarkStart bstartH = new BookmarkStart() { Name = dic.Key, Id = m_directoryId.ToString() };
-                    BookmarkStart bstartD = bstartH;
                     BookmarkEnd bend = new BookmarkEnd() { Id = m_directoryId.ToString() };
-                    BookmarkEnd bendD = bend;
                     m_directoryId++;
                     if (hyplink)
                     {
                         paragraph.Append(bstartH);
                         paragraph.Append(Hyperlink(uri, docNo, mdp));
-                        // bendD is the same object as bend, so the end tag shares the start's Id.
-                        paragraph.Append(bendD);
+                        paragraph.Append(bend);
                     }
                     else
                     {
                         paragraph.Append(bstartH);
                         paragraph.Append(GetDocNoRun(docNo));
-                        paragraph.Append(bendD);
+                        paragraph.Append(bend);
                     }
 
                     return paragraph;
