@@ -354,7 +354,6 @@ namespace WordExport
             try
             {
                 CreateWordDocument.WDExport wdExp = new CreateWordDocument.WDExport();
-                CreateWordDocument.Template template = new CreateWordDocument.Template();
                 // DRAW THE DIRECTORY                               
                 if (Options.Word.ExportDirectory == true)
                 {

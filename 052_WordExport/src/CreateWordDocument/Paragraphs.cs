@@ -104,7 +104,6 @@ namespace WordExport.CreateWordDocument
         public Paragraph FillHeader(String docNo, bool hyplink, String uri, MainDocumentPart mdp)
         {
             Paragraph paragraph = new Paragraph();
-            HeaderFooter HFH = new HeaderFooter();
             ParagraphProperties paragraphProperties = new ParagraphProperties();
             
             // The style is referenced by Id only, so the document must define a style with this Id

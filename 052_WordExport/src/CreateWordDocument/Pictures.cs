@@ -43,8 +43,6 @@ namespace WordExport.CreateWordDocument
             new Paragraphs();
             new Highlighting();
             string uri = "http://schemas.openxmlformats.org/drawingml/2006/picture";
-            double num = ((double) imageWidthEMU) / 914400.0;
-            double num2 = ((double) imageHeightEMU) / 914400.0;
             Paragraph paragraph = new Paragraph();
             if (txt != null)
             {

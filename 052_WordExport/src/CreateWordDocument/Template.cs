@@ -32,9 +32,6 @@ namespace WordExport.CreateWordDocument
 					//Get a reference to the main document part.
 					MainDocumentPart mainPart = wordDoc.MainDocumentPart;
 
-					//Get a reference to the document settings part.
-					DocumentSettingsPart settingsPart = mainPart.DocumentSettingsPart;
-
 					//Get a reference to the Document object
 					Document doc = mainPart.Document;
 
