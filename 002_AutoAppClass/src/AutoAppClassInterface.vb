@@ -26,9 +26,10 @@ Public Class AutoAppClassInterface
             DbFile = INavOptions.ExtendedInterface.Default.AppDataPath + "\default.inav"
         End If
 
-        Dim dlg = New AutoApplicantClassificationDialog()
-        dlg.DbFile = DbFile
-        dlg.ShowDialog()
+        Using dlg As New AutoApplicantClassificationDialog()
+            dlg.DbFile = DbFile
+            dlg.ShowDialog()
+        End Using
 
     End Sub
 
