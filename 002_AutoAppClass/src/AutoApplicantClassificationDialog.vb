@@ -47,7 +47,7 @@ Public Class AutoApplicantClassificationDialog
     ' When the applicant path contains ".inav", the applicant tables sit in the main database and
     ' need no prefix. Otherwise that file is attached as "appdb" and every applicant table name
     ' gets "appdb." in front.
-    If appdb.Contains(".inav") Then
+    If appdb.ToLower.Contains(".inav") Then
       appdb = ""
     Else
       db.AttachDb(DbFile, appdb, "appdb")
@@ -370,20 +370,22 @@ Public Class AutoApplicantClassificationDialog
           Dim draggedOrg As ClassAssignerTermOrg = CType(draggedNode.Tag, ClassAssignerTermOrg)
           Me.RelationManager.MergeTermOrg(targetOrg, draggedOrg)
           'Unterknoten übertragen
-          For Each n As TreeNode In draggedNode.Nodes
+          While draggedNode.Nodes.Count > 0
+            Dim n As TreeNode = draggedNode.Nodes(0)
             n.Remove()
             targetNode.Nodes.Add(n)
-          Next
+          End While
         End If
         'Merge
         If targetNode.Level = 2 Then
           Dim targetOrg As ClassAssignerTermOrg = CType(targetNode.Parent.Tag, ClassAssignerTermOrg)
           Dim draggedOrg As ClassAssignerTermOrg = CType(draggedNode.Tag, ClassAssignerTermOrg)
           Me.RelationManager.MergeTermOrg(targetOrg, draggedOrg)
-          For Each n As TreeNode In draggedNode.Nodes
+          While draggedNode.Nodes.Count > 0
+            Dim n As TreeNode = draggedNode.Nodes(0)
             n.Remove()
             targetNode.Parent.Nodes.Add(n)
-          Next
+          End While
         End If
         'Knoten komplett übernommen
         draggedNode.Remove()
