@@ -31,7 +31,7 @@ Public Class ClassAssUniAssTermOrgRelation
 
         NewAssUni.AssId = AssUniId
         NewAssUni.AssName = AssUniName
-        NewAssUni.AssCmpName = OptimizeForCompare(NewAssUni.AssName)
+        NewAssUni.AssCmpName = AssUniCmpName
         Me.LstAssUni.Add(NewAssUni)
     End Sub
 
