@@ -37,7 +37,7 @@ Public Class CMAdditionalField
                         prs.xmlSrch.AddVal(txt.Trim, 0, cmp)
                         prs.xmlSrch.CloseCol()
                         prs.xmlSrch.AddOp("and", 0)
-                        prs.xmlSrch.AddCol("AddFldNo", 0, cmp)
+                        prs.xmlSrch.AddCol("AddFldNo", 0, xmlSearch.compareType.xsEqual)
                         prs.xmlSrch.AddVal(fldNo.ToString, 0, xmlSearch.compareType.xsEqual)
                         prs.xmlSrch.CloseCol()
                         prs.xmlSrch.CloseBrk()
