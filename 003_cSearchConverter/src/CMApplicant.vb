@@ -49,6 +49,7 @@ Public Class CMApplicant
 
                 End If
                 prs.xmlSrch.CloseBrk()
+                recSet.Close()
             End If
             con.Close()
 
@@ -85,6 +86,7 @@ Public Class CMApplicant
                     retFctId.Append("," & rs.ValStr("assIdx"))
                     valNameList.Append(rs.ValStr("assIdx") & "#" & IxsaLix.Data.XML.EntityConverter.Convert(rs.ValStr("asstxt")).Replace("#", "&$35;") & "##")
                 End While
+                rs.Close()
             End If
             con.Close()
         End If
@@ -110,14 +112,22 @@ Public Class CMApplicant
         initCon = ConnectToInit()
         If initCon Is Nothing Then Return ""
         Dim rec As RecordSet = initCon.GetRecordSet("select * from init where Par = '" & Replace(par, "'", "''") & "'")
-        If rec Is Nothing Then Return ""
-
-        If rec.HasRows Then
-            rec.ReadNext()
-            Return rec.ValStr("value")
-        Else
+        If rec Is Nothing Then
+            initCon.Close()
             Return ""
         End If
+
+        Try
+            If rec.HasRows Then
+                rec.ReadNext()
+                Return rec.ValStr("value")
+            Else
+                Return ""
+            End If
+        Finally
+            rec.Close()
+            initCon.Close()
+        End Try
 
     End Function
 
