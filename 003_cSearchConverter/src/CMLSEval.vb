@@ -36,9 +36,9 @@ Public Class CMLSEval : Inherits ConditionMaker
 				prs.xmlSrch.AddCol("rs", 0, xmlSearch.compareType.xsDefault)
 				prs.xmlSrch.AddVal(strState, 0, xmlSearch.compareType.xsIn)
 				prs.xmlSrch.CloseBrk()
-				
-				rs.Close()
 			End If
+			
+			rs.Close()
 		End If
 		
 		db.Close()
