@@ -21,6 +21,7 @@ Public Class CMNested : Inherits ConditionMaker
         If rs IsNot Nothing Then
             rs.ReadNext()
             SetOperator(rs)
+            rs.Close()
         End If
 
         db.Close()
