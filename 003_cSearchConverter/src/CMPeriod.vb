@@ -102,6 +102,10 @@ Public Class CMPeriod : Inherits ConditionMaker
     ''' becomes "20200305".
     ''' </summary>
     Private Function MakeDate(ByVal y As String, ByVal m As String, ByVal d As String)
+		If y.Length = 0 AndAlso m.Length = 0 AndAlso d.Length = 0 Then
+			Return New Date(1, 1, 1)
+		End If
+		
 		If y.Length < 4 Then
 			y = StrDup(4 - y.Length, "0") & y
 		End If
