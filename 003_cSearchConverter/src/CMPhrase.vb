@@ -48,6 +48,7 @@ Public Class CMPhrase : Inherits ConditionMaker
 			If rs.ValNum("dsc") Then AddOp(prs, qIn, "ndsc")
 			
 			prs.xmlSrch.CloseBrk()
+			rs.Close()
 		End If
 		
 		db.Close()
