@@ -24,12 +24,12 @@ Public Class CMPublicSegments : Inherits ConditionMaker
 			rs.ReadNext()
 			SetOperator(rs)
 			
-			' sgtlst joins the ids with no separator, while sgtnamelist holds "id#term##" per row.
-			' For example, ids 5 and 7 with terms A and B give "5#A##7#B##".
+			' sgtlst joins the ids with a comma, while sgtnamelist holds "id#term##" per row.
+			' For example, ids 5 and 7 with terms A and B give "5,7" and "5#A##7#B##".
 			rs.Reset()
 			While rs.ReadNext
 				inv = rs.ValStr("sgtid")
-				invLst = invLst & inv
+				invLst = invLst & If(invLst = "", "", ",") & inv
 				invLstName = invLstName & inv & "#" & rs.ValStr("sgtterm") & "##"
 			End While
 			' The bracket is written even when there are no rows, and both lists are then empty.
