@@ -135,6 +135,7 @@ nextSubFld:
         srchRs = srchDb.GetRecordSet("select * from SrchIdx where idx = " & inSearchId.ToString)
         If srchRs IsNot Nothing Then
             If srchRs.HasRows = False AndAlso inSearchName.Trim.Length > 0 Then
+                srchRs.Close()
                 srchRs = srchDb.GetRecordSet("select * from SrchIdx where Name = '" & inSearchName.Replace("'", "''") & "'")
             End If
 
