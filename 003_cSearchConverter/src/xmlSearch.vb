@@ -211,9 +211,10 @@ Public Class xmlSearch
         xDoc.Save(fName)
     End Sub
     Public Sub Clear()
-        xDoc.RemoveChild(rootNde)
+        Dim parentNde As XmlNode = rootNde.ParentNode
+        parentNde.RemoveChild(rootNde)
         rootNde = xDoc.CreateNode(XmlNodeType.Element, "cnd", "")
-        xDoc.AppendChild(rootNde)
+        parentNde.AppendChild(rootNde)
         actNde = rootNde
         lastNde = actNde
     End Sub
