@@ -149,6 +149,7 @@ Public Class ANLTopEv
             res.Append(rs.Value("txt"))
             res.Append("</txt></row>")
         End While
+        rs.Close()
         res.Append("</topEv></RN>")
         resStr = res.ToString
 
@@ -230,6 +231,7 @@ Public Class ANLTopEv
             res.Append(rs.Value("txt"))
             res.Append("</txt></row>")
         End While
+        rs.Close()
         res.Append("</topEv></RN>")
         resStr = res.ToString
 
