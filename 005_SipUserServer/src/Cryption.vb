@@ -91,12 +91,17 @@ Public Class Cryption
     End Function
 
     Private Function GetPvtKeyring(pvtKeyStrng As String) As SBPGPKeys.TElPGPKeyring
-        SyncLock Me
+        SyncLock GetType(Cryption)
             If pvtKeyring Is Nothing Then
                 pvtKeyring = New SBPGPKeys.TElPGPKeyring
                 ' GetNewPvtKeyring adds the key to the shared field set on the previous line, so
                 ' that line has to come first.
-                pvtKeyring = GetNewPvtKeyring(pvtKeyStrng)
+                Try
+                    pvtKeyring = GetNewPvtKeyring(pvtKeyStrng)
+                Catch
+                    pvtKeyring = Nothing
+                    Throw
+                End Try
             End If
         End SyncLock
         Return pvtKeyring
@@ -118,6 +123,8 @@ Public Class Cryption
             pvtKeyStream.Close()
             pvtKeyStream.Dispose()
         Catch ex As Exception
+            Glob.Log("Error in GetNewPvtKeyring")
+            Throw
         End Try
         Return pvtKeyring
     End Function
