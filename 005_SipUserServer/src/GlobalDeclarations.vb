@@ -41,6 +41,7 @@ Public Class GlobalDeclarations
                     _PrivateKey = rs.ValStr("pvtKey")
                     rs.Close()
                 Else
+                    rs.Close()
                     Glob.Log("Cannont read pvt key. Recordset has no rows")
                 End If
             Else
@@ -49,6 +50,7 @@ Public Class GlobalDeclarations
         Else
             Glob.Log("Cannont read pvt key. Database connection is not open")
         End If
+        db.Close()
     End Sub
 
     Public Sub Log(ByVal inText As String)
