@@ -67,6 +67,9 @@ Public Class InCmt
 		Dim rs As IxsaLix.Data.Database.RecordSet
 		Dim s As String
 
+		Dim famList As Int64 = 0
+		Dim treeId As Int64 = GetTreeId(x.ValNum("usrid"), famList)
+
 		If x.SetTable("DocLst") Then
 			While Not x.EOF
 				idLst.Add(x.ValNum("docId"))
@@ -89,6 +92,7 @@ Public Class InCmt
 					rs.ValNum("famid") = p.FamId
 				End If
 			Next
+			rs.Update()
 			rs.Close()
 		End If
 
@@ -106,7 +110,7 @@ Public Class InCmt
 		xOut.AddField("lmod")
 
 		s += "SELECT d.docId, d.memId, c.famId, c.cmt, c.lmod, u.usrid, u.usrnme, u.email FROM inCmt c, usr u, " + tmpDocLst + " d "
-		s += "where u.usrid = c.lmodusr and c.famId = d.famId"
+		s += "where u.usrid = c.lmodusr and c.famId = d.famId and c.treeid = " + treeId.ToString
 
 		rs = DB.GetRecordSet(s)
 
@@ -122,6 +126,7 @@ Public Class InCmt
 				xOut.ValStr("email") = rs.ValStr("email")
 				xOut.ValDate("lmod") = rs.ValDate("lmod")
 			End While
+			rs.Close()
 		End If
 
 		Return xOut.Source
@@ -167,10 +172,10 @@ Public Class InCmt
 				xOut.Append("<cmt>" + cmt + "</cmt>")
 				xOut.Append("<crtme>" + crtme.ToString("yyyyMMddHHmmss") + "</crtme>")
 				xOut.Append("<crusr>" + usrId.ToString + "</crusr>")
-				xOut.Append("<crusrnme>" + crusr + "</crusrnme>")
+				xOut.Append("<crusrnme>" + crusr.Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;") + "</crusrnme>")
 				xOut.Append("<lmod>" + lmod.ToString("yyyyMMddHHmmss") + "</lmod>")
 				xOut.Append("<lmodusr>" + lmodUsrId.ToString + "</lmodusr>")
-				xOut.Append("<lmodusrnme>" + lmodusrNme + "</lmodusrnme>")
+				xOut.Append("<lmodusrnme>" + lmodusrNme.Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;") + "</lmodusrnme>")
 				xOut.Append("</row>")
 			End While
 			rs.Close()
