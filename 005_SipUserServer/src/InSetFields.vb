@@ -67,9 +67,9 @@ Public Class InSetFields
         sql = "create table " & tmpTab & " (treeid number, famid number, memid number, " _
             & "netcmt clob, netcmtlmod date, lmodusr number, flag number, " _
             & "constraint pk_tmpnetcmt_" & Sid.ToString & " primary key (memid))"
-        DB.Execute(sql)
+        resultVal = Glob.ExecuteSQL(DB, sql)
 
-        If resultVal Then Return -3301
+        If resultVal = 0 Then Return -3301
 
         x.SetTable("netcmt")
         If x.EOF Then
