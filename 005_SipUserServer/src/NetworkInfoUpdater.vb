@@ -84,7 +84,6 @@ Public Class NetworkInfoUpdater
 
             ' now write info to database
             XmlToDb(resultXml, inDbPath)
-            SetLastUpdate(inDbPath)
 
         End If
 
@@ -112,6 +111,7 @@ Public Class NetworkInfoUpdater
             End If
 
             Glob.Log("Write network info to database OK: " & inDbPath)
+            SetLastUpdate(inDbPath)
 
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
@@ -137,6 +137,7 @@ Public Class NetworkInfoUpdater
             ErrorReporting.ReportError(ex)
 
             Glob.Log("Clear tables failed: " & ex.Message)
+            Throw
 
         End Try
 
