@@ -73,6 +73,9 @@ Public Class PatentInfo
                     End While
 
                 End If
+                rSet.Close()
+
+                Glob.ExecuteSQL(inDb, "drop table " & tblName)
 
             End If
 
