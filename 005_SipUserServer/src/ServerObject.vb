@@ -127,6 +127,7 @@ Public Class ServerObject
                 treeId = rs.ValNum("treeid")
                 isSuperAdm = rs.ValNum("issuperAdmin")
             End If
+            rs.Close()
         End If
         Return treeId
     End Function
