@@ -138,6 +138,7 @@ Partial Public Class InDocComment
         Dim statId, grpId, pms As Long
         Dim tmpTbNme As String = ""
         Dim rsIn As IxsaLix.Data.Database.RecordSet
+        Dim denied As Boolean = False
 
         tmpTbNme = MemDb + "tmppmstab_" + sId.ToString()
         'delete temp table
@@ -157,6 +158,7 @@ Partial Public Class InDocComment
                 statId = x.ValNum("statid")
                 grpId = x.ValNum("grpid")
                 pms = x.ValNum("pms")
+                If GetCmtStatPms(-1, statId, usrId, 0, isSuperAdm) < CmtStatPms.write Then denied = True
                 rsIn.AddNew()
                 rsIn.ValNum("statid") = statId
                 rsIn.ValNum("grpid") = grpId
@@ -167,6 +169,8 @@ Partial Public Class InDocComment
         End If
 
         DB.CommitTransaction()
+
+        If denied Then Return -3992
 
         ' delete all permissions
         sql = ""
@@ -350,6 +354,7 @@ Partial Public Class InDocComment
 
             errCode = Glob.ExecuteSQL(DB, tmpCmtList)
         End While
+        myRs.Close()
 
         If treeId = 0 Then
             tmpCmtList = ""
@@ -508,9 +513,9 @@ Partial Public Class InDocComment
         cmt = oDyn.ValStr("cmt")
 
         ' handle special characters
+        cmt = cmt.Replace("&", "&#38;")
         cmt = cmt.Replace("<", "&lt;")
         cmt = cmt.Replace(">", "&gt;")
-        cmt = cmt.Replace("&", "&#38;")
 
         tmpStr = String.Format("<famid>{0}</famid><docid>{1}</docid>", famId, docId)
         resBuf.Append(tmpStr)
@@ -575,9 +580,9 @@ Partial Public Class InDocComment
         crD = oDyn.ValDate("crdte")
 
         ' handle special characters
+        cmt = cmt.Replace("&", "&#38;")
         cmt = cmt.Replace("<", "&lt;")
         cmt = cmt.Replace(">", "&gt;")
-        cmt = cmt.Replace("&", "&#38;")
 
 
         lmodUsr = oDyn.ValNum("lmodusr")
@@ -697,7 +702,7 @@ Partial Public Class InDocComment
 
     Private Function ModifyComment(ByVal cmtId As Long, ByVal usrId As Long, ByVal statId As Long, ByVal treeId As Long, ByVal isSuperAdm As Long, ByVal cmt As String) As Integer
 
-        If isSuperAdm > 0 Or GetCmtStatId(cmtId) = MEMO_STATUS_ID Then
+        If isSuperAdm > 0 Or (GetCmtStatId(cmtId) = MEMO_STATUS_ID AndAlso GetCmtCrUsr(cmtId) = usrId) Then
             Dim myRs As IxsaLix.Data.Database.RecordSet
             Dim sql As String
 
@@ -725,7 +730,7 @@ Partial Public Class InDocComment
     Private Function RemoveComment(ByVal cmtId As Long, ByVal usrId As Long, ByVal treeId As Long, ByVal isSuperAdm As Long) As Integer
         Dim sql As String = ""
 
-        If isSuperAdm > 0 Or GetCmtStatId(cmtId) = MEMO_STATUS_ID Then
+        If isSuperAdm > 0 Or (GetCmtStatId(cmtId) = MEMO_STATUS_ID AndAlso GetCmtCrUsr(cmtId) = usrId) Then
             sql = "delete from indoccmt where cmtid = " + cmtId.ToString()
             AddCommentChange(DB, treeId, 2)
             Glob.ExecuteSQL(DB, sql)
@@ -882,8 +887,11 @@ Partial Public Class InDocComment
     Private Shared Function IndexExists(ByVal inDb As IxsaLix.Data.Database.Connector, _
                                         ByVal idxNme As String)
         Dim myRs = Glob.GetRecordSet(inDb, "select * from " + idxNme)
+        Dim exists As Boolean = myRs.LastQuerySuccessful
 
-        Return myRs.LastQuerySuccessful
+        If exists Then myRs.Close()
+
+        Return exists
     End Function
 
     Private Shared Function IsSomethingChanged(ByVal inDb As IxsaLix.Data.Database.Connector, _
@@ -1061,6 +1069,20 @@ Partial Public Class InDocComment
         End If
 
         Return statId
+    End Function
+
+    Private Function GetCmtCrUsr(ByVal cmtId As Long) As Long
+        Dim myRs As IxsaLix.Data.Database.RecordSet = Nothing
+        Dim crUsr As Long = 0
+
+        myRs = Glob.GetRecordSet(DB, "select crusr from indoccmt where cmtid = " + cmtId.ToString())
+
+        If myRs.LastQuerySuccessful Then
+            If myRs.ReadNext() Then crUsr = myRs.ValNum("crusr")
+            myRs.Close()
+        End If
+
+        Return crUsr
     End Function
 
     Private Function RemCmtStatus(ByVal statId As Long, ByVal usrId As Long, ByVal treeId As Long, ByVal isSuperAdm As Long) As Integer
