@@ -22,7 +22,7 @@ Public Class OptionDialog
         For Each page As OptionPageBase In m_pages
             ' Adds one node per page in m_pages order, because selection maps back to a page by
             ' position.
-            tvOptionPages.Nodes.Add("1", "")
+            tvOptionPages.Nodes.Add(page.GetType().Name, page.GetType().Name)
         Next
     End Sub
 
