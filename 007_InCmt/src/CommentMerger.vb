@@ -77,6 +77,7 @@ Public Class CommentMerger
             copyRecordSet = db.GetRecordSet("select d.CC, d.DocNo, d.KD from DocRel d where memid = " & memId)
             strMsg = String.Concat(strMsg, """", copyRecordSet.ValStr("CC"), " ", copyRecordSet.ValStr("DocNo"), " ", copyRecordSet.ValStr("KD"), """ ", _
                                     LocalisationDb.GetLng(1682), " ", usrNme, "(", em, ")", ControlChars.CrLf)
+            copyRecordSet.Close()
             locks.MoveNext()
         Loop
         strMsg &= ControlChars.CrLf & LocalisationDb.GetLng(1683)
