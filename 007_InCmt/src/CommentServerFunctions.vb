@@ -103,6 +103,7 @@ Public Class CommentServerFunctions
                 .ValDate("LMod") = rs.ValDate("svrCmtLMod")
                 .ValStr("memid") = rs.ValStr("memid")
             End While
+            rs.Close()
             Return .Source
         End With
     End Function
