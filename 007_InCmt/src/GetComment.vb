@@ -206,7 +206,11 @@ Public Class GetComment
                 rsPat.ValDate("svrCmtLMod") = cmtInfo.lMod
                 rsPat.Update()
             Else
-                Call SetCmt(rsPat, cmtInfo.cmt, cmtInfo.lMod)
+                If Not SetCmt(rsPat, cmtInfo.cmt, cmtInfo.lMod) Then
+                    rsPat.Close()
+                    rs.Close()
+                    Return False
+                End If
             End If
             rsPat.Close()
         End While
