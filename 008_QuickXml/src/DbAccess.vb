@@ -39,6 +39,7 @@ Public Class DbAccess
         End If
         Exit Sub
 ErrorExit:
+        ErrorReporting.ReportError(Err.GetException())
     End Sub
     Public Sub OpenTab(ByVal tabNme As String)
         On Error GoTo ErrorExit
@@ -200,7 +201,7 @@ ErrorExit:
     Public Sub BeginTrans()
         On Error GoTo ErrorExit
         If isOra Then
-            If adoInsert Then
+            If adoInsert OrElse DoWithAdo(lstTabNme) Then
                 sipDb.BeginTransaction()
             End If
         Else
@@ -238,7 +239,8 @@ ErrorExit:
     End Sub
     Private Function DoWithAdo(ByVal tabNme As String)
         Dim result As Boolean = True
-        Dim columns As DataColumnCollection = sipRs.Columns
+        Dim columns As DataColumnCollection = Nothing
+        If Not sipRs Is Nothing Then columns = sipRs.Columns
         On Error GoTo ErrorExit
         Dim sqlTxt As String
         'Kein ADO speziele Abfragen
