@@ -7,8 +7,8 @@ Module QuickXmlGlob
     Public isOra As Boolean
     Public pwDbPw As String
     ''' <summary>
-    ''' Expects yyyyMMdd, optionally followed by HHmmss. Parts left unparsed stay 0. A zero month or
-    ''' day makes the DateTime constructor throw outside the Try.
+    ''' Expects yyyyMMdd, optionally followed by HHmmss. A part that cannot be converted raises a
+    ''' FormatException.
     ''' </summary>
     Public Function StrToDateTime(ByVal strDteTme As String) As DateTime
         Dim yr As Integer = 0
@@ -28,6 +28,7 @@ Module QuickXmlGlob
             End If
         Catch ex As Exception
             'Geht nicht
+            Throw New FormatException("Invalid date/time string: " & strDteTme, ex)
         End Try
         Dim dte As New DateTime(yr, mo, dy, hr, min, sec)
         Return dte
