@@ -30,6 +30,8 @@ Public Class AssignApplicantToGroupDialog
         m_groupView = New UserAssGroupView(m_userass)
         m_assView = New AssView(m_userass)
 
+        ' The window handle must exist before the worker threads call Invoke.
+        Dim hwnd As IntPtr = Me.Handle
         Dim loadGroupsThread As New Threading.Thread(AddressOf Me.loadGroupsThread)
         loadGroupsThread.Start()
         If (m_resultId > 0) Then
@@ -53,6 +55,7 @@ Public Class AssignApplicantToGroupDialog
         ' The view is replaced before the new thread starts, so a load still running for the
         ' previous user sees a different m_groupView and skips its UI update.
         m_groupView = New UserAssGroupView(m_userass)
+        Dim hwnd As IntPtr = Me.Handle
         Dim loadGroupsThread As New Threading.Thread(AddressOf Me.loadGroupsThread)
         loadGroupsThread.Start()
 
@@ -65,6 +68,7 @@ Public Class AssignApplicantToGroupDialog
         m_assView = New AssView(m_userass)
         If (m_resultId > 0) Then
 
+            Dim hwnd As IntPtr = Me.Handle
             Dim loadAssThread As New Threading.Thread(AddressOf Me.loadAssThread)
 
             loadAssThread.Start()
@@ -165,6 +169,10 @@ Public Class AssignApplicantToGroupDialog
         Me.txtSearchGroups.Enabled = True
         Me.cmdCreateNewGroup.Enabled = True
         Me.cmdDeleteGroups.Enabled = True
+        If Me.groupTree IsNot Nothing Then
+            panelAssGroups.Controls.Remove(Me.groupTree)
+            Me.groupTree.Dispose()
+        End If
         ' Assigning this WithEvents field connects the Handles groupTree.* handlers.
         Me.groupTree = New Tree(m_groupView)
         Me.groupTree.Dock = DockStyle.Fill
@@ -451,14 +459,15 @@ Public Class AssignApplicantToGroupDialog
     ''' starts with an empty member list. Cancel changes nothing.
     ''' </summary>
     Private Sub CreateNewGroup()
-        Dim dlg As New EditGroupDialog(m_userass.UserId, EditGroupDialog.EditOption.create, 0)
-        If dlg.ShowDialog() = DialogResult.OK Then
-            Dim newid As Long = m_userass.CreateNew(dlg.GroupName, dlg.NetwPms, New List(Of Long))
-            Dim userAsssGrp As New UserAss.UserAssGroup(newid, dlg.IsPublic, dlg.GroupName, m_userass)
-            Dim newNode As New UserAssGrpNode(userAsssGrp)
-            m_groupView.AddNode(newNode, m_groupView.Root)
-            groupTree.AddAndScrollToNode(newNode)
-        End If
+        Using dlg As New EditGroupDialog(m_userass.UserId, EditGroupDialog.EditOption.create, 0)
+            If dlg.ShowDialog() = DialogResult.OK Then
+                Dim newid As Long = m_userass.CreateNew(dlg.GroupName, dlg.NetwPms, New List(Of Long))
+                Dim userAsssGrp As New UserAss.UserAssGroup(newid, dlg.IsPublic, dlg.GroupName, m_userass)
+                Dim newNode As New UserAssGrpNode(userAsssGrp)
+                m_groupView.AddNode(newNode, m_groupView.Root)
+                groupTree.AddAndScrollToNode(newNode)
+            End If
+        End Using
     End Sub
 
     Private Sub cmdDeleteGroups_Click(sender As Object, e As EventArgs) Handles cmdDeleteGroups.Click
@@ -682,18 +691,19 @@ Public Class AssignApplicantToGroupDialog
 
             Dim SipSrvComm As New Permissions(ServerObject.Type.pms_ApplGrp)
             SipSrvComm.UserId = m_userass.UserId
-            Dim frmPmsMg As New FrmPermissionManager(SipSrvComm)
-            'Sets the param we use
-            frmPmsMg.ObjectId = CType(selection(0), UserAssGrpNode).Group.ID
-            frmPmsMg.BeginUpdate()
-            frmPmsMg.PmsObjectName = CStr(selection(0).GetValue(SipStdNode.Applicant))
-            frmPmsMg.LoadPms()
-            frmPmsMg.AddPmsType(1, 2722L)
-            frmPmsMg.AddPmsType(4, 2723L)
-            frmPmsMg.AddPmsType(64, 2724L)
-            frmPmsMg.EndUpdate()
-            frmPmsMg.LoadPms()
-            frmPmsMg.ShowDialog()
+            Using frmPmsMg As New FrmPermissionManager(SipSrvComm)
+                'Sets the param we use
+                frmPmsMg.ObjectId = CType(selection(0), UserAssGrpNode).Group.ID
+                frmPmsMg.BeginUpdate()
+                frmPmsMg.PmsObjectName = CStr(selection(0).GetValue(SipStdNode.Applicant))
+                frmPmsMg.LoadPms()
+                frmPmsMg.AddPmsType(1, 2722L)
+                frmPmsMg.AddPmsType(4, 2723L)
+                frmPmsMg.AddPmsType(64, 2724L)
+                frmPmsMg.EndUpdate()
+                frmPmsMg.LoadPms()
+                frmPmsMg.ShowDialog()
+            End Using
         End If
     End Sub
 
@@ -723,17 +733,23 @@ Public Class AssignApplicantToGroupDialog
             Dim dlg As EditGroupDialog
             Dim selection As Node() = groupTree.GetSelected()
 
-            ' An empty selection is handled here. More than one node throws, and the catch below
-            ' shows the message.
+            ' An empty selection is handled here. A selection without exactly one group throws,
+            ' and the catch below shows the message.
             If selection.Length = 0 Then
                 MsgBox(GetLng(4975L), MsgBoxStyle.Information)
                 Exit Sub
             End If
 
-            Dim grpNode As UserAssGrpNode
-            If selection.Count = 1 Then
-                grpNode = TryCast(selection(0), UserAssGrpNode)
-            Else
+            Dim grpNode As UserAssGrpNode = Nothing
+            Dim grpCount As Integer = 0
+            For Each selNode As Node In selection
+                Dim candidate As UserAssGrpNode = TryCast(selNode, UserAssGrpNode)
+                If candidate IsNot Nothing Then
+                    grpNode = candidate
+                    grpCount += 1
+                End If
+            Next
+            If grpCount <> 1 Then
                 Throw New Exception("No group selected")
             End If
 
@@ -749,10 +765,14 @@ Public Class AssignApplicantToGroupDialog
                 dlg.NetwPms = pmsObj.GetNetworkPermission(grpNode.Group.ID)
             End If
 
-            If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                m_userass.RenameGroup(grpNode.Group.ID, dlg.GroupName, dlg.NetwPms)
-                grpNode.Group.onRenamed(dlg.GroupName)
-            End If
+            Try
+                If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                    m_userass.RenameGroup(grpNode.Group.ID, dlg.GroupName, dlg.NetwPms)
+                    grpNode.Group.onRenamed(dlg.GroupName)
+                End If
+            Finally
+                dlg.Dispose()
+            End Try
             ' Runs on cancel too.
             groupTree.ReloadRows()
 
