@@ -47,7 +47,9 @@ Public Class SipAssTabControl
         Me.AddTab(CStr(mTabCnt), inText, newWith)
         ' This reads ActTab straight after AddTab, so it relies on onTabAdded having already
         ' placed the page.
-        m_tabCollection.Add(ActTab)
+        If Not m_tabCollection.Contains(ActTab) Then
+            m_tabCollection.Add(ActTab)
+        End If
 
         Return ActTab
     End Function
