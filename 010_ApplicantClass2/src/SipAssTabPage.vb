@@ -174,7 +174,7 @@ Public Class SipAssTabPage : Inherits Panel
     ''' <summary>
     ''' Runs on the worker thread. The view is filled here, and the tree is only rebuilt
     ''' afterwards on the UI thread. A canceled or failed search never reaches AfterSearch, so
-    ''' the tree is not reloaded and the inputs are not re-enabled.
+    ''' the tree is not reloaded; a failed search re-enables the inputs through AfterSearchFailed.
     ''' </summary>
     Private Sub DoSearch(ByVal text As String)
         Try
@@ -184,7 +184,21 @@ Public Class SipAssTabPage : Inherits Panel
             End If
         Catch ex As Exception
             ErrorReporting.ReportError(ex, "SipAssTabPage::DoSearch")
+            Try
+                AfterSearchFailed()
+            Catch ex2 As Exception
+                ErrorReporting.ReportError(ex2, "SipAssTabPage::DoSearch")
+            End Try
         End Try
+    End Sub
+
+    Private Sub AfterSearchFailed()
+        If (m_tree.InvokeRequired) Then
+            m_tree.Invoke(New IxsaLix.Handlers.NoParameterHandler(AddressOf AfterSearchFailed))
+            Return
+        End If
+        SetSearchButtonEnabled(True)
+        m_searchThread = Nothing
     End Sub
 
     Private Sub AfterSearch()
