@@ -133,10 +133,11 @@ Public Class UserAssGroupView
                         ' throws.
                         Dim oldId = DirectCast(ass.Parent, UserAssGrpNode).Group.ID
                         Dim assid = ass.Ass.AuId
+                        If oldId = agid Then Continue For
                         If Not delList.ContainsKey(oldId) Then
                             delList.Add(oldId, New List(Of Long))
-                            ass.Ass.RemoveRel(oldId)
                         End If
+                        ass.Ass.RemoveRel(oldId)
                         delList.Item(oldId).Add(assid)
                     Next
                     For Each d As KeyValuePair(Of Integer, List(Of Long)) In delList
