@@ -178,7 +178,7 @@ Public Class ChartCreator
             End If
         Next
 
-        For Each ser As Series In chart.Series
+        For Each ser As Series In chrtFrm.Chart.Series
             For Each dp As DataPoint In ser.Points
                 dp("LineTension") = "0.0"
             Next
@@ -498,10 +498,14 @@ Public Class ChartCreator
         ' and the Insert methods refers to it.
         chrtFrm.Chart.ChartAreas.Clear()
 
-        chrtFrm.Chart.Images.Add(
-            New NamedImage("CheckBoxChecked", My.Resources.check_box_checked))
-        chrtFrm.Chart.Images.Add(
-            New NamedImage("CheckBoxUnchecked", My.Resources.check_box_unchecked))
+        If chrtFrm.Chart.Images.FindByName("CheckBoxChecked") Is Nothing Then
+            chrtFrm.Chart.Images.Add(
+                New NamedImage("CheckBoxChecked", My.Resources.check_box_checked))
+        End If
+        If chrtFrm.Chart.Images.FindByName("CheckBoxUnchecked") Is Nothing Then
+            chrtFrm.Chart.Images.Add(
+                New NamedImage("CheckBoxUnchecked", My.Resources.check_box_unchecked))
+        End If
 
 
         chrtFrm.Chart.BackColor = Color.WhiteSmoke
@@ -805,7 +809,7 @@ Public Class ChartCreator
         SetColors(True)
 
 
-        For Each ser As Series In Me.chart.Series
+        For Each ser As Series In chrtFrm.Chart.Series
             chrtReg.CustomProperties = "3DLabelLineSize=30"
         Next
 
@@ -868,7 +872,7 @@ Public Class ChartCreator
         SetColors(True)
 
 
-        For Each serie As Series In chart.Series
+        For Each serie As Series In chrtFrm.Chart.Series
             chrtReg("3DLabelLineSize") = "30"
         Next
 

@@ -100,6 +100,13 @@ namespace System.Windows.Forms.DataVisualization.Charting
             }
         }
 
+        public T FindByName(string name)
+        {
+            foreach (T item in this)
+                if (item.Name == name) return item;
+            return null;
+        }
+
         protected override void InsertItem(int index, T item)
         {
             if (string.IsNullOrEmpty(item.Name))
