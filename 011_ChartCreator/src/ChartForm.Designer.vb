@@ -477,7 +477,7 @@ Partial Class ChartForm
         '
         Me.trackInterval.Location = New System.Drawing.Point(946, 4)
         Me.trackInterval.Maximum = 90
-        Me.trackInterval.Minimum = -90
+        Me.trackInterval.Minimum = 0
         Me.trackInterval.Name = "trackInterval"
         Me.trackInterval.Size = New System.Drawing.Size(70, 45)
         Me.trackInterval.TabIndex = 28
