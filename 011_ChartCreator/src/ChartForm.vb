@@ -12,6 +12,8 @@ Public Class ChartForm
 
     Private m_SvrTabId As Long
     Private m_Type As ChartType
+
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 #End Region
 
     ''' <summary>
@@ -45,7 +47,11 @@ Public Class ChartForm
 
 #Region "Form Control"
     Private Sub ChartForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.diagram4.GetHicon())
+        Using iconBmp As System.Drawing.Bitmap = My.Resources.diagram4
+            Dim hIcon As IntPtr = iconBmp.GetHicon()
+            Me.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+            If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(hIcon)
+        End Using
         Me.TransparencyComboBox.Text = LngSelect.LocalisationDb.GetLng(2753)
         Me.UniqueTransparencyCombo.Text = LngSelect.LocalisationDb.GetLng(2753)
 
@@ -436,7 +442,7 @@ Public Class ChartForm
 
     Private Sub SetColorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetColorToolStripMenuItem.Click
         Dim chrtMod As New ChartModifier()
-        Me.ColorDialog1.ShowDialog()
+        If Me.ColorDialog1.ShowDialog() <> DialogResult.OK Then Return
         Dim rgbColor = ColorDialog1.Color
         'Color the Datapoints
         For Each serie In Me.Chart.Series
@@ -458,7 +464,7 @@ Public Class ChartForm
 
     Private Sub ChangeAxesFontToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangeAxesFontToolStripMenuItem.Click
         Dim newAxesFont As System.Drawing.Font
-        Me.FontDialog1.ShowDialog()
+        If Me.FontDialog1.ShowDialog() <> DialogResult.OK Then Return
         newAxesFont = Me.FontDialog1.Font
         Me.Chart.ChartAreas(0).AxisX.LabelStyle.Font = newAxesFont
         Me.Chart.ChartAreas(0).AxisY.LabelStyle.Font = newAxesFont
@@ -518,10 +524,11 @@ Public Class ChartForm
         Me.SaveFileDialog1.Filter = "Jpeg | *.jpeg"
         If Me.SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             fileName = Me.SaveFileDialog1.FileName
-            If fileName <> "" Then bmp.Save(fileName)
+            If fileName <> "" Then bmp.Save(fileName, System.Drawing.Imaging.ImageFormat.Jpeg)
         End If
         ' The transparent background is restored after the file dialog closes.
         Chart.BackColor = Color.Transparent
+        bmp.Dispose()
     End Sub
 
     ''' <summary>
@@ -638,6 +645,8 @@ Public Class ChartForm
         height = width / imageToprint.Width * imageToprint.Height
         Dim rect As New Rectangle(pnt.X, pnt.Y, width, height)
         g.DrawImage(imageToprint, rect)
+        imageToprint.Dispose()
+        graphicStream.Dispose()
         g.Dispose()
     End Sub
 #End Region
@@ -818,7 +827,7 @@ Public Class ChartForm
         Dim SerActivate As Series
         Dim SerDisActivate As Series
 
-        If e.ColumnIndex = 1 Then
+        If e.ColumnIndex = 1 AndAlso e.RowIndex >= 0 Then
             'Wenn Haken gesetzt, dann Serie enable
             If Me.DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = False Then
                 Me.DataGridView1.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = True
