@@ -46,8 +46,9 @@ Public Class ChartModifier
             Dim imgcell As DataGridViewImageCell = New DataGridViewImageCell()
             ' The swatch is a 20x20 bitmap filled with the series colour.
             Dim bmp As New Bitmap(20, 20)
-            Dim g As Graphics = Graphics.FromImage(bmp)
-            g.Clear(actSeries.Color)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(actSeries.Color)
+            End Using
             imgcell.Value = bmp
             row.Cells.Add(imgcell)
 
