@@ -382,6 +382,8 @@ Namespace Classification
 
                     If Not pc Is Nothing Then
                         strText = pc.Text
+                    Else
+                        strText = ""
                     End If
                     Try
                         ' Keeps the text from the first space at or after index 5, or failing that
@@ -539,6 +541,8 @@ Namespace Classification
 
                         If Not pc Is Nothing Then
                             strText = pc.Text
+                        Else
+                            strText = ""
                         End If
                         Try
                             If strText.IndexOf(" ", 5, StringComparison.CurrentCulture) <> -1 Then
@@ -555,7 +559,7 @@ Namespace Classification
                         ' example " Hand tools" becomes "Hand tools". If there is no letter, index
                         ' stays 0 and the whole text is kept.
                         Dim charArr As Char() = strText.ToCharArray
-                        Dim index As Integer
+                        Dim index As Integer = 0
 
                         For i As Integer = 0 To charArr.Length - 1
 
@@ -640,7 +644,7 @@ Namespace Classification
                         End Try
 
                         Dim charArr As Char() = strText.ToCharArray
-                        Dim index As Integer
+                        Dim index As Integer = 0
 
                         For i As Integer = 0 To charArr.Length - 1
 
