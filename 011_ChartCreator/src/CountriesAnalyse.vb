@@ -103,6 +103,8 @@ Public Class CountriesAnalyse
       If ((recSet IsNot Nothing) AndAlso recSet.HasRows()) Then
         results = True
         outRecordset = recSet
+      ElseIf recSet IsNot Nothing Then
+        recSet.Close()
       End If
     Catch ex As Exception
       results = False
@@ -120,7 +122,7 @@ Public Class CountriesAnalyse
     frm.lstTopCc.Rows.Clear()
     frm.lstTopCc.Columns.Clear()
     'Create columns
-    Dim clmCc As New DataGridViewColumn
+    Dim clmCc As New DataGridViewTextBoxColumn
     clmCc.Width = 100
     clmCc.SortMode = DataGridViewColumnSortMode.Automatic
     clmCc.HeaderText = "CC"
@@ -130,7 +132,7 @@ Public Class CountriesAnalyse
     clmUse.HeaderText = LocalisationDb.GetLng(2778)
     clmUse.Width = 75
     clmUse.Name = "clmUse"
-    Dim clmCnt As New DataGridViewColumn
+    Dim clmCnt As New DataGridViewTextBoxColumn
     clmCnt.Width = 100
     clmCnt.SortMode = DataGridViewColumnSortMode.Automatic
     clmCnt.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
