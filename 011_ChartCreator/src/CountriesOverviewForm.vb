@@ -2,6 +2,8 @@ Public Class CountriesOverviewForm
 
   Private _isSelAll As Boolean = False
 
+  Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
   Public Sub New()
 
     ' 이 호출은 디자이너에 필요합니다.
@@ -21,7 +23,11 @@ Public Class CountriesOverviewForm
 
   Private Sub CountryOverviewForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-    Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.chart_pie.GetHicon)
+    Dim hIcon As IntPtr = My.Resources.chart_pie.GetHicon
+    Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+      Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+    End Using
+    If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(hIcon)
 
   End Sub
 
