@@ -108,6 +108,8 @@ Public Class CountriesPerYearAnalise
                 If recordset.HasRows Then
                     result = True
                     outRecordset = recordset
+                Else
+                    recordset.Close()
                 End If
             End If
         Catch ex As Exception
