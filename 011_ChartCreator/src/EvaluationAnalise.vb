@@ -14,6 +14,7 @@ Public Class EvaluationAnalise
         If crtr Is Nothing Then
             crtr = New ChartCreator
         End If
+        lst = New List(Of EvEntry)
         If yearChart Then
             Call readYearXML(xml)
             crtr.CreateEvAnlChartYears(lst, dteType, svrTabId)
@@ -49,8 +50,8 @@ Public Class EvaluationAnalise
                     Dim app As String = xChild.ChildNodes.Item(2).InnerText
                     exists = False
 
-                    ' The lookup runs over lst, which Start never clears, so names already there
-                    ' from an earlier call are matched too.
+                    ' The lookup runs over lst, which Start renews on each call, so only names
+                    ' from the current result are matched.
                     For Each elm In lst
                         If app = elm.nme Then
                             Eval = elm
