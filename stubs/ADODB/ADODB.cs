@@ -46,6 +46,12 @@ namespace ADODB
         adAffectAll = 3
     }
 
+    public enum ObjectStateEnum
+    {
+        adStateExecuting = 4,
+        adStateFetching = 8
+    }
+
     internal static class AdoError
     {
         // HRESULTs of ADO and of the OLE DB providers.
@@ -227,6 +233,9 @@ namespace ADODB
         public int MaxRecords { get; set; }
 
         public object Source { get { return source; } }
+
+        // Open reads all rows at once, so a recordset is never executing or fetching.
+        public int State { get { return table != null ? 1 : 0; } }
 
         public void Open(object Source, object ActiveConnection, CursorTypeEnum CursorType = CursorTypeEnum.adOpenUnspecified,
                          LockTypeEnum LockType = LockTypeEnum.adLockUnspecified, int Options = -1)

@@ -12,6 +12,7 @@ Namespace Common
 
   Private m_oThrdDb As New Dictionary(Of Integer, ADODB.Connection)
   Private m_oForceCn As Connection
+  Private m_oForceTl As New ThreadLocal(Of Connection)
   Private m_bSingleCn As Boolean = False
 
   Public actDbType As DbType
@@ -60,13 +61,14 @@ Namespace Common
 
       Dim x As Connection = Nothing
 
-      ' CloseThis and CloseCn set m_oForceCn so that CommitTrans acts on the connection being
-      ' closed.
-      If Not m_oForceCn Is Nothing Then
-        Return m_oForceCn
+      ' CloseThis and CloseCn set this thread's forced connection so that CommitTrans acts on the
+      ' connection being closed.
+      If Not m_oForceTl.Value Is Nothing Then
+        Return m_oForceTl.Value
       End If
 
 
+      SyncLock m_oThrdDb
       m_oThrdDb.TryGetValue(getThreadId, x)
 
       If x Is Nothing Then
@@ -76,6 +78,7 @@ Namespace Common
           Connect(dbPath, isReadOnly, True)
         End If
       End If
+      End SyncLock
 
       Return x
 
@@ -94,12 +97,12 @@ Namespace Common
 
   Private Sub CloseThis()
     On Error Resume Next
-    m_oForceCn = cn
+    m_oForceTl.Value = cn
     If cn.State <> 0 Then
       CommitTrans()
       cn.Close()
     End If
-    m_oForceCn = Nothing
+    m_oForceTl.Value = Nothing
   End Sub
 
   Public Sub CloseCn()
@@ -107,12 +110,12 @@ Namespace Common
     On Error Resume Next
     Dim dbEntry As Connection
     For Each dbEntry In m_oThrdDb.Values
-      m_oForceCn = dbEntry
+      m_oForceTl.Value = dbEntry
       If dbEntry.State <> 0 Then
         CommitTrans()
         dbEntry.Close()
       End If
-      m_oForceCn = Nothing
+      m_oForceTl.Value = Nothing
     Next
 
   End Sub
@@ -147,7 +150,13 @@ Namespace Common
       ' A new path or read-only flag closes every thread's connection; otherwise only the current
       ' one is reopened. Closing commits any open transaction.
       If (dbPath <> iDbPath) Or (isReadOnly <> bReadOnly) Then
-        CloseCn()
+        SyncLock m_oThrdDb
+          CloseCn()
+          Dim ownCn As Connection = Nothing
+          m_oThrdDb.TryGetValue(getThreadId, ownCn)
+          m_oThrdDb.Clear()
+          If Not ownCn Is Nothing Then m_oThrdDb(getThreadId) = ownCn
+        End SyncLock
       Else
         CloseThis()
       End If
@@ -237,6 +246,7 @@ Namespace Common
       If asyncExec Then
         While Not fetchComplete
           Thread.Sleep(500)
+          fetchComplete = (rs.State And (ObjectStateEnum.adStateExecuting Or ObjectStateEnum.adStateFetching)) = 0
         End While
       End If
 
@@ -311,6 +321,7 @@ Namespace Common
         retryCount += 200
         If retryCount > mSec Then
           ExecuteDelay = False
+          outErrorMessage = Err.Description
           If Not noMsg Then
             MsgBox(GetText(374) & vbNewLine & Err.Description, MsgBoxStyle.Information)
           End If
@@ -494,12 +505,17 @@ Namespace Common
     ' compacted copy has its name.
     Rename(dbPath, tmpFil2)
     If Err.Number > 0 Then
-      Kill(pPath & "\tmp#1.inav")
+      Kill(tmpFil1)
       MessageBox.Show(GetText(2092) & Err.Description, "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
       Exit Function
     End If
 
     Rename(tmpFil1, dbPath)
+    If Err.Number > 0 Then
+      MessageBox.Show(GetText(2092) & Err.Description, "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+      Rename(tmpFil2, dbPath)
+      Exit Function
+    End If
 
     fil.KillFile(tmpFil2)
 
