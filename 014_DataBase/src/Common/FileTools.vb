@@ -139,6 +139,9 @@ Friend Class FileTools
          Alias "FindFirstFileA" ( _
          ByVal lpFileName As String, ByRef lpFindFileData As WIN32_FIND_DATA) As Integer
 
+    Private Declare Function FindClose Lib "kernel32" _
+         (ByVal hFindFile As Integer) As Integer
+
     Private Declare Function OpenFile Lib "kernel32" _
         (ByVal lpFileName As String, ByRef lpReOpenBuff As OFSTRUCT, ByVal wStyle As Integer) As Integer
 
@@ -318,11 +321,13 @@ Friend Class FileTools
         Dim ret As Boolean
         ' FindFirstFile returns -1 when nothing matches. A wildcard in fPath counts as found when
         ' any file fits the pattern.
-        If FindFirstFile(fPath, fInfo) > 0 Then
+        Dim h As Integer = FindFirstFile(fPath, fInfo)
+        If h > 0 Then
             ret = True
         Else
             ret = False
         End If
+        If h <> -1 Then FindClose(h)
         Return ret
     End Function
 
@@ -382,7 +387,7 @@ Friend Class FileTools
         p = Len(filePath)
         ' Walks back from the end to the last backslash. Example: "C:\a\b.txt" gives pathName
         ' "C:\a\", fName "b.txt" and True.
-        Do Until Mid(filePath, p, 1) = "\" Or p < 0
+        Do Until p < 1 OrElse Mid(filePath, p, 1) = "\"
             p = p - 1
         Loop
         If p > 0 Then
@@ -422,7 +427,8 @@ L0:     Return False
         Dim ret As Boolean
         ' True when any bit of attr is set, so en_file_attr values combined with Or test for any
         ' of them, not all.
-        If (GetFileAttributes(fName) And attr) Then ret = True Else ret = False
+        Dim a As Integer = GetFileAttributes(fName)
+        If a <> -1 AndAlso (a And attr) <> 0 Then ret = True Else ret = False
         Return ret
     End Function
 
@@ -503,7 +509,8 @@ L0:     Return False
             On Error GoTo L0
             Kill(fPath)
             Return True
-L0:         Threading.Thread.Sleep(500)
+L0:         On Error GoTo -1
+            Threading.Thread.Sleep(500)
             iCount = iCount + 1
         End While
         Return bRet
@@ -565,12 +572,14 @@ L0:     msg = Err.Description
         Dim f As New StreamWriter(File.Open(path, FileMode.Create, FileAccess.Write))
         f.Write(sContent)
         f.Close()
+        Return True
     End Function
     Public Function appendToFile(ByVal path As String, ByVal sContent As String) As Boolean
         ' FileMode.Append creates the file if it is missing and writes at its end.
         Dim f As New StreamWriter(File.Open(path, FileMode.Append, FileAccess.Write))
         f.Write(sContent)
         f.Close()
+        Return True
     End Function
 
     Public Function getFullContent(ByVal path As String) As String
