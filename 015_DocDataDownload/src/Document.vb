@@ -467,15 +467,19 @@ Public Class Itf
         AddToCancelList(New Long() {docId})
     End Sub
     Private Sub AddToCancelList(ByVal ids As Long())
-        For Each id As Long In ids
-            If Not meCancelList.Contains(id) Then meCancelList.Add(id)
-        Next
+        SyncLock meCancelList
+            For Each id As Long In ids
+                If Not meCancelList.Contains(id) Then meCancelList.Add(id)
+            Next
+        End SyncLock
     End Sub
 
     Private Sub RemFromCancelList(ByVal ids As Long())
-        For Each id As Long In ids
-            If meCancelList.Contains(id) Then meCancelList.Remove(id)
-        Next
+        SyncLock meCancelList
+            For Each id As Long In ids
+                If meCancelList.Contains(id) Then meCancelList.Remove(id)
+            Next
+        End SyncLock
     End Sub
     Private Function DocListToIdList(ByVal dd As Document()) As Long()
         Dim rVal As New List(Of Long)
@@ -486,9 +490,11 @@ Public Class Itf
     End Function
     Private Function GetValidDocList(ByVal dd As Document()) As Document()
         Dim rVal As New List(Of Document)
-        For Each d As Document In dd
-            If Not meCancelList.Contains(d.DocId) Then rVal.Add(d)
-        Next
+        SyncLock meCancelList
+            For Each d As Document In dd
+                If Not meCancelList.Contains(d.DocId) Then rVal.Add(d)
+            Next
+        End SyncLock
         Return rVal.ToArray
     End Function
 End Class
