@@ -28,10 +28,14 @@ Public Class FormAddDocumentLink
     Private Sub cmdBrowse_Click(sender As Object, e As EventArgs) Handles cmdBrowse.Click
         Dim ofdDoc As OpenFileDialog
         ofdDoc = New OpenFileDialog
-        ofdDoc.Multiselect = False
-        If ofdDoc.ShowDialog = Windows.Forms.DialogResult.OK Then
-            txtDocument.Text = ofdDoc.FileName
-        End If
+        Try
+            ofdDoc.Multiselect = False
+            If ofdDoc.ShowDialog = Windows.Forms.DialogResult.OK Then
+                txtDocument.Text = ofdDoc.FileName
+            End If
+        Finally
+            ofdDoc.Dispose()
+        End Try
     End Sub
 
     Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
