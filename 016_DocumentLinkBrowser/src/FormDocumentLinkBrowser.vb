@@ -62,14 +62,15 @@ Public Class FormDocumentLinkBrowser
 
         'get last build sorting order 
         Dim sColumns As String = options.ValStr("dlb_ColumnsOrder")
-        If String.IsNullOrEmpty(sColumns) Then
-            Exit Sub
+        Dim aColumns() As String = New String() {}
+        Dim aVisibleColumns() As String = New String() {}
+        If Not String.IsNullOrEmpty(sColumns) Then
+            aColumns = sColumns.Split(";")
+            aVisibleColumns = options.ValStr("dlb_VisibleColumns").Split(";")
         End If
-        Dim aColumns() As String
-        aColumns = sColumns.Split(";")
-        Dim aVisibleColumns() = options.ValStr("dlb_VisibleColumns").Split(";")
         For Each col As DataGridViewColumn In DocumentLinkList.Columns
             If Not col.Name.StartsWith("n_") Then
+                If aColumns.Length > 0 Then
                 Try
                     col.DisplayIndex = Integer.Parse(aColumns(col.Index))
                 Catch ex As Exception
@@ -80,6 +81,7 @@ Public Class FormDocumentLinkBrowser
                 Catch ex As Exception
                     ErrorReporting.ReportError(ex)
                 End Try
+                End If
                 If col.Name = "docimg" Then
                     ctmVisibleColumns.Items.Add(LocalisationDb.GetLng(2690))
                 Else
@@ -196,8 +198,12 @@ Public Class FormDocumentLinkBrowser
 
         options.Upload()
 
-        e.Cancel = True
-        Me.Hide()
+        If e.CloseReason = System.Windows.Forms.CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Hide()
+        Else
+            obj = Nothing
+        End If
     End Sub
 
 
@@ -329,7 +335,7 @@ Public Class FormDocumentLinkBrowser
             Else
                 Dim u As Uri = New Uri(href)
                 If u.IsFile Then
-                    If File.Exists(href) Then
+                    If File.Exists(u.LocalPath) Then
                         DocumentLinkBrowser.DocumentText = "<p style=""text-align:center;font-family:Verdana;"">" & LocalisationDb.GetLng(2652) & "</P>"
                         Application.DoEvents()
                         DocumentLinkBrowser.Navigate(href)
