@@ -71,13 +71,14 @@ Public Class FormModifyDocumentLink
 
     Private Sub cmdBrowse_Click(sender As Object, e As EventArgs) Handles cmdBrowse.Click
         Try
-            Dim fileDlg As New OpenFileDialog
+            Using fileDlg As New OpenFileDialog
             fileDlg.Multiselect = False
 
             ' Cancelling the file dialog leaves the path already typed unchanged.
             If fileDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 txtDocument.Text = fileDlg.FileName
             End If
+            End Using
         Catch ex As Exception
             ReportError(ex)
             MsgBox(ex.Message)
