@@ -75,7 +75,6 @@ Public Class FormView
 
         Dim sd As New SelectedDocuments(FamilyViewCtrl1)
         Dim selDocIds() As Integer = Nothing
-        Me.DialogResult = Windows.Forms.DialogResult.OK
         selDocIds = sd.GetSelectedDocIds()
         ' When no ids come back, a message is shown and senddocids is not raised.
         If (selDocIds Is Nothing) Then
@@ -83,6 +82,7 @@ Public Class FormView
         Else
             ' Ids are raised as Integer, although the filter lists hold Long.
             RaiseEvent senddocids(selDocIds)
+            Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
 
