@@ -111,6 +111,7 @@ Public Class LoadKindOfDocuments
                     For Each doc In Mmb.Documents
                         If kdNr = k.type And doc.Kd = k.kd And k.cc = doc.CC Then
                             docIds.Add(doc.DocId)
+                            f = True
                         End If
                     Next
                 Next
