@@ -61,7 +61,7 @@ Public Class SelectedDocuments
 
         For Each fmly As Family In m_fmlycntrl.Families
             For Each cc As String In ccs
-                Dim docid As Long
+                Dim docid As Long = 0
                 Dim lastpublish As Date
                 If rep = 1 Then
                     ' MaxValue lets the first matching document win when looking for the earliest
@@ -131,8 +131,9 @@ Public Class SelectedDocuments
 
         For Each fmly As Family In m_fmlycntrl.Families
             For Each cc As String In ccs
-                Dim docid As Long
+                Dim docid As Long = 0
                 Dim lastfiled As Date
+                Dim heldpublish As Date = Date.MinValue
 
                 If rep = 1 Then
                     lastfiled = Date.MaxValue
@@ -144,14 +145,14 @@ Public Class SelectedDocuments
                 For Each mmbr As Member In fmly.Members
                     For Each doc In mmbr.Documents
                         If cc = doc.CC Then
-                            ' On equal filing dates the publication date decides. FiletoPublished
-                            ' returns the publication date of the first document in the family
-                            ' filed on that date, which need not be the document held now.
+                            ' On equal filing dates the publication date of the document held now
+                            ' decides.
                             If Date.Compare(lastfiled, doc.Filed) = 0 Then
 
-                                If Date.Compare(CDate(FiletoPublished(lastfiled, fmly)), doc.Published) = rep Then
+                                If Date.Compare(heldpublish, doc.Published) = rep Then
                                     lastfiled = doc.Filed
                                     docid = doc.DocId
+                                    heldpublish = doc.Published
 
                                 End If
 
@@ -162,6 +163,7 @@ Public Class SelectedDocuments
                             If Date.Compare(lastfiled, doc.Filed) = rep Then
                                 lastfiled = doc.Filed
                                 docid = doc.DocId
+                                heldpublish = doc.Published
                             End If
                         End If
                     Next
@@ -183,8 +185,7 @@ Public Class SelectedDocuments
 
     End Sub
     ''' <summary>
-    ''' Has no return type, so it returns Object. When no filing date matches, Nothing reaches CDate
-    ''' in SelectFiled and becomes Date.MinValue.
+    ''' Has no return type, so it returns Object. When no filing date matches, it returns Nothing.
     ''' </summary>
     Private Function FiletoPublished(ByVal lastFiled As Date, f As Family)
         For Each m In f.Members
