@@ -278,7 +278,7 @@ Public Class ServerCommunicator
     ''' </summary>
     ''' <returns>returns the string or an empty string if an error occurred</returns>
     Public Function GetPublicSegmentDetails() As String
-        Return CStr(GetPublicSegmentDetails()(PUBLIC_SEGMENTS_GET_ALL))
+        Return CStr(GetPublicSegmentPatents(PUBLIC_SEGMENTS_GET_ALL))
     End Function
 
     ''' <summary>
