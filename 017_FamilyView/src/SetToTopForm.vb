@@ -207,10 +207,11 @@ Public Class SetToTopForm
             Next
             'Gewählten eintrag löschen
             lstTop.Items.Remove(lstTop.Items(lstTop.SelectedIndex))
-            ' Switching to index 0 and then back to curCC raises SelectedIndexChanged, which
-            ' rebuilds lstType with the restored type.
+            ' Select curCC again and rebuild lstType with the restored type, also when the
+            ' selection does not change.
             lstCC.SelectedIndex = 0
             lstCC.SelectedItem = curCC
+            lstCC_SelectedIndexChanged(lstCC, EventArgs.Empty)
         End If
     End Sub
 
