@@ -95,13 +95,13 @@ Public Class XMLParser
                 docCC = Child.Attributes("bf").InnerText.Substring(0, 4)
                 docNo = Child.Attributes("bf").InnerText.Substring(4, 2)
                 docKd = Child.Attributes("bf").InnerText.Substring(6, 2)
-                fileDate = Date.Parse(docKd & "." & docNo & "." & docCC)
+                fileDate = Date.ParseExact(docKd & "." & docNo & "." & docCC, "dd.MM.yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
                 'published date
                 docCC = Child.Attributes("bpd").InnerText.Substring(0, 4)
                 docNo = Child.Attributes("bpd").InnerText.Substring(4, 2)
                 docKd = Child.Attributes("bpd").InnerText.Substring(6, 2)
-                publishDate = Date.Parse(docKd & "." & docNo & "." & docCC)
+                publishDate = Date.ParseExact(docKd & "." & docNo & "." & docCC, "dd.MM.yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
                 docId = Child.Attributes("bdid").InnerText
 
