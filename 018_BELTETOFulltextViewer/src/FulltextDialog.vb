@@ -332,10 +332,12 @@ Public Class FulltextDialog
 
     Private Sub FulltextDialog_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Schema.Default.HideDialog()
-        ' The dialog is hidden instead of closed so the same instance can be shown again with its
-        ' state.
-        e.Cancel = True
-        Me.Visible = False
+        ' When the user closes it, the dialog is hidden instead of closed so the same instance can
+        ' be shown again with its state.
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Me.Visible = False
+        End If
     End Sub
 
     Private Sub ShRtfBox1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ShRtfBox1.MouseWheel
