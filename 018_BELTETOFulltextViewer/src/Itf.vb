@@ -104,9 +104,10 @@ Public Class Itf
             End If
             m_dlg.SetHlEnabled(Not highlDisabled)
             If showModal Then
-                m_dlg.ShowDialog()
+                Dim dlg As FulltextDialog = m_dlg
+                dlg.ShowDialog()
 
-                newTxt = m_dlg.ShRtfBox1.Text
+                newTxt = dlg.ShRtfBox1.Text
             Else
                 m_dlg.Show()
                 m_dlg.BringToFront()
