@@ -508,7 +508,7 @@ Public Class ExtendedInterface
     Public ReadOnly Property ApplicantPath() As String
         Get
             Dim asspath As String = GetCorrectPath(smplItf.OptionText("assPath"), "app.db")
-            Dim asspath2 As String = GetCorrectPath(smplItf.SpecOption("assPath"), "app.db")
+            Dim asspath2 As String = If(String.IsNullOrEmpty(smplItf.SpecOption("assPath")), "", GetCorrectPath(smplItf.SpecOption("assPath"), "app.db"))
             ' The SpecOption value wins whenever it resolves to a non-empty path; "default"
             ' resolves to an empty one, so the OptionText value is used.
             If asspath2.Length > 0 Then
