@@ -33,9 +33,11 @@ Public Class OptionList
     ''' <remarks></remarks>
     Default Public Overloads ReadOnly Property Item(ByVal optName As String) As OptionValue
         Get
-            If ContainsKey(optName.ToLower) Then
-                Return MyBase.Item(optName.ToLower)
-            End If
+            SyncLock GlobMain.IOLockObject
+                If ContainsKey(optName.ToLower) Then
+                    Return MyBase.Item(optName.ToLower)
+                End If
+            End SyncLock
 
             Dim retValue As OptionValue = GetValueFromDB(optName)
 
@@ -56,9 +58,11 @@ Public Class OptionList
         If meType = DatabaseType.Options Then
             Database.Execute(String.Format("delete from Options where lower(nme) = '{0}'", SqlStr(inOpt.Name.ToLower)))
 
-            If Me.ContainsKey(inOpt.Name.ToLower) Then
-                Me.Remove(inOpt.Name.ToLower)
-            End If
+            SyncLock GlobMain.IOLockObject
+                If Me.ContainsKey(inOpt.Name.ToLower) Then
+                    Me.Remove(inOpt.Name.ToLower)
+                End If
+            End SyncLock
 
             If inOpt.Type = OptionType.Text And inOpt.ValText.Length = 0 Then Return
 
@@ -87,16 +91,20 @@ Public Class OptionList
 
             Database.Execute(String.Format("delete from Init where lower(Par) = '{0}'", SqlStr(inOpt.Name.ToLower)))
 
-            If Me.ContainsKey(inOpt.Name.ToLower) Then
-                Me.Remove(inOpt.Name.ToLower)
-            End If
+            SyncLock GlobMain.IOLockObject
+                If Me.ContainsKey(inOpt.Name.ToLower) Then
+                    Me.Remove(inOpt.Name.ToLower)
+                End If
+            End SyncLock
             Database.Execute(String.Format("insert into Init (Par, [Value]) values('{0}', '{1}')", SqlStr(inOpt.Name), SqlStr(inOpt.ValText)))
         ElseIf meType = DatabaseType.InavInit Then
             Database.Execute(String.Format("delete from Init where lower(Par) = '{0}'", SqlStr(inOpt.Name.ToLower)))
 
-            If Me.ContainsKey(inOpt.Name.ToLower) Then
-                Me.Remove(inOpt.Name.ToLower)
-            End If
+            SyncLock GlobMain.IOLockObject
+                If Me.ContainsKey(inOpt.Name.ToLower) Then
+                    Me.Remove(inOpt.Name.ToLower)
+                End If
+            End SyncLock
             If inOpt.Type = OptionType.Text Then
                 Database.Execute(String.Format("insert into Init (Par, valStr) values('{0}', '{1}')", SqlStr(inOpt.Name), SqlStr(inOpt.ValText)))
             ElseIf inOpt.Type = OptionType.Number Then
@@ -108,9 +116,11 @@ Public Class OptionList
             End If
 
             Database.Execute(String.Format("delete from Login where lower(usrNme) = '{0}'", SqlStr(inOpt.Name.ToLower)))
-            If Me.ContainsKey(inOpt.Name.ToLower) Then
-                Me.Remove(inOpt.Name.ToLower)
-            End If
+            SyncLock GlobMain.IOLockObject
+                If Me.ContainsKey(inOpt.Name.ToLower) Then
+                    Me.Remove(inOpt.Name.ToLower)
+                End If
+            End SyncLock
 
             If inOpt.Type = OptionType.Text And inOpt.ValText.Length = 0 Then Return
             If inOpt2 Is Nothing Then Return
@@ -199,12 +209,14 @@ Public Class OptionList
             rs.Close()
         Catch ex As Exception
             IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+            If rs IsNot Nothing Then rs.Close()
             Return Nothing
         End Try
         Return retHt
     End Function
 
     Public Function SetDatabase(ByVal dbPath As String, ByVal dbPw As String) As Boolean
+        CloseDatabase()
         meDB = New Database.Connector
         Dim dbError As Exception = Nothing
         If Not meDB.Connect(dbPath, dbPw, False, dbError) Then
