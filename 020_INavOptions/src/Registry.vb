@@ -44,7 +44,8 @@ Public Class Registry
         Dim parKey As RegistryKey = Nothing
         Dim retVal As String = ""
         If OpenInavRegistryKey(topRegKey, parKey) Then
-            retVal = parKey.GetValue(valName).ToString
+            retVal = parKey.GetValue(valName, "").ToString
+            parKey.Close()
         End If
         Return retVal
     End Function    
@@ -62,10 +63,14 @@ Public Class Registry
             retKey = retKey.OpenSubKey("Software", False)
             If retKey Is Nothing Then Return False
 
+            Dim prevKey As RegistryKey = retKey
             retKey = retKey.OpenSubKey("ValteTor", False)
+            prevKey.Close()
             If retKey Is Nothing Then Return False
 
+            prevKey = retKey
             retKey = retKey.OpenSubKey("InventionNavigator", False)
+            prevKey.Close()
             If retKey Is Nothing Then Return False
 
             outkey = retKey
@@ -92,7 +97,7 @@ Public Class Registry
         For c As Integer = 0 To verChar.Length - 1
             If verChar(c).ToString = "." Then
                 Dim toAdd As String = New String(verChar, CInt(verFound), CInt(c - verFound))
-                If toAdd.Length = 1 Then toAdd = toAdd + "0"
+                If toAdd.Length = 1 Then toAdd = "0" + toAdd
                 verNum = verNum + toAdd
                 verFound = c + 1
             End If
