@@ -194,7 +194,12 @@ Public Class FormOptions
         If String.IsNullOrEmpty(Me.txtProxyPort.Text) Then
             newConfig.Port = 80
         Else
-            newConfig.Port = Integer.Parse(Me.txtProxyPort.Text.Trim())
+            Dim port As Integer
+            If Not Integer.TryParse(Me.txtProxyPort.Text.Trim(), port) Then
+                Me.lblStat.Text = "Invalid port. Check your settings."
+                Return False
+            End If
+            newConfig.Port = port
         End If
         newConfig.UserName = Me.txtProxyUsr.Text.Trim()
         newConfig.Password = Me.txtProxyPwd.Text.Trim()
@@ -251,6 +256,10 @@ Public Class FormOptions
     End Sub
 
     Private Sub txtProxyPwd_MaskInputRejected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MaskInputRejectedEventArgs) Handles txtProxyPwd.MaskInputRejected
+        Me.btnTestPrxy.Enabled = True
+    End Sub
+
+    Private Sub txtProxyPwd_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtProxyPwd.TextChanged
         Me.btnTestPrxy.Enabled = True
     End Sub
 
