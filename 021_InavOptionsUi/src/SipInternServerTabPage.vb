@@ -123,11 +123,14 @@ Public Class SipInternServerTabPage
     End Sub
 
     Private Sub SaveServerOptions()
-        ' All fields are stored, including those of inactive sources.
+        ' All fields are stored, including those of inactive sources. In network mode the
+        ' stored path and address are kept.
         mServerUserOptions.DownloadNetworkDistributedData = optUseNetworkSettings.Checked
 
-        mServerUserOptions.InternDbFilePath = txtDbFile.Text
-        mServerUserOptions.InternServerAdr = txtIntSvrAddress.Text
+        If Not optUseNetworkSettings.Checked Then
+            mServerUserOptions.InternDbFilePath = txtDbFile.Text
+            mServerUserOptions.InternServerAdr = txtIntSvrAddress.Text
+        End If
         mServerUserOptions.InternServerServices = GetServicesString()
 
         ' The source code comes from the IsChanged flags, not from Checked, and the first
