@@ -106,7 +106,7 @@ Public Class AnalyseExport
         col2.CustomWidth = True
 
         cols.Append(col)
-        cols.Append(col2)
+        If columnCount >= 2 Then cols.Append(col2)
 
         Return cols
 
