@@ -142,7 +142,7 @@ Public Class CreateRowsAndHeader
             ' Reports the error and shows the message. The cell returned is whatever was
             ' assigned before the failure.
             ErrorReporting.ReportError(ex)
-            MsgBox(ex.Message & Environment.NewLine & "Document: " & dr(columnName).ToString)
+            MsgBox(ex.Message & Environment.NewLine & "Document: " & dr("DocNo").ToString)
         End Try
         Return cell
     End Function
@@ -625,7 +625,6 @@ Public Class CreateRowsAndHeader
         Dim run2 As Run = New Run()
         Dim bold2 As Bold = New Bold()
         run2.Append(bold2)
-        row.Append(run2)
 
         Return (row)
     End Function
