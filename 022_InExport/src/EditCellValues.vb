@@ -34,7 +34,7 @@ Public Class EditCellValues
         Dim newCell As New Cell()
 
         'set cell dataType
-        If IsNumeric(name) Then
+        If Double.TryParse(name, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) Then
             newCell.DataType = CellValues.Number
         Else
             newCell.DataType = CellValues.String
