@@ -7,7 +7,7 @@ Public Class ExcelExportCommon
 
         Dim saveFileDialog1 As New SaveFileDialog()
 
-        saveFileDialog1.Filter = "Excel File|"
+        saveFileDialog1.Filter = "Excel File|*.xlsx"
         saveFileDialog1.Title = "Save as Excel File"
         saveFileDialog1.ShowDialog()
         
