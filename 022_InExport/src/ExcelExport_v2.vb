@@ -145,11 +145,12 @@ Public Class ExcelExport_v2
                     If showCol.ImgCol Then
                         Try
                             imgInsert.InsertImage(newSheet, imgList.Values(i), cnt + 1, 1, 100000, 1200000, 0, False, "")
-                            ' The position advances only after a successful insert, so a failed
-                            ' image leaves no gap.
+                            ' The position advances for every image, so each image stays beside
+                            ' its row.
                             cnt = cnt + 1
                         Catch ex As Exception
-                            Console.ReadLine()
+                            Diagnostics.ErrorReporting.ReportError(ex)
+                            cnt = cnt + 1
                         End Try
                     End If
 
@@ -173,7 +174,8 @@ Public Class ExcelExport_v2
                             imgInsert.InsertImage(newSheet, My.Resources.documentpdf.Clone, cnt2 + 1, addColumnHeader.pdfLinkPos - 1, 25000, 300000, cnt2 + 1, True, patList.Rows(i).Item("PDF-Link"))
                             cnt2 = cnt2 + 1
                         Catch ex As Exception
-                            Console.ReadLine()
+                            Diagnostics.ErrorReporting.ReportError(ex)
+                            cnt2 = cnt2 + 1
                         End Try
                     Next
                 End If
