@@ -263,7 +263,7 @@ Public Class FormExcelExport
             If Not path = "" Then
                 ' Appends the extension when missing, for example "C:\out\list" becomes
                 ' "C:\out\list.xlsx".
-                If Not path.EndsWith(".xlsx") Then
+                If Not path.EndsWith(".xlsx", System.StringComparison.OrdinalIgnoreCase) Then
                     path = path & ".xlsx"
                 End If
             End If
