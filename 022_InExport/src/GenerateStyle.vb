@@ -30,6 +30,7 @@ Public Class GenerateStyle
         FST.FontName = FTNST
         FST.FontSize = FTSZST
         FTS.Append(FST)
+        FTS.Count = FTS.ChildElements.Count
 
         'Set Fills
         Dim FLS As New Fills()
