@@ -19,9 +19,10 @@ Public Class PdfExport
         ' An empty or missing folder stops the export before any download starts.
         If tmp_pth.Trim = "" OrElse Not IO.Directory.Exists(tmp_pth) Then MsgBox("folder not found!") : Return
 
+        Dim tmp_n As Integer = 0
         For Each pm As SipPatentMember In pat
             ' Nothing entries are skipped, so they never get a downloader.
-            If Not pm Is Nothing Then tmp_pDn.StartDownload(pm, tmp_pth)
+            If Not pm Is Nothing Then tmp_pDn.StartDownload(pm, tmp_pth) : tmp_n += 1
         Next
 
         tmp_d.Text = "PDF export"
@@ -30,9 +31,9 @@ Public Class PdfExport
         ' thread loops.
         Application.DoEvents()
 
-        Do Until tmp_pDn.GetCount >= pat.Count - 1 Or tmp_d.Cancelled
-            tmp_d.lblMsg.Text = "export: " & tmp_pDn.GetCount & "/" & pat.Count - 1 & vbCrLf & "failed: " & tmp_pDn.GetFailedCount
-            tmp_d.SetProgress(CInt((tmp_pDn.GetCount * 100) / pat.Count - 1))
+        Do Until tmp_pDn.GetCount >= tmp_n Or tmp_d.Cancelled
+            tmp_d.lblMsg.Text = "export: " & tmp_pDn.GetCount & "/" & tmp_n & vbCrLf & "failed: " & tmp_pDn.GetFailedCount
+            tmp_d.SetProgress(CInt((tmp_pDn.GetCount * 100) / tmp_n))
             Application.DoEvents()
             Threading.Thread.Sleep(1000)
         Loop
@@ -67,7 +68,7 @@ Public Class PdfExport
             If IO.Directory.Exists(lastPth) Then ofd.SelectedPath = lastPth
         End If
 
-        ofd.ShowDialog()
+        If ofd.ShowDialog() <> DialogResult.OK Then Return ""
 
         Return ofd.SelectedPath
     End Function
