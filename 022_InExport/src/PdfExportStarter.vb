@@ -19,6 +19,8 @@ Public Class PdfExportStarter
             isRunning = False
         Catch ex As Exception
             IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
+        Finally
+            isRunning = False
         End Try
     End Sub
 
