@@ -53,6 +53,7 @@ Public Class Itf
     End Function
 
     Function GetFieldList(ByVal inDbPath As String, ByRef listCount As Long) As String(,)
+        CheckInitDone()
         GetFieldList = addFld.GetList(user.Id, listCount)
     End Function
 
@@ -142,11 +143,13 @@ Public Class Itf
 
         Dim cnMain As New Connector
         cnMain.Connect(inDbPath)
-        ' False matches the flag GetUpdateXMLRequest reads, so the next field request starts from
-        ' the lowest date. The URL date read with True is not reset here.
-        addFld.SetLastDownloadDate(cnMain, New Date(1899, 1, 1), False)
-
-        cnMain.Close()
+        Try
+            ' False matches the flag GetUpdateXMLRequest reads, so the next field request starts from
+            ' the lowest date. The URL date read with True is not reset here.
+            addFld.SetLastDownloadDate(cnMain, New Date(1899, 1, 1), False)
+        Finally
+            cnMain.Close()
+        End Try
     End Sub
 
     ''' <summary>
