@@ -409,14 +409,16 @@ Public Class frmHistory
         Dim borderColor As Color = Color.Gray
         ' This draws a gray 1-pixel frame 2 pixels outside the borderless text box and fills the
         ' gap with the box's back color.
-        e.Graphics.DrawRectangle(New Pen(borderColor), txtValue.Left - 2, txtValue.Top - 2, txtValue.Width + 3, txtValue.Height + 3)
-        e.Graphics.DrawRectangle(New Pen(txtValue.BackColor), txtValue.Left - 1, txtValue.Top - 1, txtValue.Width + 1, txtValue.Height + 1)
+        Using borderPen As New Pen(borderColor), backPen As New Pen(txtValue.BackColor), backBrush As New SolidBrush(BackColor)
+        e.Graphics.DrawRectangle(borderPen, txtValue.Left - 2, txtValue.Top - 2, txtValue.Width + 3, txtValue.Height + 3)
+        e.Graphics.DrawRectangle(backPen, txtValue.Left - 1, txtValue.Top - 1, txtValue.Width + 1, txtValue.Height + 1)
         ' The outer corner pixels are painted in the form color, and the inner corners in DimGray,
         ' to soften the corners.
-        e.Graphics.FillRectangle(New SolidBrush(BackColor), txtValue.Left - 2, txtValue.Top - 2, 1, 1)
-        e.Graphics.FillRectangle(New SolidBrush(BackColor), txtValue.Left + txtValue.Width + 1, txtValue.Top - 2, 1, 1)
-        e.Graphics.FillRectangle(New SolidBrush(BackColor), txtValue.Left + txtValue.Width + 1, txtValue.Top + txtValue.Height + 1, 1, 1)
-        e.Graphics.FillRectangle(New SolidBrush(BackColor), txtValue.Left - 2, txtValue.Top + txtValue.Height + 1, 1, 1)
+        e.Graphics.FillRectangle(backBrush, txtValue.Left - 2, txtValue.Top - 2, 1, 1)
+        e.Graphics.FillRectangle(backBrush, txtValue.Left + txtValue.Width + 1, txtValue.Top - 2, 1, 1)
+        e.Graphics.FillRectangle(backBrush, txtValue.Left + txtValue.Width + 1, txtValue.Top + txtValue.Height + 1, 1, 1)
+        e.Graphics.FillRectangle(backBrush, txtValue.Left - 2, txtValue.Top + txtValue.Height + 1, 1, 1)
+        End Using
 
         e.Graphics.FillRectangle(Brushes.DimGray, txtValue.Left - 1, txtValue.Top - 1, 1, 1)
         e.Graphics.FillRectangle(Brushes.DimGray, txtValue.Left + txtValue.Width, txtValue.Top - 1, 1, 1)
@@ -432,10 +434,12 @@ Public Class frmHistory
     End Sub
 
     Private Sub frmHistory_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Closing is cancelled and the form is hidden instead, so the caller can still read isOk
+        ' Closing by the user is cancelled and the form is hidden instead, so the caller can still read isOk
         ' and SelectedValue.
-        e.Cancel = True
-        Hide()
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            Hide()
+        End If
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
