@@ -51,6 +51,7 @@ Public Class FileIPCData
             If err IsNot Nothing Then
                 MsgBox(err.Message)
             End If
+            Exit Sub
         End If
 
         For i As Integer = 1 To 2
@@ -634,23 +635,26 @@ Public Class FileIPCData
         ReDim bte(-1)
         ' The stream Position is shared, so the seek and read must happen under the mutex.
         IxsaLix.Threading.Thread.LockThread(meMutex)
-        If meFileStream Is Nothing AndAlso OpenFileStream() = False Then Return bte
+        Try
+            If meFileStream Is Nothing AndAlso OpenFileStream() = False Then Return bte
 
-        If bteCnt = -1 Then
-            'read one byte to get the byte count
-            ReDim Preserve bte(0)
+            If bteCnt = -1 Then
+                'read one byte to get the byte count
+                ReDim Preserve bte(0)
+                meFileStream.Position = pos
+                meFileStream.Read(bte, 0, 1)
+                bteCnt = Convert.ToInt32(bte(0))
+                outLen = bteCnt
+                pos += 1
+            End If
+
+            'save the read bytes
+            ReDim Preserve bte(bteCnt - 1)
             meFileStream.Position = pos
-            meFileStream.Read(bte, 0, 1)
-            bteCnt = Convert.ToInt32(bte(0))
-            outLen = bteCnt
-            pos += 1
-        End If
-
-        'save the read bytes
-        ReDim Preserve bte(bteCnt - 1)
-        meFileStream.Position = pos
-        meFileStream.Read(bte, 0, bteCnt)
-        IxsaLix.Threading.Thread.ReleaseThread(meMutex)
+            meFileStream.Read(bte, 0, bteCnt)
+        Finally
+            IxsaLix.Threading.Thread.ReleaseThread(meMutex)
+        End Try
         Return bte
     End Function
 
