@@ -146,12 +146,12 @@ Public Class IPCItem
       If ((Me.Type And IPCItemType.IPC) = IPCItemType.IPC) Then
         Dim nr As New System.Text.StringBuilder("")
         nr.Append(Me.C1)
-        nr.Append(FillWithZeros(Me.C2.ToString, 2, True))
-        nr.Append(Me.C3)
+        If Me.C2 <> -1 Then nr.Append(FillWithZeros(Me.C2.ToString, 2, True))
+        nr.Append(ReturnEmptyIfNull(Me.C3))
         ' C4 is padded on the left to four digits and C5 on the right to six. Example: C4=5, C5=10
         ' gives "0005100000".
-        nr.Append(FillWithZeros(Me.C4, 4, True))
-        nr.Append(FillWithZeros(Me.C5, 6, False))
+        If Me.C4 <> -1 Then nr.Append(FillWithZeros(Me.C4, 4, True))
+        If Me.C5 <> -1 Then nr.Append(FillWithZeros(Me.C5, 6, False))
 
         Dim link As String = depatisLink
         link = link.Replace("%DEPATISNO%", nr.ToString)
