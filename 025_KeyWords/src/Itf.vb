@@ -153,7 +153,9 @@ Public Class Itf
     End Sub
     Public Shared Sub HideDialog()
         Try
-            m_dlg.Hide()
+            If Not (m_dlg Is Nothing) Then
+                m_dlg.Hide()
+            End If
         Catch ex As Exception
             IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
             ShowError(ex)
