@@ -149,7 +149,7 @@ Public Class ManageStopWordDialog
         For Each row As StopWordRow In rows
 
             stw = row.Stw
-            WordList.Default.RemoveStopword(stw)
+            m_list.RemoveStopword(stw)
             row.Remove()
         Next
 
