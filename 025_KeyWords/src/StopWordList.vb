@@ -167,18 +167,18 @@ Public Class StopWordList
             End If
         Next
 
+        RefreshExternalCheckBoxes(newLngDict)
+
         ' With show-all off, only stop words whose language is enabled are kept.
         If Not m_showAllLng Then
             Dim delSWToShow As List(Of Stopword) = New List(Of Stopword)
             For Each sw As Stopword In delSWList
-                If m_lngFilter.ContainsKey(sw.Lng) AndAlso m_lngFilter(sw.Lng) Then
+                If sw.Lng IsNot Nothing AndAlso m_lngFilter.ContainsKey(sw.Lng) AndAlso m_lngFilter(sw.Lng) Then
                     delSWToShow.Add(sw)
                 End If
             Next
             delSWList = delSWToShow
         End If
-
-        RefreshExternalCheckBoxes(newLngDict)
 
         InitList(delSWList.ToArray())
     End Sub
