@@ -89,11 +89,12 @@ Public Class SubWordList
     End Property
 
     ''' <summary>
-    ''' Appends to m_swList without clearing it, so loading twice duplicates every word.
+    ''' Clears m_swList and fills it from the file, so loading twice does not duplicate words.
     ''' </summary>
     Public Overrides Sub Load()
         Dim xml As String = System.IO.File.ReadAllText(m_fileName, System.Text.Encoding.UTF8)
         Dim xmlMan As New Manager(xml)
+        m_swList.Clear()
         If xmlMan.SetTable("info") Then
             m_name = xmlMan.ValStr("name")
             m_isMixed = xmlMan.ValBool("isMix")
