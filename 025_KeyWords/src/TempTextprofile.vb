@@ -47,7 +47,7 @@ Public Class TempTextprofile
             For j As Integer = i + 1 To keys.Length - 1
                 If keys(i).Length > keys(j).Length Then
                     If keys(i).Contains(keys(j)) Then
-                        MergeWords(m_dict(keys(j)), m_dict(keys(i)))
+                        MergeWords(m_dict(keys(i)), m_dict(keys(j)))
                     End If
                 ElseIf keys(i).Length < keys(j).Length Then
                     If keys(j).Contains(keys(i)) Then
