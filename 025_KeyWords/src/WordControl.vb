@@ -78,6 +78,7 @@ Public Class WordControl
         End Get
         Set(value As Boolean)
             m_detailview = value
+            SetSizeScroll()
             Invalidate()
         End Set
     End Property
@@ -136,6 +137,7 @@ Public Class WordControl
         End Get
         Set(value As Boolean)
             m_showWeightBar = value
+            Invalidate()
         End Set
     End Property
 
@@ -321,24 +323,30 @@ Public Class WordControl
 
             End If
             Dim col As Color = GetForeColor(w)
-            e.Graphics.DrawString(w.WordMaxLen(m_maxWordLen), font, New SolidBrush(col), m_offset + w.IdentSpacing, zeile + wordVersioncorr)
+            Using colBrush As New SolidBrush(col)
+                e.Graphics.DrawString(w.WordMaxLen(m_maxWordLen), font, colBrush, m_offset + w.IdentSpacing, zeile + wordVersioncorr)
+            End Using
             If size.Width + w.IdentSpacing > maxwidth Then
                 maxwidth = size.Width + w.IdentSpacing
             End If
             zeile += RowHeight + RowSpace
 
         Next
+        bkbrush.Dispose()
+        bkbrushodd.Dispose()
         ' The widest word plus a 5 px gap becomes the start of the next column.
         m_wordsize = maxwidth + 5
         zeile = m_rowoffset
         For Each w As Word In m_words
             Dim col As Color = GetForeColor(w)
             Dim backcolor As Color = GetBackColor(w)
+            Dim rowBrush As New SolidBrush(col)
             If Me.m_selectedItems(w) Then
                 ' Alpha 100 white lightens the selected row without hiding its stripe.
                 Dim selBrush As Brush = New SolidBrush(Color.FromArgb(100, Color.White))
                 e.Graphics.FillRectangle(selBrush, m_offset, zeile, RowWidth, RowHeight)
                 e.Graphics.DrawRectangle(Pens.Black, m_offset, zeile, RowWidth, RowHeight)
+                selBrush.Dispose()
             End If
             If ShowVersions Then
                 Dim s As String = w.VersionStr
@@ -346,15 +354,16 @@ Public Class WordControl
                 ' The version line is bottom-aligned, keeping the same wordVersioncorr margin as
                 ' the word's top margin.
                 e.Graphics.DrawString(s, Font,
-                                      New SolidBrush(col), m_offset + w.IdentSpacing,
+                                      rowBrush, m_offset + w.IdentSpacing,
                                       zeile + RowHeight - (e.Graphics.MeasureString(s, Font).Height + wordVersioncorr),
                                       sf)
+                sf.Dispose()
             End If
             If ShowCount Then
-                e.Graphics.DrawString(w.WordCount.ToString, Font, New SolidBrush(col), CountPosX, zeile + wordVersioncorr)
+                e.Graphics.DrawString(w.WordCount.ToString, Font, rowBrush, CountPosX, zeile + wordVersioncorr)
             End If
             If ShowScore Then
-                e.Graphics.DrawString(w.Score.ToString, Font, New SolidBrush(col), ScorePosX, zeile + wordVersioncorr)
+                e.Graphics.DrawString(w.Score.ToString, Font, rowBrush, ScorePosX, zeile + wordVersioncorr)
             End If
 
             Dim backbrush As New SolidBrush(backcolor)
@@ -376,6 +385,8 @@ Public Class WordControl
                 End If
                 e.Graphics.FillRectangle(backbrush, brec)
             End If
+            backbrush.Dispose()
+            rowBrush.Dispose()
             zeile += RowHeight + RowSpace
         Next
     End Sub
