@@ -915,8 +915,9 @@ Partial Public Class WordCountDialog
 
     Private Sub OptionsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptionsToolStripMenuItem.Click
         Try
-            Dim dlg As New KeyWordOptionsDialog(Me)
-            dlg.ShowDialog()
+            Using dlg As New KeyWordOptionsDialog(Me)
+                dlg.ShowDialog()
+            End Using
             ' Rebuilt after the dialog closes, whatever button closed it.
             CreateNewTextProfile()
         Catch ex As Exception
