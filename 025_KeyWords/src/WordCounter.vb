@@ -138,10 +138,12 @@ Public Class WordCounter
         For Each word As String In arr
             Dim originVersion As String = word
 
-            ' The length test runs on the raw token, before lower-casing and trimming.
+            ' The length test runs on the raw token, before lower-casing and trimming, and again
+            ' on the trimmed word.
             If IsNullOrWhitespace(word) Then Continue For
             Tolower(word)
             TrimWord(word)
+            If IsNullOrWhitespace(word) Then Continue For
 
             If swCache.IsStopword(word) Then Continue For
 
