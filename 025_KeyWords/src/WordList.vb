@@ -168,7 +168,9 @@ Public Class WordList
   End Sub
 
   Public Sub SaveProjectListAs(ByVal fileName As String)
-    ProjectList.FileName = OpenSwDlg(ProjectList.FileName)
+    fileName = SaveSwDlg(ProjectList.FileName)
+    If String.IsNullOrEmpty(fileName) Then Return
+    ProjectList.FileName = fileName
     If ProjectList.CanSave() = False Then
       Return
     End If
