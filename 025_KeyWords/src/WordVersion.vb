@@ -58,8 +58,10 @@ Public Class WordVersionSorter
     Public Function Compare(ByVal x As WordVersion, ByVal y As WordVersion) As Integer Implements System.Collections.Generic.IComparer(Of WordVersion).Compare
         If x.Count > y.Count Then
             Return -1
-        Else
+        ElseIf x.Count < y.Count Then
             Return 1
+        Else
+            Return 0
         End If
     End Function
 End Class
