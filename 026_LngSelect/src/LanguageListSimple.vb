@@ -44,23 +44,29 @@ Public Class LanguageListSimple
             m_lngDict = New Dictionary(Of Long, String)
             m_lng = lng
 
-            Dim rs As IxsaLix.Data.Database.RecordSet = db.GetRecordSet(sql)
+            Dim rs As IxsaLix.Data.Database.RecordSet = Nothing
+            Try
+                rs = db.GetRecordSet(sql)
 
-            While (rs.ReadNext())
-                Dim key As Long = rs.ValNum("id")
-                Dim text As String = rs.ValStr("val")
+                While (rs.ReadNext())
+                    Dim key As Long = rs.ValNum("id")
+                    Dim text As String = rs.ValStr("val")
 
-                ' If an ID appears twice, the last row read wins.
-                If m_lngDict.ContainsKey(key) Then
-                    m_lngDict(key) = text
-                Else
-                    m_lngDict.Add(key, text)
+                    ' If an ID appears twice, the last row read wins.
+                    If m_lngDict.ContainsKey(key) Then
+                        m_lngDict(key) = text
+                    Else
+                        m_lngDict.Add(key, text)
+                    End If
+
+                End While
+
+            Finally
+                If rs IsNot Nothing Then
+                    rs.Close()
                 End If
-
-            End While
-
-            rs.Close()
-            db.Close()
+                db.Close()
+            End Try
 
         End If
 
