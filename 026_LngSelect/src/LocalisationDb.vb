@@ -88,8 +88,14 @@ Public Class LocalisationDb
     ''' </summary>
     Public Shared Sub Load(ByVal dbPath As String)
         If m_lngList Is Nothing Then
-            m_lngList = New LanguageListSimple()
-            m_lngList.Load(dbPath, INavOptions.ExtendedInterface.Default.Language)
+            Try
+                m_lngList = New LanguageListSimple()
+                m_lngList.Load(dbPath, INavOptions.ExtendedInterface.Default.Language)
+            Catch
+                ' Resetting to Nothing makes the next call retry the load.
+                m_lngList = Nothing
+                Throw
+            End Try
         End If
     End Sub
 
