@@ -68,7 +68,11 @@ Public Class Itf
       Do While meDownloadQueue.MemList.MemberParameterHasStatus(mem, opt, DownloadParameterStatus.Ready) = False
         Threading.Thread.Sleep(200)
       Loop
-      RaiseEvent DownloadReady(meDownloadQueue.MemList.GetMemberList(mem, meCancelList), opt)
+      Dim cancelSnapshot As Dictionary(Of Integer, Integer)
+      SyncLock Me
+        cancelSnapshot = New Dictionary(Of Integer, Integer)(meCancelList)
+      End SyncLock
+      RaiseEvent DownloadReady(meDownloadQueue.MemList.GetMemberList(mem, cancelSnapshot), opt)
     Catch ex As Exception
       ' On an error the failure is reported and DownloadReady is not raised for this request.
       IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
