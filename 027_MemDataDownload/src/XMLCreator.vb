@@ -91,6 +91,7 @@ Public Class XMLCreator
         AddTab("bibLst", x, bibLst)
         AddTab("cmtLst", x, cmtLst)
         AddTab("sgtRefLst", x, sgtRefLst)
+        AddTab("docCmtLst", x, docCmtLst)
         Return x.Source
     End Function
 
