@@ -62,6 +62,7 @@ Public Class ClientInterface
         xmlEncStr = tool.ComprssStrng(xmlEncStr)
         xmlEncStr = crypt.Encrypt(xmlEncStr, sessn, remObj, errMsg)
         If xmlEncStr = "-1" Then
+            retCode = -1
             Return "Init failed"
         End If
         If errMsg <> ("") Then
@@ -99,6 +100,7 @@ Public Class ClientInterface
                 cnt += 1
                 Log.SvrLog.Wrte("RETURN procNo: " & procNo.ToString & " retCode: " & reVal & " xml(crypted): " & xmlEncStr)
                 If reVal = -1 Or reVal = -4 Then
+                    cntNot0 += 1
                     If reVal = -4 Then
                         sessn.EmptySnStr()
                     End If
@@ -286,7 +288,7 @@ Public Class ClientInterface
             retCode = -1
             Return ("unable to get SessionString: " & errMsg)
         End If
-        Do Until reVal = 1 Or i >= timeWait
+        Do Until reVal = 1 Or i >= tries
             reVal = remObj.SyncRequest(typStr, xmlRetStr, procNo, retCode, errMsg, snStr)
             If reVal = 0 Then
                 Threading.Thread.Sleep(timeWait * 1000)
