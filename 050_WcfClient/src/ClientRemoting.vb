@@ -26,7 +26,12 @@ Public Class ClientRemoting
 
             If getInternRemObj Then
                 remObj = remObjIntern
-                svrUri = GetSvrUri("HostnameIntern", "PortIntern", "", "")
+                Try
+                    svrUri = GetSvrUri("HostnameIntern", "PortIntern", "", "")
+                Catch exc As Exception
+                    Log.SvrLog.Wrte("unable to read server address: " & exc.Message)
+                    Return Nothing
+                End Try
             Else
                 remObj = ClientRemoting.remObj
                 svrUri = GetSvrUri("Hostname", "Port", iniDef.GetSvrAdr, iniDef.GetPortNmbr)
