@@ -46,7 +46,14 @@ Public Class Cryption
             ' The new pair is saved before the server call, so it persists even when the session
             ' request fails.
             If pubKeyClient = "" Or pvtKeyClient = "" Or sessn.snStr = "" Then
-                CrteKeyPair(pubKeyClient, pvtKeyClient)
+                Dim newPubKey As String = ""
+                Dim newPvtKey As String = ""
+                CrteKeyPair(newPubKey, newPvtKey)
+                If newPubKey = "" Or newPvtKey = "" Then
+                    Return "unable to create client key pair"
+                End If
+                pubKeyClient = newPubKey
+                pvtKeyClient = newPvtKey
                 mstt.SvePubKeyClient(pubKeyClient)
                 mstt.SvePvtKeyClient(pvtKeyClient)
                 Try
