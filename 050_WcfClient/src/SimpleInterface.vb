@@ -38,6 +38,7 @@ Imports IxsaLix
     ''' where state "0" means pending and "1" means answered.
     ''' </summary>
     Private Shared reqLst As ArrayList
+    Private Shared ReadOnly reqLstLock As New Object
     Private svrMsgComp As ClientInterface = Nothing
     Private wndCancelDialog As ServerErrorDialog = Nothing
     Private thCncl As System.Threading.Thread = Nothing
@@ -206,13 +207,15 @@ Imports IxsaLix
         Dim xmlRetId As Long = 0
 
 
-        If reqLst Is Nothing Then reqLst = New ArrayList
+        SyncLock reqLstLock
+            If reqLst Is Nothing Then reqLst = New ArrayList
 
-        ' Lösche liste wenn anmelden aufgerufen wird
-        If procNo = 50 Then
-            ' reqLst is Shared, so this empties the cache for every instance.
-            reqLst.Clear()
-        End If
+            ' Lösche liste wenn anmelden aufgerufen wird
+            If procNo = 50 Then
+                ' reqLst is Shared, so this empties the cache for every instance.
+                reqLst.Clear()
+            End If
+        End SyncLock
 
         ' Wenn procNo 119 / 120 in der Liste gefunden wird
         ' liefere Rückmeldung sofort zurück (egal ob noch nicht beantwortet)
@@ -220,48 +223,52 @@ Imports IxsaLix
             Or procNo = 120) _
             And force2LoadFromSvr = False Then
 
-            Try
+            SyncLock reqLstLock
+                Try
 
-                ' Scans from oldest to newest. The first answered entry whose text starts with
-                ' "1|procNo|inXML" is used.
-                While xmlIndxItm <= reqLst.Count - 1
-                    If reqLst(xmlIndxItm).ToString.StartsWith("1|" & CStr(procNo) & "|" & inXML) Then
-                        GetReqLstValues(reqLst, xmlIndxItm, xmlRetProcNo, xmlProcStr, xmlOutput, xmlRetId)
-                        If xmlOutput.ToString <> "" Then
+                    ' Scans from oldest to newest. The first answered entry whose text starts with
+                    ' "1|procNo|inXML|" is used.
+                    While xmlIndxItm <= reqLst.Count - 1
+                        If reqLst(xmlIndxItm).ToString.StartsWith("1|" & CStr(procNo) & "|" & inXML & "|") Then
+                            GetReqLstValues(reqLst, xmlIndxItm, xmlRetProcNo, xmlProcStr, xmlOutput, xmlRetId)
+                            If xmlOutput.ToString <> "" And xmlRetId = 0 Then
 
-                            outResult = xmlOutput
-                            outRetId = xmlRetId
+                                outResult = xmlOutput
+                                outRetId = xmlRetId
 
-                            Return True
+                                Return True
 
+                            Else
+                                ' Moving the index past the end stops the scan. An answered entry
+                                ' with an empty result or a nonzero id is not served from the
+                                ' cache, so the request goes to the server.
+                                xmlIndxItm = reqLst.Count + 1
+                            End If
                         Else
-                            ' Moving the index past the end stops the scan. An answered entry
-                            ' with an empty result is not served from the cache, so the
-                            ' request goes to the server.
-                            xmlIndxItm = reqLst.Count + 1
+                            xmlIndxItm = xmlIndxItm + 1
                         End If
-                    Else
-                        xmlIndxItm = xmlIndxItm + 1
-                    End If
-                End While
+                    End While
 
-            Catch ex As Exception
-                ' Any error while reading the cache returns False without calling the server.
-                Return False
-            End Try
+                Catch ex As Exception
+                    ' Any error while reading the cache returns False without calling the server.
+                    Return False
+                End Try
 
-            ' The request is recorded as pending. Its result and id fields hold the values the
-            ' caller passed in until the answer is written back.
-            reqLst.Add("0|" + CStr(procNo) + "|" + inXML + "|" + outResult + "|" + CStr(outRetId))
+                ' The request is recorded as pending. Its result and id fields hold the values the
+                ' caller passed in until the answer is written back.
+                reqLst.Add("0|" + CStr(procNo) + "|" + inXML + "|" + outResult + "|" + CStr(outRetId))
 
-            ' At most one entry is added per call, so removing one keeps the count at 8.
-            ' Example: the 9th Add drops index 0 and leaves 8 entries.
-            If reqLst.Count > reqsCount Then
-                reqLst.RemoveAt(0)
-            End If
+                ' At most one entry is added per call, so removing one keeps the count at 8.
+                ' Example: the 9th Add drops index 0 and leaves 8 entries.
+                If reqLst.Count > reqsCount Then
+                    reqLst.RemoveAt(0)
+                End If
+            End SyncLock
 
-            ' Only one request per instance reaches the server call at a time.
+            ' Only one request per instance reaches the server call at a time, and the shared
+            ' list is read and changed only under the shared lock, always taken after Me.
             SyncLock Me
+            SyncLock reqLstLock
 
                 xmlIndxItm = 0
 
@@ -303,6 +310,12 @@ Imports IxsaLix
                                 Return retBool
 
                             Else
+                                Dim answIndx As Integer = GetReqLstValNewestIndx(reqLst, "1|" + CStr(procNo) + "|" + inXML + "|")
+                                If answIndx <> -1 AndAlso GetReqLstValues(reqLst, answIndx, xmlRetProcNo, xmlProcStr, xmlOutput, xmlRetId) AndAlso xmlOutput <> "" Then
+                                    outResult = xmlOutput
+                                    outRetId = xmlRetId
+                                    retBool = (xmlRetId = 0)
+                                End If
                                 Return retBool
 
                             End If
@@ -315,6 +328,7 @@ Imports IxsaLix
                     Return False
                 End Try
 
+            End SyncLock
             End SyncLock
 
             Return retBool
@@ -352,10 +366,11 @@ Imports IxsaLix
 
             If reqLstItm.Length <> 5 Then
                 ' A "|" inside the XML or result gives more than five fields. That empties the
-                ' whole cache, but parsing continues on the fields already split.
+                ' whole cache, and the entry is not parsed.
                 If reqLstItm.Length > 5 Then ' Falls xml einen string "|" enthält
                     reqLst.Clear()
                 End If
+                Return False
             End If
 
             procNo = Convert.ToInt32(reqLstItm(1))
@@ -545,6 +560,7 @@ Imports IxsaLix
 
         Catch ex As System.Threading.ThreadAbortException
         Catch ex2 As Exception
+            outRetId = -9009
         End Try
 
         ' Reached only after an exception, which returns an empty result.
