@@ -269,7 +269,12 @@ Imports IxsaLix.Types
             memoryStream.Position = 0
 
             Using gZipStream As New System.IO.Compression.GZipStream(memoryStream, System.IO.Compression.CompressionMode.Decompress)
-                gZipStream.Read(buffer, 0, buffer.Length)
+                Dim totalRead As Integer = 0
+                Dim bytesRead As Integer
+                Do
+                    bytesRead = gZipStream.Read(buffer, totalRead, buffer.Length - totalRead)
+                    totalRead += bytesRead
+                Loop While bytesRead > 0 AndAlso totalRead < buffer.Length
             End Using
 
             Return Encoding.UTF8.GetString(buffer)
