@@ -92,7 +92,7 @@ Public Class FrmPermissionManager
         m_pmstypes.Add(New PermissionType(pmsMask, LngSelect.LocalisationDb.GetLng(pmsLngId), True))
     End Sub
     Public Sub AddPmsType(ByVal pmsMask As Integer, ByVal text As String, ByVal pmsincr As Boolean)
-        m_pmstypes.Add(New PermissionType(pmsMask, text, True))
+        m_pmstypes.Add(New PermissionType(pmsMask, text, pmsincr))
     End Sub
 
     Public Sub BeginUpdate()
