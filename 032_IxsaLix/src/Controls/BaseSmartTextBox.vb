@@ -185,7 +185,7 @@ Public Class BaseSmartTextBox
         controlDown = e.Control
 
         ' Modifier keys alone leave the list open. controlDown is still recorded above.
-        If e.KeyCode = Keys.Shift Or e.KeyCode = Keys.ShiftKey Or e.KeyCode = Keys.Alt Or e.KeyCode = Keys.Control Or e.KeyCode = Keys.ControlKey Then
+        If e.KeyCode = Keys.Shift Or e.KeyCode = Keys.ShiftKey Or e.KeyCode = Keys.Alt Or e.KeyCode = Keys.Menu Or e.KeyCode = Keys.Control Or e.KeyCode = Keys.ControlKey Then
             Return
         End If
 
@@ -300,13 +300,13 @@ Public Class BaseSmartTextBox
     Protected Sub ShowDropDownAsync(ByVal inText As Object)
 
         Try
-            If dropDownList.InvokeRequired Then
+            If Me.InvokeRequired Then
                 Dim d As New OneParameterHandler(AddressOf ShowDropDown)
                 ' GetDropDownItems runs here on the worker thread, before Invoke. Only
                 ' ShowDropDown is marshalled to the UI thread, so overrides of GetDropDownItems
                 ' must not touch controls. The array is wrapped in Object() so Invoke passes it as
                 ' one argument instead of spreading it.
-                dropDownList.Invoke(d, New Object() {GetDropDownItems(inText)})
+                Me.Invoke(d, New Object() {GetDropDownItems(inText)})
             Else
                 ShowDropDown(GetDropDownItems(inText))
             End If
