@@ -45,6 +45,9 @@ Public Class ToolStripButton
     ''' </summary>
     Protected Overrides Sub OnParentChanged(ByVal oldParent As ToolStrip, ByVal newParent As ToolStrip)
         MyBase.OnParentChanged(oldParent, newParent)
+        If oldParent IsNot Nothing Then
+            RemoveHandler oldParent.Paint, AddressOf Me.MeParent_Paint
+        End If
         If newParent IsNot Nothing Then
             AddHandler newParent.Paint, AddressOf Me.MeParent_Paint
         End If
@@ -102,28 +105,40 @@ Public Class ToolStripButtonControl
     Public Shared Sub DrawToolStripBorder(ctrl As SipSimpleButton, g As Graphics, isDown As Boolean, isHover As Boolean, isForToolStrip As Boolean)
         If isDown Then
             If ctrl.ColorStyle = ColorStyle.blue Then
-                g.DrawRectangle(New Pen(Color.FromArgb(132, 163, 187)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
-                g.DrawRectangle(New Pen(Color.FromArgb(170, 206, 225)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                Using p1 As New Pen(Color.FromArgb(132, 163, 187)), p2 As New Pen(Color.FromArgb(170, 206, 225))
+                    g.DrawRectangle(p1, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                    g.DrawRectangle(p2, 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                End Using
             ElseIf ctrl.ColorStyle = ColorStyle.red Then
-                g.DrawRectangle(New Pen(Color.FromArgb(255, 140, 80)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
-                g.DrawRectangle(New Pen(Color.FromArgb(255, 157, 120)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                Using p1 As New Pen(Color.FromArgb(255, 140, 80)), p2 As New Pen(Color.FromArgb(255, 157, 120))
+                    g.DrawRectangle(p1, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                    g.DrawRectangle(p2, 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                End Using
             ElseIf ctrl.ColorStyle = ColorStyle.green Then
-                g.DrawRectangle(New Pen(Color.FromArgb(0, 191, 20)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
-                g.DrawRectangle(New Pen(Color.FromArgb(0, 255, 60)), 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                Using p1 As New Pen(Color.FromArgb(0, 191, 20)), p2 As New Pen(Color.FromArgb(0, 255, 60))
+                    g.DrawRectangle(p1, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                    g.DrawRectangle(p2, 1, 1, ctrl.Width - 3, ctrl.Height - 3)
+                End Using
             End If
 
         ElseIf isHover Then
             If ctrl.ColorStyle = ColorStyle.blue Then
-                g.DrawRectangle(New Pen(Color.FromArgb(72, 215, 251)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                Using p1 As New Pen(Color.FromArgb(72, 215, 251))
+                    g.DrawRectangle(p1, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                End Using
             ElseIf ctrl.ColorStyle = ColorStyle.red Then
-                g.DrawRectangle(New Pen(Color.FromArgb(255, 140, 80)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                Using p1 As New Pen(Color.FromArgb(255, 140, 80))
+                    g.DrawRectangle(p1, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                End Using
             ElseIf ctrl.ColorStyle = ColorStyle.green Then
-                g.DrawRectangle(New Pen(Color.FromArgb(0, 191, 20)), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                Using p1 As New Pen(Color.FromArgb(0, 191, 20))
+                    g.DrawRectangle(p1, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+                End Using
             End If
 
         ElseIf Not isForToolStrip Then
 
-            g.DrawRectangle(New Pen(Color.Gray), 0, 0, ctrl.Width - 1, ctrl.Height - 1)
+            g.DrawRectangle(Pens.Gray, 0, 0, ctrl.Width - 1, ctrl.Height - 1)
 
         End If
     End Sub
