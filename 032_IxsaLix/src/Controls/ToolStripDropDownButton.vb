@@ -205,9 +205,13 @@ Public Class ToolStripDropDownButtonControl
             Dim isHover As Boolean = mHover Or FixedMStat = Constants.MouseState.hover
 
             If isDown Then
-                g.FillRectangle(New SolidBrush(Constants.Colors.Menu.MDOWN), Me.ClientRectangle)
+                Using b As New SolidBrush(Constants.Colors.Menu.MDOWN)
+                    g.FillRectangle(b, Me.ClientRectangle)
+                End Using
             ElseIf isHover Then
-                g.FillRectangle(New SolidBrush(Constants.Colors.Menu.MHOVER), Me.ClientRectangle)
+                Using b As New SolidBrush(Constants.Colors.Menu.MHOVER)
+                    g.FillRectangle(b, Me.ClientRectangle)
+                End Using
             Else
                 Dim bColor As Color = Color.Transparent
                 If Not Me.Parent Is Nothing Then bColor = Me.Parent.BackColor
@@ -218,7 +222,9 @@ Public Class ToolStripDropDownButtonControl
 
                 ' In the designer the idle flat background is left unpainted.
                 If Not Me.DesignMode Then
-                    g.FillRectangle(New SolidBrush(bColor), Me.ClientRectangle)
+                    Using b As New SolidBrush(bColor)
+                        g.FillRectangle(b, Me.ClientRectangle)
+                    End Using
                 End If
             End If
 
