@@ -15,7 +15,12 @@ Public Class DataGridViewColumnFilter
     Public Sub Init(ByVal lst As DataGridView)
         mList = lst
 
+        Dim myOld(Me.Controls.Count - 1) As Control
+        Me.Controls.CopyTo(myOld, 0)
         Me.Controls.Clear()
+        For Each old As Control In myOld
+            old.Dispose()
+        Next
 
         For Each c As DataGridViewColumn In mList.Columns
             Dim myCtrl As Control = CreateCtrl(c)
@@ -143,7 +148,7 @@ Public Class DataGridViewColumnFilter
                     Dim myCtr As Control = Me.Controls(c.Index.ToString)
                     Dim myMatch As Boolean = True
                     If myCtr.Text.Length > 0 Then
-                        myMatch = r.Cells(c.Index).Value.ToString.ToLower.Contains(myCtr.Text.Trim.ToLower)
+                        myMatch = Convert.ToString(r.Cells(c.Index).Value).ToLower.Contains(myCtr.Text.Trim.ToLower)
                     End If
                     If myMatch = False Then
                         myShow = False
