@@ -54,14 +54,16 @@ Public Class ImageList
     ''' <remarks>The Image list instance is not the owner of the original object from which 
     ''' the images have come</remarks>
     Public Sub Clear()
-        mList.Clear()
+        SyncLock mList
+            mList.Clear()
+        End SyncLock
         RaiseEvent Cleared()
     End Sub
     Public Function ContainsKey(ByVal pos As Integer) As Boolean
         Return mList.ContainsKey(pos)
     End Function
     Public Sub Rotate(ByVal imgPos As Integer, ByVal rotation As RotateFlipType)
-        SyncLock Me
+        SyncLock mList
             mList(imgPos).RotateFlip(rotation)
         End SyncLock
     End Sub
@@ -73,7 +75,7 @@ Public Class ImageList
     End Function
     Public Function GetPage(ByVal pos As Integer, ByVal size As Size, ByVal bCreateThumbNail As Boolean) As Image
         Dim retImg As Image = Nothing
-        SyncLock Me
+        SyncLock mList
             If bCreateThumbNail Then
                 Dim maxSize As Integer = size.Width
                 Dim selImg As Image = mList(pos)
