@@ -49,7 +49,7 @@ Public Class MosaicView
         If Not pnlMosaic.Controls.ContainsKey(pos) Then
             pnlMosaic.Controls.Add(CreatePictureBox(pos))
         End If
-        Dim imgPic As PictureBox = pnlMosaic.Controls(pos)
+        Dim imgPic As PictureBox = pnlMosaic.Controls(pos.ToString)
         ' Also runs for an existing box, because Add raises ImageAdded when a position is
         ' replaced.
         imgPic.Image = Nothing
@@ -112,6 +112,9 @@ Public Class MosaicView
         UnselectAll()
         If pnlMosaic.Controls.ContainsKey(pos.ToString) Then
             pnlMosaic.Controls(pos.ToString).BackColor = mosImageActiveBackColor
+            If bRaiseEvent Then
+                RaiseEvent ActiveImageChanged(mImageList.GetPage(pos), pos)
+            End If
         End If
     End Sub
 
@@ -196,7 +199,7 @@ Public Class MosaicView
             SyncLock Me
                 ' Ends any running pass before starting a new one, so only one pass works on the
                 ' boxes.
-                StopAdjustImgQThread(1000)
+                StopAdjustImgQThread(0)
                 Dim thr As New System.Threading.Thread(AddressOf TH_DoAdjustImgQ)
                 thr.Start()
                 ' Held inside the lock so the new pass can set mMosImgQThAlive before another
@@ -213,7 +216,7 @@ Public Class MosaicView
             Dim selImg As Image = mImageList.GetPage(pic.Name, meMosaicImageSize)
             Try
                 ' Boxes are only changed on the UI thread; any failure ends the pass.
-                pic.Invoke(New TwoParameterHandler(AddressOf SetPicImage), pic, selImg)
+                pic.BeginInvoke(New TwoParameterHandler(AddressOf SetPicImage), pic, selImg)
             Catch exc As Exception
                 IxsaLix.Diagnostics.ErrorReporting.ReportError(exc)
                 Exit For
@@ -224,6 +227,7 @@ Public Class MosaicView
     End Sub
 
     Private Sub SetPicImage(ByVal pic As PictureBox, ByVal img As Image)
+        If pic.IsDisposed Then Return
         pic.Image = img
     End Sub
 
@@ -231,7 +235,7 @@ Public Class MosaicView
         Dim inTime As DateTime = DateTime.Now()
         mStopMosImgQTh = True
         ' Polls every 100 ms; msLimit of 0 or less waits with no limit. The stop flag is reset
-        ' even after a timeout.
+        ' only once the pass has ended.
         Do While (mMosImgQThAlive)
             System.Threading.Thread.Sleep(100)
             If msLimit > 0 Then
@@ -240,7 +244,7 @@ Public Class MosaicView
                 End If
             End If
         Loop
-        mStopMosImgQTh = False
+        If Not mMosImgQThAlive Then mStopMosImgQTh = False
     End Sub
 
 End Class
