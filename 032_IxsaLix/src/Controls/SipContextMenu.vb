@@ -49,14 +49,15 @@ Partial Public Class SipContextMenu
 
 
     ''' <summary>
-    ''' Space toggles every selected item in this menu's own Items and raises CheckClicked for it.
+    ''' Space toggles every selected checkable item in this menu's own Items and raises CheckClicked for it.
     ''' It is not passed to the base, so it does not activate the item.
     ''' </summary>
     Protected Overrides Sub OnKeyDown(e As System.Windows.Forms.KeyEventArgs)
         If e.KeyCode = Keys.Space Then
             For Each itm As ToolStripItem In Me.Items
-                If TypeOf itm Is ToolStripMenuItem AndAlso itm.Selected Then
+                If TypeOf itm Is ToolStripMenuItem AndAlso itm.Selected AndAlso IsCheckVisible(itm) Then
                     DirectCast(itm, ToolStripMenuItem).Checked = Not DirectCast(itm, ToolStripMenuItem).Checked
+                    SetRadioChecks(DirectCast(itm, ToolStripMenuItem))
                     RaiseEvent CheckClicked(itm, New ToolStripItemClickedEventArgs(itm))
                 End If
             Next
@@ -201,7 +202,9 @@ Partial Public Class SipContextMenu
         Dim itm As Object = sender
         Dim checkStyle = GetItemCheckStyle(itm)
         ' Overwrites the default rendering of the item area before any custom drawing.
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 240, 240, 240)), e.ClipRectangle)
+        Using bgBrush As New SolidBrush(Color.FromArgb(255, 240, 240, 240))
+            e.Graphics.FillRectangle(bgBrush, e.ClipRectangle)
+        End Using
 
         ' Separators get only the line; none of the text, check or image drawing applies to them.
         If IsSepItem(itm) Then
@@ -287,9 +290,11 @@ Partial Public Class SipContextMenu
         trackRect.Location = New Point(imgSpace + cursorX, itm.Height / 2 - 5)
         trackRect.Size = New Size(3, 10)
 
-        g.DrawRectangle(New Pen(drawColor), imgSpace, y, w, 4)
-        g.DrawString(itm.Value.ToString(), itm.Font, New SolidBrush(drawColor), x, h)
-        g.FillRectangle(New SolidBrush(drawColor), trackRect)
+        Using trackPen As New Pen(drawColor), trackBrush As New SolidBrush(drawColor)
+            g.DrawRectangle(trackPen, imgSpace, y, w, 4)
+            g.DrawString(itm.Value.ToString(), itm.Font, trackBrush, x, h)
+            g.FillRectangle(trackBrush, trackRect)
+        End Using
 
     End Sub
 
@@ -357,6 +362,7 @@ Partial Public Class SipContextMenu
         Dim x As Integer = 8
         Dim y As Integer
         Dim utStr As String
+        Dim sf As New StringFormat(StringFormatFlags.NoWrap)
 
 
         utStr = ConvertText(itm.Text)
@@ -364,7 +370,7 @@ Partial Public Class SipContextMenu
         textSize = g.MeasureString(utStr,
                                    itm.Font,
                                    Me.Size,
-                                   New StringFormat(StringFormatFlags.NoWrap),
+                                   sf,
                                    utStr.Length,
                                    1)
 
@@ -395,11 +401,11 @@ Partial Public Class SipContextMenu
             textSize = g.MeasureString(utStr,
                                        itm.Font,
                                        Me.Size,
-                                       New StringFormat(StringFormatFlags.NoWrap),
+                                       sf,
                                        utStr.Length,
                                        1)
             y = itm.Height / 2 - textSize.Height / 2
-            g.DrawString(utStr, itm.Font, New SolidBrush(itm.ForeColor), New Point(x, y - 1))
+            g.DrawString(utStr, itm.Font, itmBrush, New Point(x, y - 1))
             g.DrawLine(itmPen, (x + textSize.Width) - 3, ((y) + 1) + textSize.Height / 3, x + textSize.Width, ((y) + 1) + textSize.Height / 3)
             g.DrawLine(itmPen, x + textSize.Width, ((y) + 1) + textSize.Height / 3, x + textSize.Width, ((y) + 10) + textSize.Height / 3)
             g.DrawLine(itmPen, (x + textSize.Width) - 6, ((y) + 10) + textSize.Height / 3, x + textSize.Width, ((y) + 10) + textSize.Height / 3)
@@ -407,6 +413,11 @@ Partial Public Class SipContextMenu
             g.DrawLine(itmPen, (x + textSize.Width) - 6, ((y) + 10) + textSize.Height / 3, (x + textSize.Width) - 4, ((y) + 12) + textSize.Height / 3)
         Else
             g.DrawString(utStr, itm.Font, itmBrush, New Point(x, y))
+        End If
+        sf.Dispose()
+        If itm.Enabled Then
+            itmPen.Dispose()
+            itmBrush.Dispose()
         End If
 
     End Sub
@@ -429,9 +440,10 @@ Partial Public Class SipContextMenu
     End Sub
 
     Private Sub DrawRowBorder(g As Graphics, r As Rectangle)
-        Dim rowPen = New Pen(Color.FromArgb(244, 225, 100))
-        g.DrawLine(rowPen, 0, 0, r.Width, 0)
-        g.DrawLine(rowPen, 0, r.Height - 1, r.Width, r.Height - 1)
+        Using rowPen = New Pen(Color.FromArgb(244, 225, 100))
+            g.DrawLine(rowPen, 0, 0, r.Width, 0)
+            g.DrawLine(rowPen, 0, r.Height - 1, r.Width, r.Height - 1)
+        End Using
 
     End Sub
 
