@@ -111,7 +111,7 @@ Namespace Controls
             End Get
             Set(ByVal value As Image)
                 meImage = value
-                Me.DataGridView.InvalidateCell(Me)
+                Refresh()
             End Set
         End Property
 
@@ -200,14 +200,15 @@ Namespace Controls
 
             ' The item must have an Owner to get a Graphics from. Items in dropDownMenu have it as
             ' their owner.
-            Dim g As Graphics = itm.Owner.CreateGraphics
-            ' A 10000-pixel layout width with NoWrap measures the text as a single line.
-            Dim freeStringSpace As New SizeF(10000, 40)
-            Dim size As SizeF = g.MeasureString(itm.Text, itm.Font, freeStringSpace, _
-                                    New StringFormat(StringFormatFlags.NoWrap), _
-                                    itm.Text.Length, 1)
+            Using g As Graphics = itm.Owner.CreateGraphics, sf As New StringFormat(StringFormatFlags.NoWrap)
+                ' A 10000-pixel layout width with NoWrap measures the text as a single line.
+                Dim freeStringSpace As New SizeF(10000, 40)
+                Dim size As SizeF = g.MeasureString(itm.Text, itm.Font, freeStringSpace, _
+                                        sf, _
+                                        itm.Text.Length, 1)
 
-            maxWidth += size.Width
+                maxWidth += size.Width
+            End Using
 
             Return maxWidth
 
@@ -235,10 +236,11 @@ Namespace Controls
 #End Region
 
         Public Sub SelectItem(ByVal itm As ToolStripItem)
-            ' The key stays -1 when the item is Nothing or its Name is not numeric.
+            ' The key stays -1 when the item is Nothing or its Name is not a whole number in the Long range.
             Dim key As Long = -1
 
             If itm Is Nothing Then
+                meSelectedItem = Nothing
                 Me.Image = Nothing
                 Me.Value = ""
             Else
@@ -253,12 +255,12 @@ Namespace Controls
 
                 meSelectedItem = itm
                 Me.Value = itm.Text
-                If IsNumeric(itm.Name) Then key = Convert.ToInt32(itm.Name)
+                If Not Long.TryParse(itm.Name, key) Then key = -1
             End If
 
             ' The cell is repainted before ItemSelected is raised, so handlers already see the new
-            ' text. DataGridView must be set here.
-            Me.DataGridView.InvalidateCell(Me)
+            ' text when the cell is in a grid.
+            Refresh()
 
             RaiseEvent ItemSelected(Me, key)
 
@@ -282,7 +284,9 @@ Namespace Controls
 
             ' Selected rows keep the grid's own selection background.
             If selected = False Then
-                graphics.FillRectangle(New SolidBrush(bgColor), cellBounds)
+                Using bgBrush As New SolidBrush(bgColor)
+                    graphics.FillRectangle(bgBrush, cellBounds)
+                End Using
             End If
 
             DrawArrow(graphics)
@@ -357,6 +361,9 @@ Namespace Controls
             g.DrawLine(buttonBorder, buttonLeft, butonBottom, buttonRight - 1, butonBottom)
             g.DrawLine(buttonBorder, buttonLeft - 1, buttonTop, buttonLeft - 1, butonBottom - 1)
             g.DrawLine(buttonBorder, buttonRight, buttonTop, buttonRight, butonBottom - 1)
+
+            linBrush.Dispose()
+            buttonBorder.Dispose()
 
         End Sub
 
