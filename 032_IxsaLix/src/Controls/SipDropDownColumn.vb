@@ -21,7 +21,7 @@ Public Class SipDropDownColumn
         End Get
         Set(ByVal value As System.Windows.Forms.DataGridViewCell)
             ' A template of Nothing passes this check and is handed to the base class.
-            If Not value Is Nothing AndAlso Not value.GetType.IsAssignableFrom(GetType(SipDropDownCell)) Then
+            If Not value Is Nothing AndAlso Not GetType(SipDropDownCell).IsAssignableFrom(value.GetType) Then
                 Throw New InvalidCastException("Must be a SipDropDownCell")
             End If
             MyBase.CellTemplate = value
