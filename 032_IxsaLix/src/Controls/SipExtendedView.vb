@@ -420,7 +420,9 @@ Namespace Controls
                 If meColorGradientSelection Then
                     MyBase.DrawRowBackGround(g, rowBounds, rowIndex, isSel)
                 Else
-                    g.FillRectangle(New SolidBrush(selectionColor), rowBounds)
+                    Using b As New SolidBrush(selectionColor)
+                        g.FillRectangle(b, rowBounds)
+                    End Using
                 End If
             Else
                 Dim r As SipViewRow = Rows.ItemByIndex(rowIndex)
@@ -428,10 +430,14 @@ Namespace Controls
                 ' marking nothing is painted, and the base background shows through.
                 If r.BackColor.A = 0 Then
                     If meVariantRowMarking Then
-                        g.FillRectangle(New SolidBrush(RowBackColor(rowIndex)), rowBounds)
+                        Using b As New SolidBrush(RowBackColor(rowIndex))
+                            g.FillRectangle(b, rowBounds)
+                        End Using
                     End If
                 Else
-                    g.FillRectangle(New SolidBrush(r.BackColor), rowBounds)
+                    Using b As New SolidBrush(r.BackColor)
+                        g.FillRectangle(b, rowBounds)
+                    End Using
                 End If
             End If
             ' Stores the painted bounds on the row each time the row is drawn.
