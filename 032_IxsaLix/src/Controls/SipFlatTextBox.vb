@@ -254,14 +254,14 @@ Namespace Controls
         ''' <summary>
         ''' Looks for the first occurrence of the link text in the plain text. If that spot is
         ''' already inside a link's range, it searches once more, starting after that link's End.
-        ''' The first link whose range matches wins, and that can be this link itself, keeping its
-        ''' old Start and End from an earlier pass. If the text is not found, Start becomes -1.
+        ''' The first link whose range matches wins. If that is this link itself, from an earlier
+        ''' pass, the spot is kept. If the text is not found, Start becomes -1.
         ''' </summary>
         Private Sub SetLinkPosition(ByVal inLink As Link, ByVal inText As String)
             Dim idx As Integer = inText.IndexOf(inLink.Text)
             Dim already As Link = Nothing
 
-            If IndexIsLink(idx, already) = True Then
+            If IndexIsLink(idx, already) = True AndAlso already IsNot inLink Then
                 ' nach dem ersten ende
                 If already.End + 1 < inText.Length Then
                     idx = inText.IndexOf(inLink.Text, already.End + 1)
@@ -271,7 +271,11 @@ Namespace Controls
             inLink.Start = idx
             ' End is one past the last character. For example, "abc" found at 4 gives Start 4 and
             ' End 7.
-            inLink.End = inLink.Start + inLink.Text.Length
+            If idx < 0 Then
+                inLink.End = -1
+            Else
+                inLink.End = inLink.Start + inLink.Text.Length
+            End If
         End Sub
 
         Private Function GetLinkUnder(ByVal p As Point) As Boolean
@@ -905,6 +909,7 @@ Namespace Controls
         Private Sub TextBox_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TextBox.MouseWheel
             ' Wheel up (positive Delta) moves toward 0. The result is clamped to 0 to Maximum
             ' before both the bar and the text box are set.
+            If ScrollBars <> SipScrollBars.SipScrollBar Then Exit Sub
             Dim newPos As Integer = meSipScrollBar.Value - e.Delta
             Dim max As Integer = meSipScrollBar.Maximum
 
@@ -1009,13 +1014,12 @@ Namespace Controls
 
 #Region " scroll bar "
         Public Sub UpdateScrollBarMarker()
+            DoCreateHandle()
             Dim t As New System.Threading.Thread(AddressOf THREAD_UpdateScrollBarMarker)
             t.Start()
         End Sub
 
         Private Sub THREAD_UpdateScrollBarMarker()
-            DoCreateHandle()
-
             Invoke(New IxsaLix.Handlers.NoParameterHandler(AddressOf INVOKE_UpdateScrollBarMarker))
         End Sub
 
