@@ -15,7 +15,9 @@ Public Class SipFlatTextBoxScrollBar
     Protected Overrides Sub OnScrollPanelPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
 
         For Each posCol As KeyValuePair(Of Integer, Color) In MarkerList
-            e.Graphics.DrawLine(New Pen(posCol.Value), 0, posCol.Key, mScrollPanel.Width, posCol.Key)
+            Using markerPen As New Pen(posCol.Value)
+                e.Graphics.DrawLine(markerPen, 0, posCol.Key, mScrollPanel.Width, posCol.Key)
+            End Using
         Next
 
     End Sub
