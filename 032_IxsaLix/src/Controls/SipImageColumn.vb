@@ -21,7 +21,7 @@ Public Class SipImageColumn
             ' Nothing goes to the base unchecked; any other template must pass this type test or
             ' an InvalidCastException is thrown.
             If (value IsNot Nothing) AndAlso _
-                  Not (value.[GetType]().IsAssignableFrom(GetType(SipImageCell))) Then
+                  Not (GetType(SipImageCell).IsAssignableFrom(value.[GetType]())) Then
                 Throw New InvalidCastException("Must be a SipImageCell")
             End If
 
@@ -58,7 +58,9 @@ Public Class SipImageCell
         End Get
         Set(ByVal value As Image)
             meImage = value
-            Me.Refresh()
+            If Me.DataGridView IsNot Nothing Then
+                Me.Refresh()
+            End If
         End Set
     End Property
 
