@@ -130,8 +130,8 @@ Public Class SipLinkParser
                 outIndex = IxsaLix.Tools.UniqueKey.CreateKey()
             Else
                 indexString = outXml.FirstChild.FirstChild.Attributes("index").Value
-                If IsNumeric(indexString) Then
-                    outIndex = Convert.ToInt32(indexString)
+                If Integer.TryParse(indexString, outIndex) Then
+                    ' outIndex holds the parsed value
                 Else
                     outIndex = IxsaLix.Tools.UniqueKey.CreateKey()
                 End If
