@@ -77,7 +77,7 @@ Public Class SipList
     ''' Empties the pool, so after this every row panel is newly created.
     ''' </summary>
     Private Sub ClearRowPanel()
-        Dim rows() As SipListRow = GetRowList()
+        Dim rows() As SipListRow = mRowPanelList.ToArray()
         mRowPanelList.Clear()
         For Each r As SipListRow In rows
             r.Dispose()
@@ -181,7 +181,7 @@ Public Class SipList
             rowHeight += act.Height
             If rowHeight > endHeight Then
                 ClearRowPanel()
-                mRowPanel.Controls.Add(GetRowPanel(i, endHeight - rowHeight))
+                mRowPanel.Controls.Add(GetRowPanel(i, rowHeight - act.Height - endHeight))
                 Exit For
             End If
         Next
@@ -375,7 +375,7 @@ Public Class SipList
         'Multiselection via Shift Key ClickPos -> idx
         If selType = 2 Then
             'ClickPos is lower than mSelectedRow
-            If GetLastSelectedRow() > idx Then
+            If mSelectedRow > idx Then
                 ' Rows between idx and the anchor mSelectedRow are selected, and all others are
                 ' cleared.
                 For Each ri As KeyValuePair(Of Long, SipRowInfo) In RowValues
@@ -626,7 +626,7 @@ Public Class SipList
                 SetRowSelected(firstSelected)
             End If
         Else
-            Dim lastSelected As Long = GetLastSelectedRow() + 1
+            Dim lastSelected As Long = If(GetSelectedRows().Length > 0, GetLastSelectedRow() + 1, 0L)
             If Not RowValues.ContainsKey(lastSelected) Then Exit Sub
             If GetRow(lastSelected) Is Nothing Then
                 Dim top As Integer = 0
@@ -802,12 +802,17 @@ Public Class SipList
             AddHandler e.Control.MouseDown, AddressOf Ctrl_MouseDown
             AddHandler e.Control.KeyDown, AddressOf Ctrl_KeyDown
             AddHandler e.Control.KeyUp, AddressOf Ctrl_KeyUp
+            AddHandler e.Control.Disposed, AddressOf Ctrl_Disposed
             If TypeOf e.Control Is SipListRow Then
                 AddHandler CType(e.Control, SipListRow).RowMouseDown, AddressOf Row_MouseDown
                 AddHandler CType(e.Control, SipListRow).RowKeyDown, AddressOf Row_KeyDown
                 AddHandler CType(e.Control, SipListRow).RowKeyUp, AddressOf Row_KeyUp
             End If
         End If
+    End Sub
+
+    Private Sub Ctrl_Disposed(ByVal sender As Object, ByVal e As EventArgs)
+        mRowEventSetList.Remove(CType(sender, Control))
     End Sub
 
     Private Sub mColumnPanel_ColumnResize(ByVal ci() As SipColumnInfo) Handles mColumnPanel.ColumnResize
