@@ -92,7 +92,7 @@ Public Class SipMenuTrackItem
             End If
             ' Only this item's bounds are repainted while dragging. This keeps the rest of the
             ' menu from redrawing on every move.
-            Me.Owner.Invalidate(New Region(Me.Bounds))
+            Me.Owner.Invalidate(Me.Bounds)
         End If
 
     End Sub
@@ -107,9 +107,10 @@ Public Class SipMenuTrackItem
         Dim val As Double = 0
         Dim retVal As Int32 = 0
         Dim buffer As Int32 = 8
-        Dim gra As Graphics = itm.Owner.CreateGraphics()
-
-        Dim mesize As SizeF = gra.MeasureString(itm.MaxValue.ToString(), itm.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), itm.MaxValue.ToString().Length, 1)
+        Dim mesize As SizeF
+        Using gra As Graphics = itm.Owner.CreateGraphics(), sf As New StringFormat(StringFormatFlags.NoWrap)
+            mesize = gra.MeasureString(itm.MaxValue.ToString(), itm.Font, Me.Size, sf, itm.MaxValue.ToString().Length, 1)
+        End Using
 
         ' The owner must be a ToolStripDropDownMenu. Otherwise DirectCast throws.
         If DirectCast(itm.Owner, ToolStripDropDownMenu).ShowImageMargin Then
@@ -165,9 +166,10 @@ Public Class SipMenuTrackItem
         Dim inTrack As Boolean = False
         Dim xcor As Int32 = 0
         Dim buffer As Int32 = 8
-        Dim gra As Graphics = itm.Owner.CreateGraphics()
-
-        Dim mesize As SizeF = gra.MeasureString(itm.MaxValue.ToString(), itm.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), itm.MaxValue.ToString().Length, 1)
+        Dim mesize As SizeF
+        Using gra As Graphics = itm.Owner.CreateGraphics(), sf As New StringFormat(StringFormatFlags.NoWrap)
+            mesize = gra.MeasureString(itm.MaxValue.ToString(), itm.Font, Me.Size, sf, itm.MaxValue.ToString().Length, 1)
+        End Using
 
         If DirectCast(itm.Owner, ToolStripDropDownMenu).ShowImageMargin Then
             buffer = buffer + 25
