@@ -51,7 +51,8 @@ Namespace Controls
             End Get
             Set(ByVal value As Integer)
                 If meOneStepTimeMS > 0 Then
-                    StartDynamicDrawing(value)
+                    meGreenPercent = value
+                    Refresh()
                 Else
                     If meGreenPercent <> value Then
                         meGreenPercent = value
@@ -67,7 +68,8 @@ Namespace Controls
             End Get
             Set(ByVal value As Integer)
                 If meOneStepTimeMS > 0 Then
-                    StartDynamicDrawing(value)
+                    meRedPercent = value
+                    Refresh()
                 Else
                     If meRedPercent <> value Then
                         meRedPercent = value
@@ -108,7 +110,7 @@ Namespace Controls
                 Dim fivePercenStep As Integer = CInt((grayDiff / meOneStepTimeMS) * WaitMS)
                 If fivePercenStep < 1 Then fivePercenStep = 1
                 While meGrayPercent < newVal
-                    SetGrayPercent(GrayPercent + fivePercenStep)
+                    SetGrayPercent(Math.Min(GrayPercent + fivePercenStep, newVal))
                     Thread.Sleep(WaitMS)
                 End While
 
@@ -204,6 +206,8 @@ Namespace Controls
             g.DrawLine(clrPen, x2, y1 + 1, x2, (y2 - 1))
             g.DrawLine(clrPen, x1, y1 + 1, x1, (y2 - 1))
             g.DrawLine(clrPen, x1 + 1, y2, (x2 - 1), y2)
+            clrPen.Dispose()
+            clrBrush.Dispose()
         End Sub
 
         ''' <summary>
