@@ -86,7 +86,9 @@ Public Class SipProgressCellSimple
         meLeft = cellBounds.Left
         meTop = cellBounds.Top
 
-        graphics.FillRectangle(New SolidBrush(rowBckColor), cellBounds)
+        Using bckBrush As New SolidBrush(rowBckColor)
+            graphics.FillRectangle(bckBrush, cellBounds)
+        End Using
         DrawProgress(graphics, New Rectangle(meLeft, meTop + 3, meWidth - 2, meHeight - 5))
         ' Same layout as SipProgressCell: a 100x22 cell gives a text and bar area of (0,3,98,17).
         DrawText(graphics, New Rectangle(meLeft, meTop + 3, meWidth - 2, meHeight - 5))
@@ -116,6 +118,7 @@ Public Class SipProgressCellSimple
         Dim linesFilled As Integer = 1
         sf = New StringFormat(StringFormatFlags.NoWrap)
         mySize = g.MeasureString(meText, Me.DataGridView.Font, Me.Size, sf, charsFitted, linesFilled)
+        sf.Dispose()
         fWidth = inRect.Width
         fHeight = inRect.Height
         cellCtrX = inRect.Left + CInt(fWidth / 2) - CInt(mySize.Width / 2)
@@ -123,6 +126,7 @@ Public Class SipProgressCellSimple
 
         brsh = New SolidBrush(Me.OwningColumn.DefaultCellStyle.ForeColor)
         If (Me.OwningColumn.DefaultCellStyle.ForeColor.A = 0) Then
+            brsh.Dispose()
             brsh = New SolidBrush(Me.DataGridView.ForeColor)
         End If
 
@@ -133,12 +137,13 @@ Public Class SipProgressCellSimple
         End If
 
         g.DrawString(meText, Me.DataGridView.Font, brsh, cellCtrX, cellCtrY)
+        brsh.Dispose()
     End Sub
 
     Private Sub DrawProgress(ByVal g As Graphics, ByVal inRect As Rectangle)
         ' Only the filled part is drawn, with no track and no border, so an empty bar shows just
         ' the row background.
-        DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Convert.ToInt32(MyBase.Value))
+        DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Me.Value)
     End Sub
 
     Private Sub DrawProgressBackground(ByVal g As Graphics, ByVal inRect As Rectangle, ByVal perCent As Integer)
@@ -159,6 +164,7 @@ Public Class SipProgressCellSimple
         If (progressRect.Width > 0) Then
             g.FillRectangle(brsh, progressRect)
         End If
+        brsh.Dispose()
     End Sub
 
 End Class
