@@ -12,7 +12,7 @@ Public Class SipProgressColumn
         End Get
         Set(ByVal value As DataGridViewCell)
             If (value IsNot Nothing) AndAlso _
-                  Not (value.[GetType]().IsAssignableFrom(GetType(SipProgressCell))) Then
+                  Not (GetType(SipProgressCell).IsAssignableFrom(value.[GetType]())) Then
                 Throw New InvalidCastException("Must be a SipProgressCell")
             End If
 
@@ -71,9 +71,9 @@ Public Class SipProgressCell
 
         If (TypeOf (Me.DataGridView) Is SipExtendedView) Then
             Dim tmpView As SipExtendedView = Me.DataGridView
-            rowBckColor = tmpView.RowBackColor(Me.RowIndex)
+            rowBckColor = tmpView.RowBackColor(rowIndex)
         Else
-            If (Me.DataGridView.Rows(Me.RowIndex).Selected) Then
+            If (Me.DataGridView.Rows(rowIndex).Selected) Then
                 rowBckColor = Me.DataGridView.DefaultCellStyle.SelectionBackColor
             Else
                 rowBckColor = Color.White
@@ -87,7 +87,9 @@ Public Class SipProgressCell
 
         ' The row colour comes from SipExtendedView.RowBackColor when possible, otherwise the
         ' selection colour or white; the cell style's back colour is not used.
-        graphics.FillRectangle(New SolidBrush(rowBckColor), cellBounds)
+        Using bckBrush As New SolidBrush(rowBckColor)
+            graphics.FillRectangle(bckBrush, cellBounds)
+        End Using
         ' Bar area: 3 px down, 2 px narrower and 5 px shorter than the cell. A 100x22 cell at
         ' (0,0) gives (0,3,98,17).
         DrawProgress(graphics, New Rectangle(meLeft, meTop + 3, meWidth - 2, meHeight - 5))
@@ -118,6 +120,7 @@ Public Class SipProgressCell
         Dim linesFilled As Integer = 1
         sf = New StringFormat(StringFormatFlags.NoWrap)
         mySize = g.MeasureString(meText, Me.DataGridView.Font, Me.Size, sf, charsFitted, linesFilled)
+        sf.Dispose()
         fWidth = inRect.Width
         fHeight = inRect.Height
         ' Centres the measured text in the bar. Bar width 98 and text width 30 give X = 0 + 49 -
@@ -129,15 +132,17 @@ Public Class SipProgressCell
         ' A column fore colour with alpha 0, for example an unset one, falls back to the grid's
         ' fore colour.
         If (Me.OwningColumn.DefaultCellStyle.ForeColor.A = 0) Then
+            brsh.Dispose()
             brsh = New SolidBrush(Me.DataGridView.ForeColor)
         End If
 
         g.DrawString(meText, Me.DataGridView.Font, brsh, cellCtrX, cellCtrY)
+        brsh.Dispose()
     End Sub
 
     Private Sub DrawProgress(ByVal g As Graphics, ByVal inRect As Rectangle)
         ' The fill is shifted 1 px inside the border: (0,3,98,17) becomes (1,4,98,17).
-        DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Convert.ToInt32(MyBase.Value))
+        DrawProgressBackground(g, New Rectangle(inRect.X + 1, inRect.Y + 1, inRect.Width, inRect.Height), Me.Value)
         DrawProgressBorder(g, inRect)
     End Sub
 
@@ -155,6 +160,8 @@ Public Class SipProgressCell
         g.DrawLine(prgrPen, rightEdge, topEdge + 1, rightEdge, bottomEdge - 1) 'right
         g.DrawLine(prgrPen, leftEdge, topEdge + 1, leftEdge, bottomEdge - 1) 'left
         g.DrawLine(prgrPen, leftEdge + 1, bottomEdge, rightEdge - 1, bottomEdge) 'bottom
+        prgrPen.Dispose()
+        shdwBrush.Dispose()
     End Sub
 
     Private Sub DrawProgressBackground(ByVal g As Graphics, ByVal inRect As Rectangle, ByVal perCent As Integer)
