@@ -32,7 +32,7 @@ Public Class SipRTFColumn
         End Get
         Set(ByVal value As System.Windows.Forms.DataGridViewCell)
             ' A Nothing template is accepted without this type check.
-            If value IsNot Nothing AndAlso Not value.GetType().IsAssignableFrom(GetType(SipRTFCell)) Then
+            If value IsNot Nothing AndAlso Not GetType(SipRTFCell).IsAssignableFrom(value.GetType()) Then
                 Throw New InvalidCastException("Must be a SipRTFCell")
             End If
             MyBase.CellTemplate = value
