@@ -176,7 +176,17 @@ Namespace Controls
         End Sub
 
         Private Sub Row_KeyChanged(ByVal oldKey As Long, newKey As Long, ByVal rowIndex As Long)
+            Dim changedRow As SipViewRow = ItemByIndex(rowIndex)
             If meKeyIndexCol.ContainsKey(oldKey) Then
+
+                ' An entry held by another row with the same key stays where it is. The changed
+                ' row is indexed under its new key if that key is free.
+                If changedRow IsNot Nothing AndAlso meKeyIndexCol(oldKey) IsNot changedRow Then
+                    If meKeyIndexCol.ContainsKey(newKey) = False Then
+                        meKeyIndexCol.Add(newKey, changedRow)
+                    End If
+                    Exit Sub
+                End If
 
                 ' The new key must not already be indexed, since Dictionary.Add throws on a
                 ' duplicate key. Add runs before Remove, so the row is never absent from the
