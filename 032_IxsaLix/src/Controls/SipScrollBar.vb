@@ -118,9 +118,9 @@ Public Class SipScrollBar
                 If lenScroll < 15 Then lenScroll = 15
 
                 ' Offset is proportional to Value over the free travel. Value 25, maximum 100,
-                ' track 200 and thumb 40 give 0.25*160 = 40 px. This uses the thumb length as it
-                ' stands before this call resizes it.
-                lenTop = CInt((mValue / mMaximum) * (mScrollPanel.Height - mScroll.Height))
+                ' track 200 and thumb 40 give 0.25*160 = 40 px. This uses the thumb length that
+                ' this call is about to apply.
+                lenTop = CInt((mValue / mMaximum) * (mScrollPanel.Height - lenScroll))
             End If
 
             ' A thumb longer than the track fills it, and there is nothing to travel.
@@ -129,7 +129,7 @@ Public Class SipScrollBar
                 lenTop = 0
             End If
 
-            If (lenTop + mScroll.Height) > mScrollPanel.Height Then lenTop = mScrollPanel.Height - mScroll.Height
+            If (lenTop + lenScroll) > mScrollPanel.Height Then lenTop = mScrollPanel.Height - lenScroll
 
             mScroll.Width = mScrollPanel.Width
             mScroll.Height = lenScroll
@@ -143,7 +143,7 @@ Public Class SipScrollBar
 
                 If lenScroll < 15 Then lenScroll = 15
 
-                lenTop = CInt((mValue / mMaximum) * (mScrollPanel.Width - mScroll.Width))
+                lenTop = CInt((mValue / mMaximum) * (mScrollPanel.Width - lenScroll))
             End If
 
             If lenScroll > mScrollPanel.Width Then
@@ -151,7 +151,7 @@ Public Class SipScrollBar
                 lenTop = 0
             End If
 
-            If (lenTop + mScroll.Width) > mScrollPanel.Width Then lenTop = mScrollPanel.Width - mScroll.Width
+            If (lenTop + lenScroll) > mScrollPanel.Width Then lenTop = mScrollPanel.Width - lenScroll
 
             mScroll.Height = mScrollPanel.Height
             mScroll.Width = lenScroll
@@ -306,6 +306,7 @@ Public Class SipScrollBar
         ' Stops any running repeater first, so only one paging loop runs at a time.
         CancelScroll()
         mScrollHandler = New ScrollHandler(plusValue)
+        mScrollHandler.Start()
     End Sub
 
     Private Sub CancelScroll()
@@ -375,6 +376,9 @@ Public Class SipScrollBar
 
         Public Sub New(ByVal inPlusValue As Integer)
             mPlusValue = inPlusValue
+        End Sub
+
+        Public Sub Start()
             mThread.Start()
         End Sub
 
