@@ -58,7 +58,7 @@ End Sub
     Public Sub SetChecked(inChecked As Boolean, doRaiseEvent As Boolean)
         meChecked = inChecked
         If doRaiseEvent Then RaiseEvent CheckedChanged(meChecked)
-        PaintButton(GetGraphicsObject)
+        PaintWithOwnGraphics()
     End Sub
 
     'Will the control handle adragging of itsself
@@ -120,7 +120,7 @@ End Sub
         End Get
         Set(ByVal value As Constants.MouseState)
             meFixedMState = value
-            PaintButton(GetGraphicsObject)
+            PaintWithOwnGraphics()
         End Set
     End Property
 
@@ -176,7 +176,7 @@ End Sub
             ' be set after ButtonStyle.
             If value = SipSimpleButtonStyle.close Then _
                 ColorStyle = Constants.Colors.ColorStyle.red
-            PaintButton(GetGraphicsObject)
+            PaintWithOwnGraphics()
         End Set
     End Property
 
@@ -187,7 +187,7 @@ End Sub
         End Get
         Set(ByVal value As SipButtonTextAlign)
             meTextAlign = value
-            PaintButton(GetGraphicsObject)
+            PaintWithOwnGraphics()
         End Set
     End Property
 
@@ -198,7 +198,7 @@ End Sub
         End Get
         Set(ByVal value As SipButtonImageAlign)
             meImageAlign = value
-            PaintButton(GetGraphicsObject)
+            PaintWithOwnGraphics()
         End Set
     End Property
 
@@ -208,7 +208,7 @@ End Sub
         End Get
         Set(ByVal value As ColorStyle)
             meColorStyle = value
-            PaintButton(GetGraphicsObject)
+            PaintWithOwnGraphics()
         End Set
     End Property
 
@@ -249,7 +249,7 @@ End Sub
             ' Nothing is stored as "" so DrawText can always measure and draw meText.
             If value Is Nothing Then value = ""
             meText = value
-            PaintButton(GetGraphicsObject)
+            PaintWithOwnGraphics()
         End Set
     End Property
 
@@ -260,7 +260,7 @@ End Sub
         Set(ByVal value As Font)
             ' A Nothing font is ignored, but the button still repaints.
             If value IsNot Nothing Then MyBase.Font = value
-            PaintButton(GetGraphicsObject)
+            PaintWithOwnGraphics()
         End Set
     End Property
 
@@ -308,7 +308,7 @@ End Sub
         ' runs afterwards for derived classes.
         mHover = False
         'Not hovering anymore repaint
-        If Not mDown Then PaintButton(GetGraphicsObject)
+        If Not mDown Then PaintWithOwnGraphics()
         MouseLeft()
     End Sub
 
@@ -317,14 +317,14 @@ End Sub
     Private Sub Me_MouseEnter(sender As Object, e As EventArgs) Handles Me.MouseEnter
         mHover = True
         'Hovering, repaint
-        If Not mDown Then PaintButton(GetGraphicsObject)
+        If Not mDown Then PaintWithOwnGraphics()
     End Sub
 
     'Set mouse up (telling the that not down anymore)
     Private Sub Me_MouseUp(sender As Object, e As MouseEventArgs) Handles Me.MouseUp
         mDown = False
         'Up again
-        PaintButton(GetGraphicsObject)
+        PaintWithOwnGraphics()
     End Sub
 
     Private Sub SipSimpleButton_MouseMove(sender As Object, e As MouseEventArgs) Handles Me.MouseMove
@@ -359,7 +359,7 @@ End Sub
     End Sub
 
     Private Sub Me_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        PaintButton(GetGraphicsObject)
+        PaintWithOwnGraphics()
     End Sub
 
     Protected Overrides Sub OnPaint(pevent As PaintEventArgs)
@@ -369,10 +369,10 @@ End Sub
     End Sub
 
     Private Sub Me_GotFocus(sender As Object, e As EventArgs) Handles Me.GotFocus
-        PaintButton(GetGraphicsObject)
+        PaintWithOwnGraphics()
     End Sub
     Private Sub Me_LostFocus(sender As Object, e As EventArgs) Handles Me.LostFocus
-        PaintButton(GetGraphicsObject)
+        PaintWithOwnGraphics()
     End Sub
 
     Private Sub SipSimpleButton_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
@@ -397,7 +397,7 @@ End Sub
         ElseIf e.KeyCode = Keys.Enter Then
             MyBase.OnClick(New MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
         End If
-        PaintButton(GetGraphicsObject)
+        PaintWithOwnGraphics()
     End Sub
 
 #End Region '/Private: Me
@@ -421,6 +421,12 @@ End Sub
             Return Nothing
         End Try
     End Function
+
+    Private Sub PaintWithOwnGraphics()
+        Using g As Graphics = GetGraphicsObject()
+            PaintButton(g)
+        End Using
+    End Sub
 
     Public Sub SetRepaintEnabled(isEnabled As Boolean)
         mRepaintEnabled = isEnabled
@@ -456,8 +462,11 @@ End Sub
             If Me.DesignMode = True Then doBackDraw = True
 
             If doBackDraw Then
+                ' The toggle look sets mDown only while drawing; the real pressed state is kept.
+                Dim wasDown As Boolean = mDown
                 DrawBackGround(g)
                 DrawBorder(g)
+                mDown = wasDown
             End If
 
             DrawForeground(g)
