@@ -73,10 +73,16 @@ Partial Public Class SipSimpleView
     Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
         If Not (Me.DesignMode Or initDone) Then  ' initDone set by CLASS, not developer, to ensure the EndInit and Init results will be done once
             initDone = True
-            CType(Me, System.ComponentModel.ISupportInitialize).EndInit()
+            BaseEndInit()
 
             Init()
         End If
+    End Sub
+    Private Sub BaseEndInit()
+        Dim map As System.Reflection.InterfaceMapping = GetType(DataGridView).GetInterfaceMap(GetType(System.ComponentModel.ISupportInitialize))
+        For i As Integer = 0 To map.InterfaceMethods.Length - 1
+            If map.InterfaceMethods(i).Name = "EndInit" Then map.TargetMethods(i).Invoke(Me, Nothing)
+        Next
     End Sub
     ''' <summary>
     ''' Override point for derived classes. It is called once, after initialisation, outside the
@@ -359,15 +365,15 @@ Partial Public Class SipSimpleView
     ''' subscribed twice.
     ''' </summary>
     Private Sub SipSimpleView_ParentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ParentChanged
+        If meParent IsNot Nothing Then
+            RemoveHandler meParent.KeyDown, AddressOf Me_KeyDown
+            RemoveHandler meParent.KeyUp, AddressOf Me_KeyUp
+        End If
         If Me.Parent IsNot Nothing Then
-            If meParent IsNot Nothing Then
-                RemoveHandler meParent.KeyDown, AddressOf Me_KeyDown
-                RemoveHandler meParent.KeyUp, AddressOf Me_KeyUp
-            End If
             AddHandler Me.Parent.KeyDown, AddressOf Me_KeyDown
             AddHandler Me.Parent.KeyUp, AddressOf Me_KeyUp
-            meParent = Me.Parent
         End If
+        meParent = Me.Parent
     End Sub
 
 
@@ -452,7 +458,7 @@ Partial Public Class SipSimpleView
             Dim cell As DataGridViewCell = Rows(e.RowIndex).Cells(e.ColumnIndex)
             If TypeOf cell Is DataGridViewCheckBoxCell AndAlso Not cell.ReadOnly Then
                 ' An empty value converts to False, so the first click on an unset box checks it.
-                If CType(cell.Value, Boolean) Then ' It is an aliasing usage. cell.value is not boolean value itself. It should be Object/String/whatever value
+                If Not IsDBNull(cell.Value) AndAlso CType(cell.Value, Boolean) Then ' It is an aliasing usage. cell.value is not boolean value itself. It should be Object/String/whatever value
                     cell.Value = False
                 Else
                     cell.Value = True
@@ -565,7 +571,9 @@ Protected Overrides Sub OnCellMouseLeave(ByVal e As System.Windows.Forms.DataGri
         ' The base background, including its selection colour, is suppressed. Every row is first
         ' cleared to BackgroundColor, and only then is the overridable highlight drawn.
         e.PaintParts = e.PaintParts And (Not DataGridViewPaintParts.Background)
-        e.Graphics.FillRectangle(New SolidBrush(Me.BackgroundColor), e.RowBounds)
+        Using br As New SolidBrush(Me.BackgroundColor)
+            e.Graphics.FillRectangle(br, e.RowBounds)
+        End Using
         If (e.State And DataGridViewElementStates.Selected) = DataGridViewElementStates.Selected Then
             sel = True
         End If
@@ -610,7 +618,9 @@ Protected Overrides Sub OnCellMouseLeave(ByVal e As System.Windows.Forms.DataGri
         End If
     End Sub
     Protected Overridable Sub DrawRowBorder(ByVal g As System.Drawing.Graphics, ByVal rowBounds As System.Drawing.Rectangle)
-        g.DrawRectangle(New Pen(Color.FromArgb(244, 225, 155)), rowBounds)
+        Using p As New Pen(Color.FromArgb(244, 225, 155))
+            g.DrawRectangle(p, rowBounds)
+        End Using
     End Sub
     Protected Overridable Sub DrawHeaderBackGround(ByVal g As System.Drawing.Graphics, ByVal colIdx As Integer, ByVal cellBounds As System.Drawing.Rectangle)
         Dim ms As MouseState = Me.HeaderMouseState(colIdx)
@@ -632,11 +642,17 @@ Protected Overrides Sub OnCellMouseLeave(ByVal e As System.Windows.Forms.DataGri
         ' Pressed draws an outer frame plus one inset 1 px; hover draws a single frame; normal
         ' draws no border.
         If ms = MouseState.down Then
-            g.DrawRectangle(New Pen(Color.FromArgb(132, 163, 187)), cellBounds)
-            g.DrawRectangle(New Pen(Color.FromArgb(170, 206, 225)), _
-            cellBounds.Left + 1, cellBounds.Top + 1, cellBounds.Width - 2, cellBounds.Height - 2)
+            Using p1 As New Pen(Color.FromArgb(132, 163, 187))
+                g.DrawRectangle(p1, cellBounds)
+            End Using
+            Using p2 As New Pen(Color.FromArgb(170, 206, 225))
+                g.DrawRectangle(p2, _
+                cellBounds.Left + 1, cellBounds.Top + 1, cellBounds.Width - 2, cellBounds.Height - 2)
+            End Using
         ElseIf ms = MouseState.hover Then
-            g.DrawRectangle(New Pen(Color.FromArgb(72, 215, 251)), cellBounds)
+            Using p3 As New Pen(Color.FromArgb(72, 215, 251))
+                g.DrawRectangle(p3, cellBounds)
+            End Using
         End If
     End Sub
 
