@@ -21,7 +21,7 @@ Public Class SipSortArrowColumnHeaderCell
     ''' </summary>
     Protected Overrides Sub Paint(ByVal graphics As Graphics, ByVal clipBounds As Rectangle, ByVal cellBounds As Rectangle, ByVal rowIndex As Integer, ByVal dataGridViewElementState As DataGridViewElementStates, ByVal value As Object, ByVal formattedValue As Object, ByVal errorText As String, ByVal cellStyle As DataGridViewCellStyle, ByVal advancedBorderStyle As DataGridViewAdvancedBorderStyle, ByVal paintParts As DataGridViewPaintParts)
 
-        If rowIndex <> -1 Then RectangleFiller.FillRectangle(graphics, cellBounds)
+        If rowIndex = -1 Then RectangleFiller.FillRectangle(graphics, cellBounds)
 
         meWidth = cellBounds.Width : meHeight = cellBounds.Height : meLeft = cellBounds.Left : meTop = cellBounds.Top
         meText = Me.OwningColumn.HeaderText
@@ -51,8 +51,10 @@ Public Class SipSortArrowColumnHeaderCell
         If meText.Length = 0 Then Exit Sub
 
 
-        size = g.MeasureString(meText,
-            Me.DataGridView.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), meText.Length, 1)
+        Using sf As New StringFormat(StringFormatFlags.NoWrap)
+            size = g.MeasureString(meText,
+                Me.DataGridView.Font, Me.Size, sf, meText.Length, 1)
+        End Using
         Dim width As Integer = inRect.Width
         height = inRect.Height
         left = inRect.Left + 5
@@ -62,9 +64,11 @@ Public Class SipSortArrowColumnHeaderCell
         br = New SolidBrush(Me.OwningColumn.DefaultCellStyle.ForeColor)
         ' A fully transparent or empty column colour falls back to the grid's fore colour.
         If Me.OwningColumn.DefaultCellStyle.ForeColor.A = 0 Then
+            br.Dispose()
             br = New SolidBrush(Me.DataGridView.ForeColor)
         End If
         g.DrawString(meText, Me.DataGridView.Font, br, left, top)
+        br.Dispose()
 
     End Sub
 End Class
