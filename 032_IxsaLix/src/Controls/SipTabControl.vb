@@ -181,20 +181,27 @@ Public Class SipTabControl
     Private Sub Tab_Closing(ByVal tab As SipTabHeaderButton)
         Dim cancel As Boolean = False
         RaiseEvent TabClosing(tab, cancel)
-        ' Must come before SetLastTabActive so the closing tab cannot be picked again.
-        RemoveFromHistory(tab)
         If Not cancel Then
+            ' Must come before SetLastTabActive so the closing tab cannot be picked again.
+            RemoveFromHistory(tab)
+            Dim content As Control = mContentList.Item(tab.Name)
             mHeaderPanel.Controls.Remove(tab)
-            mBodyPanel.Controls.Remove(mContentList.Item(tab.Name))
+            mBodyPanel.Controls.Remove(content)
             mContentList.Remove(tab.Name)
+            RemoveHandler tab.Activated, AddressOf Tab_Activated
+            RemoveHandler tab.Closing, AddressOf Tab_Closing
+            RemoveHandler tab.Resize, AddressOf Tab_Resize
 
             ' A newly active tab is taken from history, and TabActivated is raised for it. With
             ' empty history no tab is active.
             If tab.Active Then
                 mActTab = Nothing
+                mActContent = Nothing
                 SetLastTabActive()
             End If
             RaiseEvent TabClosed(tab)
+            content.Dispose()
+            tab.Dispose()
         End If
         CheckTabHeaderWidth()
     End Sub
