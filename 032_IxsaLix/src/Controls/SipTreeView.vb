@@ -259,6 +259,7 @@ Inherits TreeNode
       endx = plusMinusMiddleX
     End If
     g.DrawLine(pn, endx, midY, startX, midY)
+    pn.Dispose()
 
     endx = plusMinusMiddleX
     If HasNodeBefore(Me) Or HasParent(Me) Then
@@ -266,14 +267,18 @@ Inherits TreeNode
       If plusMinusBorderT > 0 Then
         midY = plusMinusBorderT
       End If
-      g.DrawLine(pn, endx, midY, endx, Me.Bounds.Y)
+      Using pnV As New Pen(clr)
+        g.DrawLine(pnV, endx, midY, endx, Me.Bounds.Y)
+      End Using
     End If
 
     If HasNodeAfter(Me) Then
       If plusMinusBorderB > 0 Then
         midY = plusMinusBorderB
       End If
-      g.DrawLine(pn, endx, midY, endx, Me.Bounds.Bottom)
+      Using pnB As New Pen(clr)
+        g.DrawLine(pnB, endx, midY, endx, Me.Bounds.Bottom)
+      End Using
     End If
 
     DrawParentLines(g, clr)
@@ -294,6 +299,7 @@ Inherits TreeNode
       End If
       Nde = DirectCast(Nde.Parent, SipTreeNode)
     Loop
+    pn.Dispose()
   End Sub
 
   Private Function HasParent(ByVal nde As SipTreeNode) As Boolean
@@ -343,7 +349,9 @@ Inherits TreeNode
 
     If drawJoin Then
       ' The 8x8 box spans PosX+7..15 and y+4..12, with its corners left open.
-      g.FillRectangle(New SolidBrush(TreeView.BackColor), PosX + 7, y + 4, 8, 8)
+      Using br As New SolidBrush(TreeView.BackColor)
+        g.FillRectangle(br, PosX + 7, y + 4, 8, 8)
+      End Using
       g.DrawLine(Pens.Gray, PosX + 8, y + 4, PosX + 14, y + 4)
       g.DrawLine(Pens.Gray, PosX + 7, y + 5, PosX + 7, y + 11)
       g.DrawLine(Pens.Gray, PosX + 15, y + 5, PosX + 15, y + 11)
@@ -358,6 +366,7 @@ Inherits TreeNode
       g.DrawLine(pn, PosX + 9, y + 8, PosX + 13, y + 8)
       ' The horizontal bar alone is a minus. The vertical bar is added only while collapsed.
       If Not Me.IsExpanded Then g.DrawLine(pn, PosX + 11, y + 6, PosX + 11, y + 10)
+      pn.Dispose()
     ElseIf Me.meDrawSmallPoint Then
       g.FillRectangle(Brushes.Black, PosX + 10, y + 7, 3, 3)
       ' The dot sets the edges only where no box already set them.
@@ -383,9 +392,13 @@ Inherits TreeNode
       c4 = Color.FromArgb(255, 252, 254, 160)
       Dim rec As Rectangle = Me.GetSelBounds()
       RectangleFiller.FillRectangle(g, rec, c1, c2, c3, c4)
-      g.DrawRectangle(New System.Drawing.Pen(Color.FromArgb(244, 225, 155)), rec)
+      Using selPn As New System.Drawing.Pen(Color.FromArgb(244, 225, 155))
+        g.DrawRectangle(selPn, rec)
+      End Using
     Else
-      g.FillRectangle(New SolidBrush(TreeView.BackColor), Me.meBounds)
+      Using br As New SolidBrush(TreeView.BackColor)
+        g.FillRectangle(br, Me.meBounds)
+      End Using
     End If
   End Sub
 
@@ -405,7 +418,9 @@ Inherits TreeNode
     Dim clr As Color = ForeColor
     ' A fully transparent colour, such as Color.Empty, is drawn as black.
     If clr.A = 0 Then clr = Color.Black
-    g.DrawString(Text, Font, New SolidBrush(clr), Me.meTextBounds, New System.Drawing.StringFormat(StringFormatFlags.NoWrap))
+    Using br As New SolidBrush(clr), sf As New System.Drawing.StringFormat(StringFormatFlags.NoWrap)
+      g.DrawString(Text, Font, br, Me.meTextBounds, sf)
+    End Using
   End Sub
 
   Public Function IsPlusMinusClick(ByVal e As Windows.Forms.TreeNodeMouseClickEventArgs) As Boolean
@@ -463,6 +478,7 @@ Inherits TreeView
 
   Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
     Dim nde As SipTreeNode = Me.GetNodeAt(New Point(e.X, e.Y))
+    mNodeAct = NodeAction.None
     If Not nde Is Nothing AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
       If nde.IsPlusMinusClick(GetTreeNodeMouseClickEventArgs(nde, e)) Then
         If nde.IsExpanded Then
@@ -506,6 +522,7 @@ Inherits TreeView
     Me.SelectedNode = nde
     ' The old node is repainted so its highlight is cleared.
     If selNde IsNot Nothing Then selNde.Refresh()
+    If nde IsNot Nothing Then nde.Refresh()
   End Sub
 
   Private meSelectedNode As SipTreeNode = Nothing
