@@ -225,6 +225,7 @@ Namespace Controls
                 End If
                 meSubTextPanel = Nothing
             End If
+            meIsSubTextControlCreated = False
         End Sub
 
         Public Sub SetSubTextScrollBars(inVal As RichTextBoxScrollBars)
