@@ -33,6 +33,7 @@ Public Class ZoomableImage
     'Assumes Picturebox is right on top of the Zoomable images
     'zoomable image control, with a margin of zero.
     Public Sub SetPicture(ByVal inImage As Image)
+        DoCreateHandle()
         imgFigure.Location = New Point(0, 0)
         imgFigure.Size = New Size(Me.ClientSize.Width, Me.ClientSize.Height)
         mZoomActive = False 'Because imgFigure is a control, the "resize" event occurs in a multithreaded way... so we need to let the threading system know that we don't need to zoom the image as long as its default size.
@@ -50,8 +51,10 @@ Public Class ZoomableImage
     End Sub
 
     Private Sub THREAD_SetImage()
-        DoCreateHandle()
-        ' BeginInvoke needs a window handle, so the handle is created first.
+        ' BeginInvoke needs a window handle, which SetPicture creates on the calling thread.
+        If Not IsHandleCreated Then
+            Return
+        End If
         BeginInvoke(New NoParameterHandler(AddressOf INVOKE_SetImage))
     End Sub
 
@@ -73,6 +76,7 @@ Public Class ZoomableImage
                     Return
                 End If
 
+                Dim oldImage As Image = imgFigure.Image
                 'Scale the image if the zoom is less than 1 (or picBox is smaller than image)
                 If ((imgFigure.Width <= mImage.Width) And (imgFigure.Height <= mImage.Height)) Then
                     Dim resize As Double = 1
@@ -107,6 +111,9 @@ Public Class ZoomableImage
                     imgFigure.Image = mImage.GetThumbnailImage(newWidth, newHeight, Nothing, Nothing)
                 Else
                     imgFigure.Image = mImage.Clone
+                End If
+                If oldImage IsNot Nothing Then
+                    oldImage.Dispose()
                 End If
 
             Catch exc As Exception
@@ -208,10 +215,10 @@ Public Class ZoomableImage
         Dim perc As Integer = 30
         ' Step size in pixels grows with the current height: a 400 pixel high picture gives 400 /
         ' 100 + 20 = 24 pixels per step. From 8000 pixels high, perc reaches 100 and zooming
-        ' stops.
+        ' in stops.
         perc = (imgFigure.Height / 100) + 20
 
-        If perc < 100 Then
+        If (perc < 100) Or (steps < 0) Then
             Dim newheight As Integer = imgFigure.Height + (steps * perc)
             Dim newwidth As Integer = imgFigure.Width + (steps * perc)
             ' Both sides must stay above 20 pixels, otherwise this step is ignored.
