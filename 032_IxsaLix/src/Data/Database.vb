@@ -90,12 +90,17 @@ Namespace Data
                 Dim bSuccess As Boolean = False
                 inDatabasePath = inDatabasePath.Trim
                 Try
-                    If Not meTransaction Is Nothing Then meTransaction.Rollback()
+                    RollbackTransaction()
                     If UseOpenedConnections Then
                         If Glob.DbConnections.ContainsPath(inDatabasePath) Then
-                            meConnection = Glob.DbConnections.GetByPath(inDatabasePath).Connection
+                            Dim sharedCnn As SipConnection = Glob.DbConnections.GetByPath(inDatabasePath).Connection
+                            If Not sharedCnn Is meConnection Then Close()
+                            meConnection = sharedCnn
+                            If Glob.DbConnections.ContainsKey(meUniqueKey) Then Glob.DbConnections.Remove(meUniqueKey)
+                            Glob.DbConnections.Add(meUniqueKey, New ConnectionListType(meConnection, inDatabasePath))
                             Return True
                         End If
+                        Close()
                         meConnection = New SipConnection
                         bSuccess = meConnection.Open(inDatabasePath, inPw, bReadOnly, outEx)
                         If Not bSuccess Then Exit Try
@@ -283,7 +288,7 @@ Namespace Data
             End Function
 
             Shared Function IsOraConnection(ByVal dbPath As String) As Boolean
-                Return SipConnection.GetOraPar(dbPath, "", "", "")
+                Return SipConnection.IsOraConnection(dbPath)
             End Function
 
             Private Function ParseSelectAsCommand(ByVal sqlCmd As String) As String
@@ -312,7 +317,7 @@ Namespace Data
                         Dim AbfragenTeil As String = Mid(actSql, InStr(1, LCase(actSql), " as ") + 4)
 
                         'davor: Ergebnisname, also der Name unter dem die Ergebnisse in der MDB gespeichert werdenIn -> Ergebnisname
-                        Dim posCrTabStart As Integer = actSql.IndexOf("create table ") + Convert.ToString("create table ").Length
+                        Dim posCrTabStart As Integer = actSql.ToLower.IndexOf("create table ") + Convert.ToString("create table ").Length
 
                         'Ende des Ergebnissnamens finden
                         Dim posSpaceEnd As Long = actSql.ToLower.IndexOf(" ", posCrTabStart)
@@ -1040,6 +1045,7 @@ Namespace Data
                     errMsg = "Error." & Environment.NewLine & "GetKeyColList, Error-ID: " & radNo.ToString & Environment.NewLine & ex.Message & Environment.NewLine
                     errMsg &= "ConnectionString:" & meConnection.DatabasePath & Environment.NewLine
                     errMsg &= "TabName:" & inTabName & Environment.NewLine
+                    ReleasePrimKeys()
                     Throw ex
                 End Try
 
@@ -1298,10 +1304,11 @@ Namespace Data
             Shared Function SetPassword(ByVal inDatabasePath As String, ByVal oldPw As String, ByVal newPw As String) As Boolean
                 Try
                     Dim sipCnn As New SipConnection
-                    Dim cnn As New SQLiteConnection(sipCnn.GetSQLiteConnection(inDatabasePath, oldPw, False))
-                    cnn.Open()
-                    cnn.ChangePassword(newPw)
-                    cnn.Close()
+                    Using cnn As New SQLiteConnection(sipCnn.GetSQLiteConnection(inDatabasePath, oldPw, False))
+                        cnn.Open()
+                        cnn.ChangePassword(newPw)
+                        cnn.Close()
+                    End Using
                     Return True
                 Catch ex As Exception
                     ErrorReporting.ReportError(ex)
@@ -1769,6 +1776,7 @@ Namespace Data
                             retVal = x.ValNum(atNme)
                         End If
                     Else
+                        success = False
                         retVal = x.ValStr(atNme)
                     End If
                     Return retVal
