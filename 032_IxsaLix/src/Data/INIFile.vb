@@ -121,13 +121,18 @@ Public Class INIFile
         If inFilePath.Trim.StartsWith(".") Then
             ' A path starting with "." is joined to the application folder, e.g. base "C:\App\"
             ' and ".\cfg.ini" give "C:\App\.\cfg.ini".
-            inFilePath = AppDomain.CurrentDomain.BaseDirectory.Trim.Trim("\"c).Trim("/"c) & "\" & inFilePath
+            inFilePath = AppDomain.CurrentDomain.BaseDirectory.Trim.TrimEnd("\"c, "/"c) & "\" & inFilePath
         End If
 
         If IO.File.Exists(inFilePath) Then
-            InitValues(inFilePath)
-            ' Success shows only that the file existed; a read error inside GetFileLines still
-            ' leaves it True with no values.
+            Try
+                InitValues(inFilePath)
+            Catch ex As IO.IOException
+                Return
+            Catch ex As UnauthorizedAccessException
+                Return
+            End Try
+            ' Success shows that the file existed and could be read.
             meSuccess = True
         Else
             Return
@@ -160,8 +165,10 @@ Public Class INIFile
             If value.StartsWith("[") Then
                 sectionName = GetSectionName(value).ToLower
                 ' Section names are lower-cased, so a repeated header in any case, or
-                ' [no_section], makes Add throw, and Init does not catch it.
-                meSectionList.Add(sectionName, New INIFile.KeyValueList)
+                ' [no_section], continues the section already added.
+                If Not meSectionList.ContainsKey(sectionName) Then
+                    meSectionList.Add(sectionName, New INIFile.KeyValueList)
+                End If
             Else ' get the key-value pair
                 GetKeyValue(value, meValSeparator, key, val)
                 key = key.ToLower
@@ -183,7 +190,7 @@ Public Class INIFile
     ''' <remarks>none</remarks>
     Private Function GetFileLines(ByVal inFilePath As String) As String()
         Dim retList As New List(Of String)
-        ' Any read error is swallowed and returns the lines collected so far, possibly none.
+        ' Any read error is passed on to the caller.
         Try
             If IO.File.Exists(inFilePath) Then
                 Dim lines() As String = IO.File.ReadAllLines(inFilePath)
@@ -200,6 +207,7 @@ Public Class INIFile
                 Next
             End If
         Catch ex As Exception
+            Throw
         End Try
 
         Return retList.ToArray
@@ -258,7 +266,7 @@ Public Class INIFile
         Try
             If lines.Length > 0 Then
                 For Each l As String In lines
-                    If l.Contains(":") Then colonLines += 1
+                    If l.Contains(":") AndAlso (Not l.Contains("=") OrElse l.IndexOf(":"c) < l.IndexOf("="c)) Then colonLines += 1
                 Next
                 ' Needs strictly more than 70 percent of the kept lines, headers included: 7 of 10
                 ' gives '=', 8 of 10 gives ':'.
