@@ -170,6 +170,9 @@ Public Class PDF
             For i As Integer = 1 To obj.Options.Count
                 opt = obj.Options.Item(i)
                 If opt.Name.ToLower.Equals("filter") Then
+                    If i = obj.Options.Count Then
+                        Exit For
+                    End If
                     opt = obj.Options.Item(i + 1) 'The Name value is allways the next word
                     If Not FilterKnownNames.IsKnown(opt.Name) Then
                         Exit For
@@ -198,7 +201,11 @@ Public Class PDF
                 End If
                 objStartPos2 = ByteTools.IndexOf(inBytes, ByteTools.StoBA(" obj"), objStartPos + 1)
                 objEndPos = ByteTools.IndexOf(inBytes, ByteTools.StoBA("endobj"), objStartPos)
+                If objEndPos = -1 Then
+                    Exit While
+                End If
                 If Not (objStartPos2 = -1) And objStartPos2 < objEndPos Then
+                    startPos = objStartPos2
                 Else
                     objEndPos = objEndPos + "endobj".Length
                     ReDim obj(objEndPos - objStartPos)
@@ -442,8 +449,9 @@ Public Class PDF
         End Function
         Public Shared Function DecodeDeflateStream(ByVal inBytes() As Byte) As Byte()
             inBytes = RemovePDFStreamHeader(inBytes)
-            Dim tmpFOutStream As IO.Compression.DeflateStream = New IO.Compression.DeflateStream(New IO.MemoryStream(inBytes), IO.Compression.CompressionMode.Decompress)
-            Return ByteTools.FromStream(tmpFOutStream)
+            Using tmpFOutStream As IO.Compression.DeflateStream = New IO.Compression.DeflateStream(New IO.MemoryStream(inBytes), IO.Compression.CompressionMode.Decompress)
+                Return ByteTools.FromStream(tmpFOutStream)
+            End Using
         End Function
         ' Remove non supported header
         Private Shared Function RemovePDFStreamHeader(ByVal inByte() As Byte) As Byte()
@@ -454,7 +462,7 @@ Public Class PDF
             bt(1) = 156
             pos = ByteTools.IndexOf(inByte, bt, 0)
             Dim outBa() As Byte = inByte
-            If pos > -1 AndAlso pos = 0 Then
+            If inByte.Length > 1 AndAlso inByte(0) = 120 AndAlso (CInt(inByte(0)) * 256 + CInt(inByte(1))) Mod 31 = 0 Then
                 ReDim Preserve outBa(outBa.Length - 3)
                 Array.Copy(inByte, 2, outBa, 0, outBa.Length)
             End If
