@@ -19,8 +19,8 @@ Partial Public Class RTF
 #Region "RTF Building"
 	
     Public Function GetNewName() As String
-        For i As Long = Long.MinValue To Long.MaxValue
-		    If Not Me.ContainsKey(i.ToString) Then
+        For i As Integer = Integer.MinValue To Integer.MaxValue
+		    If Not Me.ContainsKey(i) Then
 			    Return i.ToString
 			End If
 		Next
