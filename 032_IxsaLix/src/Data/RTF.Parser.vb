@@ -53,6 +53,16 @@ Partial Public Class RTF
                         hasTransposed = False
                         bIsOp = True
                         slashPos = i
+                    Else
+                        If bIsOp Then
+                            word = New String(letterChars, slashPos, i - slashPos)
+                            AddToOpList(opList, word)
+                        End If
+                        bIsOp = False
+                        hasTransposed = True
+                        If txtStartPos = -99 Then
+                            txtStartPos = i
+                        End If
                     End If
                 ElseIf [cChar].ToString = " " Or Convert.ToInt32([cChar]) = 13  Or Convert.ToInt32([cChar]) = 10 Then
                     'A Space has been found, be it a space, or the end of an op code
@@ -160,7 +170,7 @@ Partial Public Class RTF
                     End If
                 ElseIf [cChar].ToString = "}" Then
                     If i - start > 1 Then
-                        strTemp = New String(letterChars, start, i - start - 1)
+                        strTemp = New String(letterChars, start, i - start)
                         colTbl.Add(GetColor(strTemp))
                     End If
                 End If
@@ -288,7 +298,10 @@ Partial Public Class RTF
     Private Shared Sub AddToOpList(opList As Dictionary(Of Integer, OpObject), op As String)
         Try
             Dim opObj As OpObject = GetOpObject(op)
-            opObj.Id = opList.Count + 1
+            opObj.Id = 1
+            For Each k As Integer In opList.Keys
+                If k >= opObj.Id Then opObj.Id = k + 1
+            Next
             If Not opObj.Name.Trim.ToLower = "par" Then
                 RemoveExistingOp(opList, opObj)
             End If
@@ -353,10 +366,10 @@ Partial Public Class RTF
         sPar = sPar.Trim
         
         If d = SearchDirection.forward Then
-            startValue = letterChars.Length - 1
+            startValue = letterChars.Length
             direction = 1
         ElseIf d = SearchDirection.backward Then
-            startValue = 0
+            startValue = sPar.Length
             direction = -1
         End If
         
