@@ -130,7 +130,9 @@ Partial Public Class RTF
                 End If
             End If  
 		Else
-		    ' Characters above 127 become \' escapes, and newlines become \par.
+		    ' Braces are escaped, characters above 127 become escapes, and newlines become \par.
+		    ' Backslashes stay, since callers put control words such as \par in the text.
+		    txt = txt.Replace("{", "\{").Replace("}", "\}")
 		    txt = ReplaceSpecialChars(txt)
 		    txt = txt.Replace(Environment.NewLine, "\par ")
 	    End If
@@ -214,7 +216,7 @@ Partial Public Class RTF
                 If startPos + 1 > nText.Length Then
                     Exit While
                 End If
-                startPos = nText.IndexOf("\'", startPos+1)
+                startPos = nText.IndexOf("\'", startPos)
                 If startPos > -1 Then
                     If startPos+4 >= nText.Length + 1 Then
                        Exit While
@@ -223,6 +225,7 @@ Partial Public Class RTF
                     If Not words.Contains(rtfCode) Then
                         words.Add(rtfCode)
                     End If
+                    startPos += 1
                 End If
             End While
             For Each word As String In words
@@ -253,7 +256,9 @@ Partial Public Class RTF
 	
     Public Shared Function CharToRTF(ByVal inChar As Char) As String
         ' For example, the character with code 233 gives "\'E9".
-        Return "\'" & String.Format("{0:X2}", System.Convert.ToInt32(inChar))
+        Dim code As Integer = System.Convert.ToInt32(inChar)
+        If code > 255 Then Return "\u" & If(code > 32767, code - 65536, code).ToString(Globalization.CultureInfo.InvariantCulture) & "?"
+        Return "\'" & String.Format("{0:X2}", code)
 	End Function
 	
 	Private Shared Function IsRtf(ByVal txt As String) As Boolean
