@@ -39,10 +39,11 @@ Partial Public Class ErrorReporting
                 ' removed only when it starts the value.
                 meErrorLogFilePath = folder & "SIPPixelErrorReporting.txt"
             End If
-            Dim errorFileStream As StreamWriter = New StreamWriter(meErrorLogFilePath, True)
-            errorFileStream.WriteLine("Date and time of the error: " & DateTime.Now)
-            errorFileStream.WriteLine(e.ToString)
-            errorFileStream.Close()
+            Using errorFileStream As StreamWriter = New StreamWriter(meErrorLogFilePath, True)
+                errorFileStream.WriteLine("Date and time of the error: " & DateTime.Now)
+                errorFileStream.WriteLine(e.ToString)
+                errorFileStream.Close()
+            End Using
 
             If ShowUIMessageBox Then
                 Dim msgText = "Error occured: " & e.Message()
