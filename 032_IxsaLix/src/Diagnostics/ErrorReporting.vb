@@ -3,7 +3,7 @@ Imports System.Threading
 
 Namespace Diagnostics
 Public Class Log
-    Private Shared meWriteMutex As Mutex
+    Private Shared meWriteMutex As Mutex = New Mutex
     Private Shared meLogActive As Boolean = False
     Private Shared meLogDirectory As String = ""
 
@@ -83,8 +83,11 @@ Partial Public Class ErrorReporting
     Public Shared Sub EnableErrorReporting(ByVal fileName As String)
         Try
             g_fileName = fileName
-            If g_sw IsNot Nothing Then
-                g_sw.Close()
+            Dim oldSw As StreamWriter = g_sw
+            If oldSw IsNot Nothing Then
+                SyncLock oldSw
+                    oldSw.Close()
+                End SyncLock
                 g_sw = Nothing
             End If
             ' Appends in UTF-8. The blank line and the date separate sessions within the same
@@ -110,7 +113,7 @@ Partial Public Class ErrorReporting
                     g_sw.WriteLine(DateAndTime.Now.ToString + ex.GetType().ToString)
                     g_sw.WriteLine(text)
                     g_sw.WriteLine(ex.Message.ToString)
-                    g_sw.WriteLine(ex.StackTrace.ToString)
+                    g_sw.WriteLine(ex.StackTrace)
 
                     If ex.InnerException IsNot Nothing Then
                         WriteInnerException(ex.InnerException)
@@ -122,7 +125,7 @@ Partial Public Class ErrorReporting
         Catch ex2 As Exception
             ' Any failure while writing switches reporting off until EnableErrorReporting is
             ' called again.
-            g_sw = Nothing
+            DropWriter()
         End Try
     End Sub
 
@@ -134,7 +137,7 @@ Partial Public Class ErrorReporting
                     g_sw.WriteLine(Now.ToString + ex.GetType().ToString)
                     g_sw.WriteLine(text)
                     g_sw.WriteLine(ex.Message.ToString)
-                    g_sw.WriteLine(ex.StackTrace.ToString)
+                    g_sw.WriteLine(ex.StackTrace)
 
                     If ex.InnerException IsNot Nothing Then
                         WriteInnerException(ex.InnerException)
@@ -144,7 +147,7 @@ Partial Public Class ErrorReporting
                 End SyncLock
             End If
         Catch ex2 As Exception
-            g_sw = Nothing
+            DropWriter()
         End Try
     End Sub
 
@@ -155,7 +158,7 @@ Partial Public Class ErrorReporting
                     g_sw.WriteLine("")
                     g_sw.WriteLine(Now.ToString + ex.GetType().ToString)
                     g_sw.WriteLine(ex.Message.ToString)
-                    g_sw.WriteLine(ex.StackTrace.ToString)
+                    g_sw.WriteLine(ex.StackTrace)
 
                     If ex.InnerException IsNot Nothing Then
                         WriteInnerException(ex.InnerException)
@@ -165,7 +168,7 @@ Partial Public Class ErrorReporting
                 End SyncLock
             End If
         Catch ex2 As Exception
-            g_sw = Nothing
+            DropWriter()
         End Try
     End Sub
 
@@ -173,7 +176,7 @@ Partial Public Class ErrorReporting
         g_sw.WriteLine("Inner Exception: ")
         g_sw.WriteLine(Now.ToString + ex.GetType().ToString)
         g_sw.WriteLine(ex.Message.ToString)
-        g_sw.WriteLine(ex.StackTrace.ToString)
+        g_sw.WriteLine(ex.StackTrace)
 
         ' Recurses through the whole chain of inner exceptions, still inside the caller's lock.
         If ex.InnerException IsNot Nothing Then
@@ -183,9 +186,12 @@ Partial Public Class ErrorReporting
 
     Public Shared Sub DeleteLogFile()
         Try
-            If g_sw IsNot Nothing Then
+            Dim sw As StreamWriter = g_sw
+            If sw IsNot Nothing Then
                 ' The open writer holds the file, so it is closed before File.Delete.
-                g_sw.Close()
+                SyncLock sw
+                    sw.Close()
+                End SyncLock
                 g_sw = Nothing
             End If
             If g_fileName IsNot Nothing Then
@@ -196,6 +202,18 @@ Partial Public Class ErrorReporting
             MsgBox("Error while closing error report " + ex.Message)
         End Try
 
+    End Sub
+
+    Private Shared Sub DropWriter()
+        Dim sw As StreamWriter = g_sw
+        g_sw = Nothing
+        If sw Is Nothing Then Return
+        SyncLock sw
+            Try
+                sw.Close()
+            Catch
+            End Try
+        End SyncLock
     End Sub
     Public Shared Function IsLogFile(ByVal errorFile As String) As Boolean
         If g_fileName Is Nothing Then Return False
