@@ -42,6 +42,7 @@ Public Class NetworkInfoUpdater
             Glob.Log("check must update 6")
             If rSet.ReadNext Then lastDbUpdate = rSet.ValDate("valD")
             Glob.Log("check must update7")
+            netDb.Close()
         End If
 
         If actDbDate.ToOADate > 0 And lastDbUpdate.ToOADate > 0 Then
@@ -60,6 +61,7 @@ Public Class NetworkInfoUpdater
         If db.Connect(inDbPath) Then
             db.Execute("delete from Init where nme = 'LastDatabaseUpdate'")
             db.Execute("insert into Init (nme, valD) select 'LastDatabaseUpdate', datetime()")
+            db.Close()
         End If
 
     End Sub
@@ -106,6 +108,7 @@ Public Class NetworkInfoUpdater
                 If Not db.WriteXmlToDb(xml, ex) Then
                     If ex IsNot Nothing Then Throw ex
                 End If
+                db.Close()
             Else
                 If ex IsNot Nothing Then Throw ex
             End If
