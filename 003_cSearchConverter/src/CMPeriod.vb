@@ -92,6 +92,7 @@ Public Class CMPeriod : Inherits ConditionMaker
 			End If
 			prs.xmlSrch.CloseCol()
 			prs.xmlSrch.CloseBrk()
+			rs.Close()
 		End If
 		
 		db.Close()
