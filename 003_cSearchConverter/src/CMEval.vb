@@ -119,6 +119,7 @@ Public Class CMEval
                     typeEv.cmt = GetEvCmt(typeEv.id)
                     list.Add(typeEv)
                 End While
+                recSet.Close()
             End If
             con.Close()
         End If
@@ -134,6 +135,7 @@ Public Class CMEval
                 While recSet.ReadNext()
                     retList &= "," & (recSet.ValNum("val") - 1).ToString
                 End While
+                recSet.Close()
             End If
             con.Close()
         End If
@@ -153,6 +155,7 @@ Public Class CMEval
                 Else
                     retCmt = ""
                 End If
+                recSet.Close()
             End If
             con.Close()
         End If
