@@ -69,6 +69,18 @@ Public Class UserServerTests
     End Sub
 
     <Fact>
+    Public Sub B_Memo_IsChangedAndRemovedByItsCreatorOnly()
+        Dim itf As New SipUserServer.Itf(fx.UserDbPath, fx.User)
+        Dim added As New Manager(itf.ExecuteProcess(127, Request("info", "action", 6, "usrid", fx.User.Id, "docId", 102, "memid", 202, "statid", MemoStatus, "cmttext", "own memo").Source).ReturnStr)
+        Assert.True(added.SetTable("info"))
+        Dim cmtId As Long = added.ValNum("cmtid")
+
+        Assert.Equal(-3988L, itf.ExecuteProcess(127, Request("info", "action", 8, "usrid", 99, "cmtid", cmtId, "statid", MemoStatus, "cmttext", "changed").Source).ReturnId)
+        Assert.Equal(-3989L, itf.ExecuteProcess(127, Request("info", "action", 7, "usrid", 99, "cmtid", cmtId).Source).ReturnId)
+        Assert.Contains("<cmttext>own memo</cmttext>", Send(127, Request("info", "action", 9, "usrid", fx.User.Id, "docId", 102)))
+    End Sub
+
+    <Fact>
     Public Sub C_FamilyComment_IsSetForOneMemberAndReadForTheOther()
         Dim setReq As Manager = Request("info", "setnetcmt", "true", "usrid", fx.User.Id)
         AddTable(setReq, "netcmt", "famId", 301, "netCmt", "family note", "LMod", "20240101000000", "memid", 201)
