@@ -229,6 +229,10 @@ Public Class AssignApplicantToGroupDialog
         pbAss.Visible = False
         Me.txtFilterAss.Enabled = True
         Me.cbHideAssignedApplicant.Enabled = True
+        If Me.assTree IsNot Nothing Then
+            panelAss.Controls.Remove(Me.assTree)
+            Me.assTree.Dispose()
+        End If
         Me.assTree = New Tree(m_assView)
         Me.assTree.Dock = DockStyle.Fill
         AddColumns(assTree, True)
