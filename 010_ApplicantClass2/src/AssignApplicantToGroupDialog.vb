@@ -686,11 +686,11 @@ Public Class AssignApplicantToGroupDialog
     End Sub
 
     ''' <summary>
-    ''' The menu is enabled only for exactly one selected group. A single selected node must
-    ''' therefore be that group, which makes the CType cast hold.
+    ''' The menu is enabled only for exactly one selected group, which applicant rows may stand
+    ''' beside; only the group nodes of the selection count, which makes the CType cast hold.
     ''' </summary>
     Private Sub EditPermissions()
-        Dim selection As Node() = groupTree.GetSelected()
+        Dim selection As Node() = groupTree.GetSelected().OfType(Of UserAssGrpNode)().ToArray()
         If selection.Count = 1 Then
 
             Dim SipSrvComm As New Permissions(ServerObject.Type.pms_ApplGrp)
