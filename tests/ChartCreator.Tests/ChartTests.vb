@@ -115,6 +115,22 @@ Public Class ChartTests
         End Try
     End Sub
 
+    ''' <summary>A second evaluation on the same Itf charts its own reply only, not the first one's counts again.</summary>
+    <Fact>
+    Public Sub ASecondEvaluationChartsOnlyItsOwnCounts()
+        Const reply As String = "<RN><topEv><e><c>3</c><y>2010</y><n>A</n></e><e><c>4</c><y>2011</y><n>A</n></e></topEv></RN>"
+        Dim itf As New Global.ChartCreator.Itf(Nothing, Anna)
+        itf.CreateTopEval(reply, 55, False, AnalyseDate.ApplicationDate)
+        Charts().Single().Close()
+        itf.CreateTopEval(reply, 55, False, AnalyseDate.ApplicationDate)
+        Dim frm As Global.ChartCreator.ChartForm = Charts().Single()
+        Try
+            Assert.Equal({"Evaluation:7"}, Values(frm.Chart))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
 #Region "Top classes"
 
     ''' <summary>
