@@ -207,8 +207,9 @@ Public Class frmCmt
 
     Private Sub frmCmt_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Try
-            ' The close is always cancelled. The form is only hidden, and only when no edit is
-            ' pending.
+            ' A close by the user is always cancelled. The form is only hidden, and only when no
+            ' edit is pending.
+            If e.CloseReason <> CloseReason.UserClosing Then Exit Sub
             e.Cancel = True
             If cmdCancel.Enabled Or cmdSveCmt.Enabled Then
                 Dim dlg As New DialogBox
