@@ -57,4 +57,21 @@ Public Class FamilyViewTests
         Assert.Equal({501, 502}, ids)
     End Sub
 
+    <Fact>
+    Public Sub FamilyWithoutALaterCountry_GivesItsDocumentOnce()
+        ' family 301: EP 1234567 A1 only; US is asked for after EP
+        Dim ep As New Document(501, "EP", "1234567", "A1") With {.Published = #3/1/2020#, .Filed = #1/1/2019#}
+        Dim mem As New Member(101)
+        mem.Documents.Add(ep)
+        Dim fam As New Family(301)
+        fam.Members.Add(mem)
+        Dim sd As New SelectedDocuments(New FamilyViewCtrl With {.Families = New List(Of Family) From {fam}})
+        Dim ids As New List(Of Long)
+
+        sd.SelectPublished(1, New List(Of String) From {"EP", "US"}, ids)
+        Assert.Equal({501L}, ids)
+        sd.SelectFiled(1, New List(Of String) From {"EP", "US"}, ids)
+        Assert.Equal({501L}, ids)
+    End Sub
+
 End Class
