@@ -25,7 +25,7 @@ Public Class ApplicantExport
         If fName = "" Then fName = ExcelExportCommon.GetFilePath()
         If fName <> "" Then
             ' The save dialog filter sets no extension, so .xlsx is added here.
-            If Not fName.EndsWith(".xlsx") Then fName += ".xlsx"
+            If Not fName.EndsWith(".xlsx", System.StringComparison.OrdinalIgnoreCase) Then fName += ".xlsx"
             CreateExcelFile(fName, lst)
         End If
 
