@@ -19,7 +19,7 @@ Public Class ChartExport
         Dim filePath As String = ExcelExportCommon.GetFilePath()
         If filePath <> "" Then
             ' The save dialog filter sets no extension, so .xlsx is added here.
-            If Not filePath.EndsWith(".xlsx") Then filePath += ".xlsx"
+            If Not filePath.EndsWith(".xlsx", System.StringComparison.OrdinalIgnoreCase) Then filePath += ".xlsx"
             CreateExcelFile(filePath, chrt, isCummulated)
         End If
 
