@@ -17,7 +17,7 @@ Public Class ClassificationExport
         filePath = ExcelExportCommon.GetFilePath()
         If filePath <> "" Then
             ' The save dialog filter sets no extension, so .xlsx is added here.
-            If Not filePath.EndsWith(".xlsx") Then filePath += ".xlsx"
+            If Not filePath.EndsWith(".xlsx", System.StringComparison.OrdinalIgnoreCase) Then filePath += ".xlsx"
             CreateExcelFile(filePath, rowContent, isIpc)
         End If
 
