@@ -37,7 +37,7 @@ Public Class CountryExport
         If filePath <> "" Then
             If result = -1 Then Exit Sub
             ' The save dialog filter sets no extension, so .xlsx is added here.
-            If Not filePath.EndsWith(".xlsx") Then filePath += ".xlsx"
+            If Not filePath.EndsWith(".xlsx", System.StringComparison.OrdinalIgnoreCase) Then filePath += ".xlsx"
             CreateExcelFile(filePath, lst)
         End If
         If errMsg <> "" Then MsgBox(errMsg, 0, "Excel Export failed")
