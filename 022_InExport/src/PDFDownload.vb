@@ -37,9 +37,11 @@ Public Class PDFDownload
     End Function
     Public Function GetFailedCount() As Integer
         Dim tmp_ct As Integer = 0
-        For Each dl As ImageDownload In mLoaderList
-            If dl.Failed Then tmp_ct += 1
-        Next
+        SyncLock Me
+            For Each dl As ImageDownload In mLoaderList
+                If dl.Failed Then tmp_ct += 1
+            Next
+        End SyncLock
 
         Return tmp_ct
     End Function
