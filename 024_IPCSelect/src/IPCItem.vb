@@ -162,8 +162,8 @@ Public Class IPCItem
       If ((Me.Type And IPCItemType.ECLA) = IPCItemType.ECLA) Then
         Dim nr As New System.Text.StringBuilder("")
         nr.Append(Me.C1)
-        nr.Append(FillWithZeros(Me.C2.ToString, 2, True))
-        nr.Append(Me.C3)
+        If Me.C2 <> -1 Then nr.Append(FillWithZeros(Me.C2.ToString, 2, True))
+        nr.Append(ReturnEmptyIfNull(Me.C3))
         nr.Append(ReturnEmptyIfminusOne(Me.C4))
         ' Subgroup parts are added only when C5 is set. Unset parts add nothing.
         If Me.C5 <> -1 Then
