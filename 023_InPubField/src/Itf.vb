@@ -95,8 +95,11 @@ Public Class Itf
 
         cnMain.Connect(inDbPath)
         ' True reads the URL download date. GetUpdateXMLRequest reads the field date with False.
-        actDwnldDate = addFld.GetLastDownloadDate(cnMain, True)
-        cnMain.Close()
+        Try
+            actDwnldDate = addFld.GetLastDownloadDate(cnMain, True)
+        Finally
+            cnMain.Close()
+        End Try
 
         GetUpdateUrlXMLRequest = XMLRequest.GetUrlList(user.Id, famId, memId, actDwnldDate)
     End Function
@@ -118,8 +121,11 @@ Public Class Itf
         Dim actDwnldDate As New Date(1899, 1, 1)       ' Initialize to lowest date as default
 
         cnMain.Connect(inDbPath)
-        actDwnldDate = addFld.GetLastDownloadDate(cnMain, False)
-        cnMain.Close()
+        Try
+            actDwnldDate = addFld.GetLastDownloadDate(cnMain, False)
+        Finally
+            cnMain.Close()
+        End Try
 
         ' Nothing for docLst means the request carries no doclst table.
         GetUpdateXMLRequest = XMLRequest.GetFieldList(user.Id, actDwnldDate, Nothing)
