@@ -227,27 +227,30 @@ Public Class AdditionalFields
         Dim x As New Manager(meSvrData)
         Dim cn As New Connector
         If Not x.IsValid OrElse Not cn.Connect(inDbPath) Then Exit Sub
-        CreateTables(cn)
-        If x.SetTable("fieldlist") Then
-            GetCommand(cn, "delete from InDocField").ExecuteNonQuery()
-            Do Until x.EOF
-                GetCommand(cn, "insert into InDocField (FldId, Name) values (@p0, @p1)", x.ValNum("id"), x.ValStr("name")).ExecuteNonQuery()
-                x.MoveNext()
-            Loop
-        End If
-        If x.SetTable("fieldvalues") Then
-            Do Until x.EOF
-                Dim docId As Long = x.ValNum("docid")
-                If docLst Is Nothing OrElse Array.IndexOf(docLst, docId) >= 0 Then
-                    GetCommand(cn, "delete from InDocFieldData where FldId = @p0 and DocId = @p1", x.ValNum("id"), docId).ExecuteNonQuery()
-                    GetCommand(cn, "insert into InDocFieldData (FldId, DocId, Val, LModTime, LModUser) values (@p0, @p1, @p2, @p3, @p4)", _
-                               x.ValNum("id"), docId, x.ValStr("value"), x.ValDate("lmodtime"), x.ValNum("lmoduserid")).ExecuteNonQuery()
-                End If
-                x.MoveNext()
-            Loop
-        End If
-        If x.SetTable("info") AndAlso Not x.EOF Then SetLastDownloadDate(cn, x.ValDate("actdate"), False)
-        cn.Close()
+        Try
+            CreateTables(cn)
+            If x.SetTable("fieldlist") Then
+                GetCommand(cn, "delete from InDocField").ExecuteNonQuery()
+                Do Until x.EOF
+                    GetCommand(cn, "insert into InDocField (FldId, Name) values (@p0, @p1)", x.ValNum("id"), x.ValStr("name")).ExecuteNonQuery()
+                    x.MoveNext()
+                Loop
+            End If
+            If x.SetTable("fieldvalues") Then
+                Do Until x.EOF
+                    Dim docId As Long = x.ValNum("docid")
+                    If docLst Is Nothing OrElse Array.IndexOf(docLst, docId) >= 0 Then
+                        GetCommand(cn, "delete from InDocFieldData where FldId = @p0 and DocId = @p1", x.ValNum("id"), docId).ExecuteNonQuery()
+                        GetCommand(cn, "insert into InDocFieldData (FldId, DocId, Val, LModTime, LModUser) values (@p0, @p1, @p2, @p3, @p4)", _
+                                   x.ValNum("id"), docId, x.ValStr("value"), x.ValDate("lmodtime"), x.ValNum("lmoduserid")).ExecuteNonQuery()
+                    End If
+                    x.MoveNext()
+                Loop
+            End If
+            If x.SetTable("info") AndAlso Not x.EOF Then SetLastDownloadDate(cn, x.ValDate("actdate"), False)
+        Finally
+            cn.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -256,14 +259,17 @@ Public Class AdditionalFields
     Public Sub UpdateUrlData(ByVal usrId As Long, ByVal inDbPath As String, ByVal famId As Long, ByVal memId As Long)
         Dim cn As New Connector
         If Not cn.Connect(inDbPath) Then Exit Sub
-        CreateTables(cn)
-        GetCommand(cn, "delete from InUrl where FamId = @p0 and MemId = @p1", famId, memId).ExecuteNonQuery()
-        For Each u As UrlObject In ReadUrls(New Manager(meSvrData))
-            GetCommand(cn, "insert into InUrl (UrlId, FamId, MemId, Link, Text) values (@p0, @p1, @p2, @p3, @p4)", _
-                       u.urlId, u.famId, u.memId, u.Link, u.Text).ExecuteNonQuery()
-        Next
-        SetLastDownloadDate(cn, Now, True)
-        cn.Close()
+        Try
+            CreateTables(cn)
+            GetCommand(cn, "delete from InUrl where FamId = @p0 and MemId = @p1", famId, memId).ExecuteNonQuery()
+            For Each u As UrlObject In ReadUrls(New Manager(meSvrData))
+                GetCommand(cn, "insert into InUrl (UrlId, FamId, MemId, Link, Text) values (@p0, @p1, @p2, @p3, @p4)", _
+                           u.urlId, u.famId, u.memId, u.Link, u.Text).ExecuteNonQuery()
+            Next
+            SetLastDownloadDate(cn, Now, True)
+        Finally
+            cn.Close()
+        End Try
     End Sub
 
     Private Sub CreateTables(ByVal cn As Connector)
