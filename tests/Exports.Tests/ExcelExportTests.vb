@@ -78,8 +78,9 @@ Public Class ExcelExportTests
         Assert.Equal({"DocNo", "Title", "Published", "Applicant"}, rows(0))
         Assert.Equal({"US 7654321 B2", "Valve", DateText(#6/1/2021#), "Initech"}, rows(1))
         Assert.Equal({"EP 1234567 A1", "Pump", DateText(#3/1/2020#), "ACME," & Environment.NewLine & "Umbrella"}, rows(2))
-        ' each header stands in the column of its cells
+        ' each header stands in the column of its cells, and the workbook is valid
         Using doc As SpreadsheetDocument = SpreadsheetDocument.Open(path, False)
+            Assert.Empty(New DocumentFormat.OpenXml.Validation.OpenXmlValidator().Validate(doc).Select(Function(v) v.Description))
             For Each r As Row In doc.WorkbookPart.WorksheetParts.First().Worksheet.Descendants(Of Row)()
                 Assert.Equal({"A", "B", "C", "D"}, r.Elements(Of Cell)().Select(Function(c) c.CellReference.Value).ToArray())
             Next
