@@ -126,7 +126,10 @@ Public Class ClientInterface
 
         ' encrypt stream 
         xmlOut = crypt.Encrypt(xmlOut, sessn, proxyObj, errMsg)
-        If xmlOut = "-1" Then Return "Init failed"
+        If xmlOut = "-1" Then
+            retCode = -1
+            Return "Init failed"
+        End If
         If errMsg <> "" Then
             ShowErrorMessage(errMsg)
             Return Nothing
@@ -159,6 +162,7 @@ Public Class ClientInterface
                 Log.SvrLog.Wrte("RETURN procNo: " & procNo.ToString & " retCode: " & result & " xml(crypted): " & xmlOut, False)
 
                 If result = -1 Or result = -4 Then
+                    initRetries = initRetries + 1
                     If result = -4 Then
                         sessn.EmptySnStr()
                     End If
