@@ -143,11 +143,7 @@ Public Class WordSorter
     ' Methods
     Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         If (x.WordCount = y.WordCount) Then
-            If (x.Score > y.Score) Then
-                Return -1
-            Else
-                Return 1
-            End If
+            Return y.Score.CompareTo(x.Score)
         End If
         If (x.WordCount > y.WordCount) Then
             Return -1
@@ -170,11 +166,7 @@ Public Class WordSorterAlph
         Dim str As Integer = x.Word.CompareTo(y.Word)
         If (str = 0) Then
             If (x.WordCount = y.WordCount) Then
-                If (x.Score > y.Score) Then
-                    Return -1
-                Else
-                    Return 1
-                End If
+                Return y.Score.CompareTo(x.Score)
             End If
             If (x.WordCount > y.WordCount) Then
                 Return -1
@@ -225,11 +217,7 @@ Public Class WordSorterAlphDesc
         Dim str As Integer = y.Word.CompareTo(x.Word)
         If (str = 0) Then
             If (x.WordCount = y.WordCount) Then
-                If (x.Score < y.Score) Then
-                    Return -1
-                Else
-                    Return 1
-                End If
+                Return x.Score.CompareTo(y.Score)
             End If
             If (x.WordCount < y.WordCount) Then
                 Return -1
@@ -250,11 +238,7 @@ Public Class WordSorterDesc
     ' Methods
     Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
         If (x.WordCount = y.WordCount) Then
-            If (x.Score < y.Score) Then
-                Return -1
-            Else
-                Return 1
-            End If
+            Return x.Score.CompareTo(y.Score)
         End If
         If (x.WordCount < y.WordCount) Then
             Return -1
