@@ -53,6 +53,30 @@ Public Class MessageCompTests
         Assert.Equal(fixture.Server.SvrPubKey, New MsgCompClient.MySettings().LoadPubKeySvr())
     End Sub
 
+    ''' <summary>
+    ''' The member download (120), whose answers the client keeps: a server that keeps answering -1
+    ''' fails it after the configured tries, and the same request sent again goes to the server.
+    ''' </summary>
+    <Fact>
+    Public Sub WcfClient_ServerKeepsAnsweringMinus1_GivesUpAfterTheTries_AndTheRepeatAsksAgain()
+        Dim client As New WcfClient.SimpleInterface With {.ShowErrorWindow = False}
+        Dim result As String = "", retId As Long = 0
+        fixture.Server.FailWith = -1
+        Try
+            Dim req As Task(Of Boolean) = Task.Run(Function() client.ExecuteProcess(120, "<memLst id='9'/>", result, retId))
+            Assert.True(req.Wait(60000), "the request never ended")
+            Assert.False(req.Result)
+            Assert.Equal(-1L, retId)
+            Assert.StartsWith("communication with server failed after 3 tries", result)
+        Finally
+            fixture.Server.FailWith = 0
+        End Try
+
+        Assert.True(client.ExecuteProcess(120, "<memLst id='9'/>", result, retId))
+        Assert.Equal(TestMsgServer.Answer(120, "<memLst id='9'/>"), result)
+        Assert.Equal(0L, retId)
+    End Sub
+
     <Fact>
     Public Sub WcfMsgCompUnencrypted_SendsRequest_AndReadsTheAnswer()
         Dim res As MessageCompClient.MessageCompResponse = New MessageCompClient.WcfMsgCompUnencrypted().ExecuteProcess(7, "<req/>")

@@ -14,6 +14,8 @@ Public Class TestMsgServer
     Public SvrPvtKey As String = ""
     Public ClientPubKey As String = ""
     Public SymmKey As String = ""
+    ''' <summary>Nonzero: SyncEncRequest answers this code to every request.</summary>
+    Public FailWith As Integer = 0
     Private ReadOnly crypt As New MsgCompClient.Cryption
     Private ReadOnly tls As New MsgCompClient.Tools
 
@@ -39,6 +41,7 @@ Public Class TestMsgServer
     End Function
 
     Public Function SyncEncRequest(typStr As String, ByRef xmlStr As String, procNo As Long, ByRef retCode As Long, ByRef pubKeySvrtme As String, ByRef errMsg As String, ByRef snStr As String, pubKeySvr As String) As Integer Implements MsgCompWCFSvc.Itf.SyncEncRequest
+        If FailWith <> 0 Then Return FailWith
         Dim request As String = crypt.DecryptByKey(xmlStr, SvrPvtKey)
         ' -1: not encrypted to this server's key; the client fetches the key again and resends.
         If request Is Nothing Then Return -1
