@@ -1212,7 +1212,9 @@ Namespace Controls
 #Enable Warning
             If Me.ScrollBars = SipScrollBars.SipScrollBar Then
                 ' Any earlier settings thread still running is aborted first, so a burst of layout
-                ' passes applies only the last one.
+                ' passes applies only the last one. The Invoke overloads below drop the call when no
+                ' handle exists, so a handle is made first, on this thread.
+                DoCreateHandle()
                 SetThread(threadResize, AddressOf THREAD_ApplyScrollbarSettings)
                 threadResize.Start()
             End If
@@ -1220,10 +1222,6 @@ Namespace Controls
 
         Private Sub THREAD_ApplyScrollbarSettings()
             System.Threading.Thread.Sleep(100)
-            ' The Invoke overloads below drop the call when no handle exists, so a handle is made
-            ' first.
-            DoCreateHandle()
-
             Me.Invoke(New IxsaLix.Handlers.NoParameterHandler(AddressOf INVOKE_ApplyScrollbarSettings))
         End Sub
 
