@@ -117,10 +117,9 @@ Public Class DataGridViewColumnFilter
                     Dim myShow As Boolean = True
                     ' An empty box matches every row. The test is a case-insensitive substring
                     ' match on the trimmed text. A box holding only spaces trims to "", which
-                    ' every value contains. A cell whose Value is Nothing fails ToString and stops
-                    ' the filter part way.
+                    ' every value contains. A cell whose Value is Nothing reads as "".
                     If myCtr.Text.Length > 0 Then
-                        myShow = r.Cells(c.Index).Value.ToString.ToLower.Contains(myCtr.Text.Trim.ToLower)
+                        myShow = Convert.ToString(r.Cells(c.Index).Value).ToLower.Contains(myCtr.Text.Trim.ToLower)
                     End If
                     If myShow = False Then
                         myAdd = False
