@@ -933,10 +933,9 @@ Namespace Controls
             If meDrawBorder Then
                 ' Width - 1 and Height - 1 keep the right and bottom edges of the border inside
                 ' the client area.
-                e.Graphics.DrawRectangle( _
-                    New Pen(meBorderColor), _
-                    New Rectangle(0, 0, Me.Width - 1, Me.Height - 1) _
-                )
+                Using borderPen As New Pen(meBorderColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
+                End Using
             End If
         End Sub
 
