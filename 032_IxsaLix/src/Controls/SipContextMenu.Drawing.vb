@@ -13,7 +13,9 @@ Partial Public Class SipContextMenu
         Dim arrowColor As Color = itm.ForeColor
         If Not itm.Enabled Then arrowColor = Color.Gray
         Dim pts() As Point = {New Point(x, y - 4), New Point(x + 4, y), New Point(x, y + 4)}
-        g.FillPolygon(New SolidBrush(arrowColor), pts)
+        Using arrowBrush As New SolidBrush(arrowColor)
+            g.FillPolygon(arrowBrush, pts)
+        End Using
     End Sub
 
 End Class

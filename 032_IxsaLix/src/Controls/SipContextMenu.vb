@@ -262,7 +262,9 @@ Partial Public Class SipContextMenu
 
         ' Measured on MaxValue rather than the current value, so the bar width stays fixed as the
         ' value changes.
-        textSize = g.MeasureString(itm.MaxValue.ToString(), itm.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), itm.MaxValue.ToString().Length, 1)
+        Using sf As New StringFormat(StringFormatFlags.NoWrap)
+            textSize = g.MeasureString(itm.MaxValue.ToString(), itm.Font, Me.Size, sf, itm.MaxValue.ToString().Length, 1)
+        End Using
 
         drawColor = Color.Black
         If itm.Enabled Then
