@@ -21,7 +21,9 @@ Namespace Controls
             Dim arrowColor As Color = Color.Black
             If Me.ReadOnly Then arrowColor = Color.Gray
             Dim pts() As Point = {New Point(midX - 4, midY - 1), New Point(midX + 4, midY - 1), New Point(midX, midY + 3)}
-            g.FillPolygon(New SolidBrush(arrowColor), pts)
+            Using arrowBrush As New SolidBrush(arrowColor)
+                g.FillPolygon(arrowBrush, pts)
+            End Using
         End Sub
 
         ''' <summary>
@@ -49,12 +51,13 @@ Namespace Controls
 
             Dim fnt As Font = GetFont()
             Dim textRect As New RectangleF(x, meTop, meLeft + meWidth - 20 - x, meHeight)
-            Dim sf As New StringFormat(StringFormatFlags.NoWrap)
-            sf.LineAlignment = StringAlignment.Center
-            sf.Trimming = StringTrimming.EllipsisCharacter
-            If textRect.Width > 0 Then
-                g.DrawString(txt, fnt, New SolidBrush(foreColor), textRect, sf)
-            End If
+            Using sf As New StringFormat(StringFormatFlags.NoWrap), textBrush As New SolidBrush(foreColor)
+                sf.LineAlignment = StringAlignment.Center
+                sf.Trimming = StringTrimming.EllipsisCharacter
+                If textRect.Width > 0 Then
+                    g.DrawString(txt, fnt, textBrush, textRect, sf)
+                End If
+            End Using
         End Sub
 
     End Class
