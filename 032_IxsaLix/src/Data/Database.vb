@@ -107,6 +107,7 @@ Namespace Data
                         If Glob.DbConnections.ContainsKey(meUniqueKey) Then Glob.DbConnections.Remove(meUniqueKey)
                         Glob.DbConnections.Add(meUniqueKey, New ConnectionListType(meConnection, inDatabasePath))
                     Else
+                        Close()
                         meConnection = New SipConnection
                         bSuccess = meConnection.Open(inDatabasePath, inPw, bReadOnly, outEx)
                     End If
