@@ -785,7 +785,9 @@ End Sub
 
     Protected Overridable Sub DrawSimpleBackGround(g As Graphics, Optional border As Integer = 1)
         Dim backRect As New Rectangle(border, border, Me.Width - border * 2, Me.Height - border * 2)
-        g.FillRectangle(New SolidBrush(Me.BackColor), backRect)
+        Using backBrush As New SolidBrush(Me.BackColor)
+            g.FillRectangle(backBrush, backRect)
+        End Using
     End Sub
 
     Protected Overridable Sub DrawGradientBackGround(g As Graphics, Optional border As Integer = 1)
@@ -820,6 +822,7 @@ End Sub
         If gradRect.Width > 0 And gradRect.Height > 0 Then
             gradBrush = New Drawing2D.LinearGradientBrush(gradRect, color1, color2, meBackgroundGradientStyle)
             g.FillRectangle(gradBrush, gradRect)
+            gradBrush.Dispose()
         End If
 
         'Upper half
@@ -837,6 +840,7 @@ End Sub
         If gradRect.Width > 0 And gradRect.Height > 0 Then
             gradBrush = New Drawing2D.LinearGradientBrush(gradRect, color1, color2, meBackgroundGradientStyle)
             g.FillRectangle(gradBrush, gradRect)
+            gradBrush.Dispose()
         End If
 
         ' The glow is drawn only while hovering with GlowEnabled set, and never during the bitmap
@@ -868,6 +872,7 @@ End Sub
 
         glowBrush = New Drawing2D.LinearGradientBrush(glowRect, colorTop, colorBottom, Drawing2D.LinearGradientMode.Vertical)
         g.FillRectangle(glowBrush, glowRect)
+        glowBrush.Dispose()
     End Sub
 
     Private Function GetColorFromPoint(x As Integer, y As Integer) As Color
@@ -916,7 +921,9 @@ End Sub
             Dim btnWidth As Integer
             Dim bracketText As String
 
-            textSize = g.MeasureString(meText, MyBase.Font, Me.Size, New StringFormat(StringFormatFlags.NoWrap), meText.Length, 1)
+            Using sf As New StringFormat(StringFormatFlags.NoWrap)
+                textSize = g.MeasureString(meText, MyBase.Font, Me.Size, sf, meText.Length, 1)
+            End Using
             btnWidth = Me.Width
             btnHeight = Me.Height
             ' CInt rounds halves to even, so centring can shift by a pixel: a width of 21 gives
@@ -924,8 +931,7 @@ End Sub
             textX = CInt(btnWidth / 2) - CInt(textSize.Width / 2)
             textY = CInt(btnHeight / 2) - CInt(textSize.Height / 2)
 
-            textBrush = New SolidBrush(Me.ForeColor)
-            If Not Me.Enabled Then textBrush = New SolidBrush(Color.Gray)
+            textBrush = New SolidBrush(If(Me.Enabled, Me.ForeColor, Color.Gray))
 
             ' A textPosition above 0 overrides alignment. Left alignment puts the text at x 2;
             ' other alignments keep the centred x.
@@ -952,6 +958,7 @@ End Sub
             Else
                 g.DrawString(meText, MyBase.Font, textBrush, textX, textY)
             End If
+            textBrush.Dispose()
         End If
     End Sub
 
