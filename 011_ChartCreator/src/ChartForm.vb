@@ -12,8 +12,6 @@ Public Class ChartForm
 
     Private m_SvrTabId As Long
     Private m_Type As ChartType
-
-    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 #End Region
 
     ''' <summary>
@@ -50,7 +48,7 @@ Public Class ChartForm
         Using iconBmp As System.Drawing.Bitmap = My.Resources.diagram4
             Dim hIcon As IntPtr = iconBmp.GetHicon()
             Me.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
-            If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(hIcon)
+            IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
         End Using
         Me.TransparencyComboBox.Text = LngSelect.LocalisationDb.GetLng(2753)
         Me.UniqueTransparencyCombo.Text = LngSelect.LocalisationDb.GetLng(2753)

@@ -2,8 +2,6 @@ Public Class CountriesOverviewForm
 
   Private _isSelAll As Boolean = False
 
-  Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
-
   Public Sub New()
 
     ' 이 호출은 디자이너에 필요합니다.
@@ -27,7 +25,7 @@ Public Class CountriesOverviewForm
     Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
       Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
     End Using
-    If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(hIcon)
+    IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
 
   End Sub
 

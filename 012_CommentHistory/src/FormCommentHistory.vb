@@ -15,8 +15,6 @@ Public Class FormCommentHistory
     ''' </summary>
     Private meCommentList As New Dictionary(Of Int64, FamilyComment)
     Private meUser As New User(-1, "<UNDEFINED>")
-
-    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
     Private meMemId As Int64 = 0
     Private meFamId As Int64 = 0
 
@@ -32,7 +30,7 @@ Public Class FormCommentHistory
     Private Sub FormCommentHistory_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim lHIcon As IntPtr = My.Resources.history.GetHicon
         Icon = CType(System.Drawing.Icon.FromHandle(lHIcon).Clone(), System.Drawing.Icon)
-        If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(lHIcon)
+        IxsaLix.WindowsAPI.User32.DestroyIcon(lHIcon)
     End Sub
 
     Public Overloads Sub Show(ByVal memId As Int64, ByVal famId As Int64, _

@@ -9,14 +9,12 @@ Public Class FormTopClass
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
         Me.Text = LngSelect.LocalisationDb.GetLng(2804)
     End Sub
-    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
-
     Private Sub FormTopClass_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim hIcon As IntPtr = My.Resources.Resources.diagram4.GetHicon()
         Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
             Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
         End Using
-        If Type.GetType("Mono.Runtime") Is Nothing Then DestroyIcon(hIcon)
+        IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
 
         cmbIpcLvl.Items.Add(LngSelect.LocalisationDb.GetLng(2797))
         cmbIpcLvl.Items.Add(LngSelect.LocalisationDb.GetLng(2798))

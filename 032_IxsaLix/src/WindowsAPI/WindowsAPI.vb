@@ -31,6 +31,17 @@ Public Class User32
         Return 1
     End Function
 
+    <DllImport("user32.dll", EntryPoint:="DestroyIcon")> _
+    Private Shared Function NativeDestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
+    ''' <summary>
+    ''' Frees an icon handle made by Bitmap.GetHicon. Mono has no user32, and there nothing is freed.
+    ''' </summary>
+    Public Shared Sub DestroyIcon(ByVal hIcon As IntPtr)
+        If Type.GetType("Mono.Runtime") Is Nothing Then NativeDestroyIcon(hIcon)
+    End Sub
+
     ''' <summary>
     ''' nBar 0 is the horizontal and 1 the vertical scroll bar.
     ''' </summary>
