@@ -215,6 +215,13 @@ Public Class GlobalDeclarations
     End Sub
 
     ''' <summary>
+    ''' Escapes "&", "<" and ">" for the text of an XML element, "&" first.
+    ''' </summary>
+    Public Function XmlText(ByVal inText As String) As String
+        Return inText.Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;")
+    End Function
+
+    ''' <summary>
     ''' Logs the failure and returns False instead of throwing.
     ''' </summary>
     Public Function ExecuteSQL(ByVal db As IxsaLix.Data.Database.Connector, ByVal sql As String) As Boolean

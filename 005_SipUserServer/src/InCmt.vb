@@ -163,19 +163,17 @@ Public Class InCmt
 				crusr = rs.ValStr("crusrnme")
 				lmodusrNme = rs.ValStr("lmodusrnme")
 
-				cmt = cmt.Replace("&", "&#38;")
-				cmt = cmt.Replace("<", "&lt;")
-				cmt = cmt.Replace(">", "&gt;")
+				cmt = Glob.XmlText(cmt)
 
 				xOut.Append("<row>")
 				xOut.Append("<famid>" + famId.ToString + "</famid>")
 				xOut.Append("<cmt>" + cmt + "</cmt>")
 				xOut.Append("<crtme>" + crtme.ToString("yyyyMMddHHmmss") + "</crtme>")
 				xOut.Append("<crusr>" + usrId.ToString + "</crusr>")
-				xOut.Append("<crusrnme>" + crusr.Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;") + "</crusrnme>")
+				xOut.Append("<crusrnme>" + Glob.XmlText(crusr) + "</crusrnme>")
 				xOut.Append("<lmod>" + lmod.ToString("yyyyMMddHHmmss") + "</lmod>")
 				xOut.Append("<lmodusr>" + lmodUsrId.ToString + "</lmodusr>")
-				xOut.Append("<lmodusrnme>" + lmodusrNme.Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;") + "</lmodusrnme>")
+				xOut.Append("<lmodusrnme>" + Glob.XmlText(lmodusrNme) + "</lmodusrnme>")
 				xOut.Append("</row>")
 			End While
 			rs.Close()

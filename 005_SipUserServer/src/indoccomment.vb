@@ -497,8 +497,8 @@ Partial Public Class InDocComment
         statId = oDyn.ValNum("statid")
         lmodUsr = oDyn.ValNum("lmodusr")
         crUsr = oDyn.ValNum("crusr")
-        lmodUsrNme = oDyn.ValStr("lmodusrnme").Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;")
-        crUsrNme = oDyn.ValStr("crusrnme").Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;")
+        lmodUsrNme = Glob.XmlText(oDyn.ValStr("lmodusrnme"))
+        crUsrNme = Glob.XmlText(oDyn.ValStr("crusrnme"))
         lmodEmail = oDyn.ValStr("lmodemail")
         cremail = oDyn.ValStr("cremail")
         lmodSurName = oDyn.ValStr("lmodsurname")
@@ -513,9 +513,7 @@ Partial Public Class InDocComment
         cmt = oDyn.ValStr("cmt")
 
         ' handle special characters
-        cmt = cmt.Replace("&", "&#38;")
-        cmt = cmt.Replace("<", "&lt;")
-        cmt = cmt.Replace(">", "&gt;")
+        cmt = Glob.XmlText(cmt)
 
         tmpStr = String.Format("<famid>{0}</famid><docid>{1}</docid>", famId, docId)
         resBuf.Append(tmpStr)
@@ -580,16 +578,14 @@ Partial Public Class InDocComment
         crD = oDyn.ValDate("crdte")
 
         ' handle special characters
-        cmt = cmt.Replace("&", "&#38;")
-        cmt = cmt.Replace("<", "&lt;")
-        cmt = cmt.Replace(">", "&gt;")
+        cmt = Glob.XmlText(cmt)
 
 
         lmodUsr = oDyn.ValNum("lmodusr")
         crUsr = oDyn.ValNum("crusr")
 
-        lmodUsrNme = oDyn.ValStr("lmodusrnme").Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;")
-        crUsrNme = oDyn.ValStr("crusrnme").Replace("&", "&#38;").Replace("<", "&lt;").Replace(">", "&gt;")
+        lmodUsrNme = Glob.XmlText(oDyn.ValStr("lmodusrnme"))
+        crUsrNme = Glob.XmlText(oDyn.ValStr("crusrnme"))
         lmodEmail = oDyn.ValStr("lmodemail")
         cremail = oDyn.ValStr("cremail")
         lmodSurName = oDyn.ValStr("lmodsurname")
