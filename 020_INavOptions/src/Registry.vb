@@ -45,7 +45,6 @@ Public Class Registry
         Dim retVal As String = ""
         If OpenInavRegistryKey(topRegKey, parKey) Then
             retVal = parKey.GetValue(valName, "").ToString
-            parKey.Close()
         End If
         Return retVal
     End Function    
@@ -63,14 +62,10 @@ Public Class Registry
             retKey = retKey.OpenSubKey("Software", False)
             If retKey Is Nothing Then Return False
 
-            Dim prevKey As RegistryKey = retKey
             retKey = retKey.OpenSubKey("ValteTor", False)
-            prevKey.Close()
             If retKey Is Nothing Then Return False
 
-            prevKey = retKey
             retKey = retKey.OpenSubKey("InventionNavigator", False)
-            prevKey.Close()
             If retKey Is Nothing Then Return False
 
             outkey = retKey
