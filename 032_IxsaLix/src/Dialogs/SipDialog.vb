@@ -10,44 +10,49 @@ Public Class SipDialog
     ''' Defaults: no heading, OK button, no icon, no form icon, button1 focused.
     ''' </summary>
     Public Shared Function Show(ByVal text As String) As DialogResult
-        Dim dialog As New SipDialog(text, Nothing, MessageBoxButtons.OK, _
+        Using dialog As New SipDialog(text, Nothing, MessageBoxButtons.OK, _
                                         MessageBoxIcon.None, Nothing, _
                                         MessageBoxDefaultButton.Button1)
         Return dialog.ShowDialog()
+        End Using
     End Function
     Public Shared Function Show(ByVal text As String, _
                                 ByVal heading As String) As DialogResult
-        Dim dialog As New SipDialog(text, heading, MessageBoxButtons.OK, _
+        Using dialog As New SipDialog(text, heading, MessageBoxButtons.OK, _
                                         MessageBoxIcon.None, Nothing, _
                                         MessageBoxDefaultButton.Button1)
         Return dialog.ShowDialog()
+        End Using
     End Function
     Public Shared Function Show(ByVal text As String, _
                                 ByVal heading As String, _
                                 ByVal buttons As MessageBoxButtons) As DialogResult
-        Dim dialog As New SipDialog(text, heading, buttons, _
+        Using dialog As New SipDialog(text, heading, buttons, _
                                         MessageBoxIcon.None, Nothing, _
                                         MessageBoxDefaultButton.Button1)
         Return dialog.ShowDialog()
+        End Using
     End Function
     Public Shared Function Show(ByVal text As String, _
                                 ByVal heading As String, _
                                 ByVal buttons As MessageBoxButtons, _
                                 ByVal icon As MessageBoxIcon) As DialogResult
-        Dim dialog As New SipDialog(text, heading, buttons, _
+        Using dialog As New SipDialog(text, heading, buttons, _
                                         icon, Nothing, _
                                         MessageBoxDefaultButton.Button1)
         Return dialog.ShowDialog()
+        End Using
     End Function
     Public Shared Function Show(ByVal text As String, _
                                 ByVal heading As String, _
                                 ByVal buttons As MessageBoxButtons, _
                                 ByVal icon As MessageBoxIcon, _
                                 ByVal formIcon As Image) As DialogResult
-        Dim dialog As New SipDialog(text, heading, buttons, _
+        Using dialog As New SipDialog(text, heading, buttons, _
                                         icon, formIcon, _
                                         MessageBoxDefaultButton.Button1)
         Return dialog.ShowDialog()
+        End Using
     End Function
     Public Shared Function Show(ByVal text As String, _
                                 ByVal heading As String, _
@@ -55,10 +60,11 @@ Public Class SipDialog
                                 ByVal icon As MessageBoxIcon, _
                                 ByVal formIcon As Image, _
                                 ByVal defaultButton As MessageBoxDefaultButton) As DialogResult
-        Dim dialog As New SipDialog(text, heading, buttons, _
+        Using dialog As New SipDialog(text, heading, buttons, _
                                         icon, formIcon, _
                                         defaultButton)
         Return dialog.ShowDialog()
+        End Using
     End Function
 
     Private _buttons As MessageBoxButtons
@@ -90,9 +96,16 @@ Public Class SipDialog
 
         ' Set form icon, if any. Use try/catch block in case the Icon is invalid.
         Try
-            ' A Nothing or non-Bitmap formIcon fails here; the catch reports it and switches to
+            ' A Nothing or non-Bitmap formIcon switches to
             ' FixedDialog, which shows no title bar icon.
-            Me.Icon = System.Drawing.Icon.FromHandle(TryCast(formIcon, System.Drawing.Bitmap).GetHicon)
+            Dim bitmapIcon As System.Drawing.Bitmap = TryCast(formIcon, System.Drawing.Bitmap)
+            If bitmapIcon Is Nothing Then
+                Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+            Else
+                Dim hIcon As IntPtr = bitmapIcon.GetHicon
+                Me.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+                WindowsAPI.User32.DestroyIcon(hIcon)
+            End If
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
             Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -128,7 +141,7 @@ Public Class SipDialog
                 button1.Text = "&Cancel"
                 Me.MinimumSize = New System.Drawing.Size(360, 161)
             Case (MessageBoxButtons.AbortRetryIgnore)
-                button3.Text = "&Cancel"
+                button3.Text = "&Abort"
                 button2.Text = "&Retry"
                 button1.Text = "&Ignore"
                 Me.MinimumSize = New System.Drawing.Size(360, 161)
