@@ -13,21 +13,32 @@ Public Class FileAssociation
             If (regKey2 Is Nothing) Then
                 'if extension is not registered
                 regKey2 = classesRoot.CreateSubKey(extension)
-                regKey2.CreateSubKey(description).CreateSubKey("ShellNew")
+                Dim descriptionKey As RegistryKey = regKey2.CreateSubKey(description)
+                descriptionKey.CreateSubKey("ShellNew").Close()
+                descriptionKey.Close()
 
 
                 regKey2.SetValue("", description)
                 regKey1 = classesRoot.CreateSubKey(description)
-                regKey1.CreateSubKey("DefaultIcon").SetValue("", exePath + ",0")
+                Dim iconKey As RegistryKey = regKey1.CreateSubKey("DefaultIcon")
+                iconKey.SetValue("", exePath + ",0")
+                iconKey.Close()
                 Dim subKey As RegistryKey
                 subKey = regKey1.CreateSubKey("shell")
                 subKey.SetValue("", "open")
-                subKey = subKey.CreateSubKey("open")
+                Dim openKey As RegistryKey = subKey.CreateSubKey("open")
+                subKey.Close()
+                subKey = openKey
                 subKey.SetValue("", "&Open")
-                subKey = subKey.CreateSubKey("command")
+                Dim commandKey As RegistryKey = subKey.CreateSubKey("command")
+                subKey.Close()
+                subKey = commandKey
                 ' Quoting both the program and %1 keeps paths with spaces as single arguments.
                 subKey.SetValue("", """" & exePath & """ ""%1""")
+                subKey.Close()
+                regKey1.Close()
             End If
+            regKey2.Close()
         Catch error_ As Exception
             ' Errors are reported, not rethrown, so callers cannot tell whether the keys were
             ' written.
