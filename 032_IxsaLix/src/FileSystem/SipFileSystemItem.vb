@@ -62,6 +62,8 @@ Public Class SipFileSystemItem
 
         WindowsAPI.Shell32.ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", Convert.ToInt32(icon), hIconEx, hIcon, 1)
         SetIcon(hIcon)
+        If hIcon <> IntPtr.Zero Then WindowsAPI.User32.DestroyIcon(hIcon)
+        If hIconEx <> IntPtr.Zero Then WindowsAPI.User32.DestroyIcon(hIconEx)
     End Sub
 
     Protected Sub SetIcon(ByVal path As String)
@@ -74,6 +76,7 @@ Public Class SipFileSystemItem
                                CUInt(Marshal.SizeOf(shfi)), _
                                FileInformationFlags.SHGFI_ICON Or FileInformationFlags.SHGFI_SMALLICON)
             SetIcon(shfi.hIcon)
+            If shfi.hIcon <> IntPtr.Zero Then WindowsAPI.User32.DestroyIcon(shfi.hIcon)
         End If
     End Sub
 
@@ -89,7 +92,12 @@ Public Class SipFileSystemItem
             g.Clear(Color.White)                                                                            'white background
             g.DrawImage(tempbitmap, New Drawing.Point(0, 0))                                                        'overdraw
             g.Dispose()                                                                                     'release
-            Me.Icon = Image.FromHbitmap(bm.GetHbitmap())                                                  'apply bitmap
+            Dim hBitmap As IntPtr = bm.GetHbitmap()
+            Me.Icon = Image.FromHbitmap(hBitmap)                                                  'apply bitmap
+            WindowsAPI.Gdi32.DeleteObject(hBitmap)
+            bm.Dispose()
+            tempbitmap.Dispose()
+            ic.Dispose()
 
         End If
     End Sub
@@ -121,8 +129,8 @@ Public Class SipFileSystemItem
 
         Try
             Dim folderSplitter As String = ""
-            ' Outer slashes are stripped first, so "C:\Data\" has the same parent as "C:\Data".
-            inPath = inPath.Trim().Trim(New Char() {"\"}).Trim(New Char() {"/"}).Trim()
+            ' Trailing slashes are stripped first, so "C:\Data\" has the same parent as "C:\Data".
+            inPath = inPath.Trim().TrimEnd(New Char() {"\"}).TrimEnd(New Char() {"/"}).Trim()
             ' A forward slash wins when both separators occur.
             If inPath.Contains("/") Then
                 folderSplitter = "/"
