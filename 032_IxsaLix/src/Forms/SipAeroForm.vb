@@ -245,8 +245,9 @@ Public Class SipAeroForm
         ' below.
         MemhFont = inFnt.ToHfont
 
+        Dim m_hBitmap As IntPtr = IntPtr.Zero
+
         Try
-            Dim m_hBitmap As IntPtr
             ' The VisualStyleRenderer constructor throws when visual styles are unavailable; the
             ' Catch below then reports the error.
             Dim myVSR As New VisualStyleRenderer(VisualStyleElement.Window.Caption.Active)
@@ -285,18 +286,18 @@ Public Class SipAeroForm
 
             Gdi32.BitBlt(g_hDC, realRect.Left, realRect.Top, realRect.Right - realRect.Left, realRect.Bottom - realRect.Top, m_dc, 0, 0, CType(13369376, System.UInt32))
 
-            Gdi32.SelectObject(m_dc, bmpOld)
-            Gdi32.SelectObject(m_dc, bmp)
+        Catch ex As Exception
+            ErrorReporting.ReportError(ex)
+        Finally
+            If bmpOld <> IntPtr.Zero Then Gdi32.SelectObject(m_dc, bmpOld)
+            If bmp <> IntPtr.Zero Then Gdi32.SelectObject(m_dc, bmp)
             Gdi32.DeleteDC(m_dc)
 
             Gdi32.DeleteObject(MemhFont)
-            Gdi32.DeleteObject(m_hBitmap)
+            If m_hBitmap <> IntPtr.Zero Then Gdi32.DeleteObject(m_hBitmap)
 
             ' While the HDC is held the Graphics object cannot be used for drawing.
             g.ReleaseHdc(g_hDC)
-
-        Catch ex As Exception
-            ErrorReporting.ReportError(ex)
         End Try
 
     End Sub
