@@ -104,10 +104,10 @@ Namespace Imaging
         Dim b As Integer = bytes(i - 2)
         Dim a As Integer = bytes(i - 3)
 
-        ' Near-white pixels, with all three colour bytes above 230, are replaced. In a 32-bit BMP,
+        ' Pixels whose three colour bytes match src are replaced. In a 32-bit BMP,
         ' i-1, i-2 and i-3 hold red, green and blue, so newClr lands in matching channels and the
         ' fourth byte is kept.
-        If g > 230 And b > 230 And a > 230 Then
+        If g = src.R And b = src.G And a = src.B Then
           g = newClr.R
           b = newClr.G
           a = newClr.B
