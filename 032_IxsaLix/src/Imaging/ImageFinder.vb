@@ -45,7 +45,7 @@ Namespace Imaging
                     End If
                 Else
                     If (iStart > -1) Then
-                        rects.Add(New Rectangle(jStart, iStart, jEnd - jStart, iEnd - iStart))
+                        rects.Add(New Rectangle(jStart, iStart, jEnd - jStart + 1, iEnd - iStart + 1))
                         iStart = -1
                         iEnd = -1
                         jStart = -1
@@ -53,6 +53,10 @@ Namespace Imaging
                     End If
                 End If
             Next
+
+            If (iStart > -1) Then
+                rects.Add(New Rectangle(jStart, iStart, jEnd - jStart + 1, iEnd - iStart + 1))
+            End If
 
             Return rects.ToArray()
         End Function
