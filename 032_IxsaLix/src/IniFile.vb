@@ -35,6 +35,7 @@ Public Class IniFile
         m_fileName = fileName
         m_isDirty = True
         m_sections = New Dictionary(Of String, IniSection)
+        m_defaultSection = Nothing
         Return TryLoad()
     End Function
 
@@ -43,6 +44,7 @@ Public Class IniFile
             m_fileName = fileName
             m_isDirty = True
             m_sections = New Dictionary(Of String, IniSection)
+            m_defaultSection = Nothing
             Load()
             Return True
         Catch ex As Exception
@@ -156,7 +158,7 @@ Public Class IniFile
     Function Save() As Boolean Implements IIniFile.Save
         Dim sTmp As String = ""
         If File.Exists(m_fileName) Then
-            sTmp = Path.GetRandomFileName()
+            sTmp = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
             Try
                 File.Copy(m_fileName, sTmp)
             Catch ex As Exception
@@ -199,6 +201,7 @@ Public Class IniFile
             Catch ex As Exception
             End Try
         End If
+        SetDirty(False)
         Return True
     End Function
 
@@ -345,7 +348,7 @@ Public Class IniFile
     Public Function SetAllText(contents As String) As Boolean Implements IIniFile.SetAllText
         Dim sTmp As String = ""
         If File.Exists(m_fileName) Then
-            sTmp = Path.GetRandomFileName()
+            sTmp = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
             Try
                 File.Copy(m_fileName, sTmp)
 
@@ -355,7 +358,7 @@ Public Class IniFile
         End If
         Try
 
-            File.WriteAllText(m_fileName, contents)
+            File.WriteAllText(m_fileName, contents, m_encoding)
         Catch exc As Exception
 
             If sTmp <> "" Then
@@ -377,6 +380,12 @@ Public Class IniFile
             Return False
 
         End Try
+        If sTmp <> "" Then
+            Try
+                File.Delete(sTmp)
+            Catch ex As Exception
+            End Try
+        End If
         Return True
     End Function
 
@@ -542,6 +551,9 @@ Public Class IniSection
 
             If TryGetValObj(valueName, valString) Then
                 valString.Value = value
+            Else
+                DeleteValue(valueName)
+                CreateValue(valueName, value)
             End If
         End Set
     End Property
@@ -560,6 +572,8 @@ Public Class IniSection
 
             If TryGetValObj(valueName, valLong) Then
                 valLong.Value = value
+            ElseIf Not ValueExists(valueName) Then
+                CreateValue(valueName, value)
             End If
         End Set
     End Property
@@ -569,6 +583,10 @@ Public Class IniSection
 
         If TryGetValObj(valueName, valString) Then
             Return valString.Value
+        End If
+        Dim valLong As IniValueLong = Nothing
+        If TryGetValObj(valueName, valLong) Then
+            Return valLong.Value.ToString()
         End If
         CreateValue(valueName, defaultValue)
         Return defaultValue
@@ -746,6 +764,7 @@ Public Class RemoteConfigFile
                     rcFile = New RemoteConfigFile(inst, hostname, port, url)
                     Return rcFile
                 Else
+                    mgr.CloseIniFileReader(url)
                     Throw New Exception("File cannot be opened.")
                 End If
             End If
