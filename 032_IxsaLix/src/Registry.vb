@@ -75,6 +75,7 @@ Public Class Registry
         Dim cKey As RegistryKey = OpenSubKey(startClass, settingsKey)
 
         Dim value As String = CStr(cKey.GetValue(key))
+        cKey.Close()
         ' A missing value reads as "" rather than Nothing.
         If value Is Nothing Then value = ""
 
@@ -94,6 +95,7 @@ Public Class Registry
         Dim cKey As RegistryKey = OpenSubKey(startClass, settingsKey)
 
         cKey.SetValue(key, value)
+        cKey.Close()
     End Sub
 
     ''' <summary>
@@ -121,6 +123,7 @@ Public Class Registry
             result = False
         Else
             result = True
+            cKey.Close()
         End If
 
         Return result
