@@ -9,6 +9,8 @@ Public MustInherit Class CAOClient
     Protected meObjectName As String = ""
     Protected meServerAddress As String = ""
     Protected meRemObjType As Type = Nothing
+    Private Shared meSharedChannel As TcpClientChannel = Nothing
+    Private Shared ReadOnly meChannelLock As New Object()
 
     Public Sub New(ByVal inPort As Integer, ByVal inObjName As String, ByVal inServerAddress As String, ByVal inItfType As Type)
         mePort = inPort
@@ -23,11 +25,16 @@ Public MustInherit Class CAOClient
         Try
             Dim channel As TcpClientChannel = Nothing
 
-            ' Every call registers another channel, named only by the current millisecond (0–999).
-            ' A name that is already registered makes RegisterChannel throw, which ends in success
-            ' = False.
-            channel = New TcpClientChannel("CHNL" & DateTime.Now.Millisecond.ToString(), Nothing)
-            ChannelServices.RegisterChannel(channel, False)
+            ' The client channel is registered once and shared by all connections. It is named by the
+            ' current millisecond (0–999); a name that is already registered makes RegisterChannel
+            ' throw, which ends in success = False.
+            SyncLock meChannelLock
+                If meSharedChannel Is Nothing Then
+                    channel = New TcpClientChannel("CHNL" & DateTime.Now.Millisecond.ToString(), Nothing)
+                    ChannelServices.RegisterChannel(channel, False)
+                    meSharedChannel = channel
+                End If
+            End SyncLock
 
             ' GetObject only builds a proxy and does not contact the server, so success = True
             ' does not prove the server is reachable.
