@@ -3,7 +3,7 @@ Imports System.Threading
 
 Namespace Threading
 Public Class Thread
-  Private Shared meMutex As Mutex = Nothing
+  Private Shared meMutex As Mutex = New Mutex
 
   Public Shared Function IsAlive(ByRef inTrhead As System.Threading.Thread) As Boolean
     Dim ret As Boolean = False
