@@ -17,8 +17,9 @@ Public Class ByteTools
       End If
     Next i
 
-    For i As Integer = inByte.Length - 1 To 0 Step -1
-      If Convert.ToInt32(inByte(i)) = 13 Then
+    For i As Integer = inByte.Length - 1 To lowBorder Step -1
+      bA = Convert.ToInt32(inByte(i))
+      If (bA = 13) Or (bA = 32) Or (bA = 10) Or (bA = 9) Then
         highBorder = i - 1
       Else
         Exit For
@@ -52,7 +53,7 @@ Public Class ByteTools
 
     Array.Resize(substr, inExp.Length)
     For nextPos As Integer = actPos To indexRange Step indexStep
-      If nextPos + inExp.Length > inByte.Length Then Exit For
+      If nextPos + inExp.Length > inByte.Length Then Continue For
       For indexStart = 0 To inExp.Length - 1
         substr(indexStart) = inByte(nextPos + indexStart)
       Next
@@ -68,6 +69,7 @@ Public Class ByteTools
   Public Shared Function Equal(ByVal b1() As Byte, ByVal b2() As Byte) As Boolean
     Dim retvalue As Boolean = True
 
+    If b1.Length <> b2.Length Then Return False
     For i As Integer = 0 To b1.Length - 1
       If Convert.ToInt32(b1(i)) <> Convert.ToInt32(b2(i)) Then
         retvalue = False
