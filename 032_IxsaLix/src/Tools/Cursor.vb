@@ -15,6 +15,7 @@ Public Class Cursor
       Me.controlCursorList.Add(inCtrl, New System.Windows.Forms.Cursor(CType(inImg, Bitmap).GetHicon()))
     End If
 
+    RemoveHandler inCtrl.GiveFeedback, AddressOf Me.Control_GiveFeedback
     AddHandler inCtrl.GiveFeedback, AddressOf Me.Control_GiveFeedback
   End Sub
 
@@ -25,6 +26,7 @@ Public Class Cursor
       Me.controlCursorList.Add(inCtrl, CreateDragCursor(inText))
     End If
 
+    RemoveHandler inCtrl.GiveFeedback, AddressOf Me.Control_GiveFeedback
     AddHandler inCtrl.GiveFeedback, AddressOf Me.Control_GiveFeedback
   End Sub
 
@@ -43,7 +45,9 @@ Public Class Cursor
 
   Public Shared Function CreateDragCursor(ByVal inText As String) As System.Windows.Forms.Cursor
     Dim bitmap As Bitmap = CreateDragBitmap(inText)
-    Return New System.Windows.Forms.Cursor(bitmap.GetHicon())
+    Dim result As New System.Windows.Forms.Cursor(bitmap.GetHicon())
+    bitmap.Dispose()
+    Return result
   End Function
 
   Private Shared Function CreateDragBitmap(ByVal inText As String) As Bitmap
@@ -64,7 +68,9 @@ Public Class Cursor
 
     g.FillRectangle(Brushes.White, boardRect)
     g.DrawRectangle(Pens.Black, boardRect)
-    g.DrawString(inText, New Font(FontFamily.GenericSansSerif, 12, FontStyle.Regular, GraphicsUnit.World), Brushes.Black, boardRect)
+    Using textFont As New Font(FontFamily.GenericSansSerif, 12, FontStyle.Regular, GraphicsUnit.World)
+      g.DrawString(inText, textFont, Brushes.Black, boardRect)
+    End Using
   End Sub
 
   Private Shared Sub DrawArrow(ByVal g As Graphics, ByVal clipSize As Size)
@@ -89,7 +95,10 @@ Public Class Cursor
   Private Shared Function GetTextSize(ByVal inText As String) As Size
     Dim testBmp As New Bitmap(500, 500)
     Dim test As Graphics = Graphics.FromImage(testBmp)
-    Dim sizeF As SizeF = test.MeasureString(inText, New Font(FontFamily.GenericSansSerif, 12, FontStyle.Regular, GraphicsUnit.World))
+    Dim sizeF As SizeF
+    Using textFont As New Font(FontFamily.GenericSansSerif, 12, FontStyle.Regular, GraphicsUnit.World)
+      sizeF = test.MeasureString(inText, textFont)
+    End Using
     test.Dispose()
     testBmp.Dispose()
     Dim result As New Size(CInt(sizeF.Width + 3), CInt(sizeF.Height + 3))
