@@ -28,7 +28,11 @@ Public Class ApplicantsOverviewForm
     Public Sub New()
         InitializeComponent()
         Me.Text = LocalisationDb.GetLng(2776)
-        Me.Icon = Icon.FromHandle(My.Resources.chart.GetHicon)
+        Dim hIcon As IntPtr = My.Resources.chart.GetHicon
+        Using tmpIcon As Icon = Icon.FromHandle(hIcon)
+            Me.Icon = CType(tmpIcon.Clone(), Icon)
+        End Using
+        IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
     End Sub
 
     Private Sub lstTopApp_KeyPress(sender As System.Object, e As System.Windows.Forms.KeyPressEventArgs) Handles lstTopApp.KeyPress
@@ -81,14 +85,18 @@ Public Class ApplicantsOverviewForm
             diag.ShowOk(LocalisationDb.GetLng(784))
             Exit Sub
         End If
-        ' If no row matches, this stays 0 and the first row is selected. With several matches the
-        ' last one wins.
-        Dim scrollPos As Integer
+        ' If no row matches, this stays -1, nothing is selected and a beep sounds. With several
+        ' matches the last one wins.
+        Dim scrollPos As Integer = -1
         For Each row As SipViewRow In lstTopApp.Rows
             If CStr(row.Cells(2).Value) = textBoxSmrt.Text Then
                 scrollPos = row.Index
             End If
         Next
+        If scrollPos < 0 Then
+            Beep()
+            Exit Sub
+        End If
         lstTopApp.ScrollToRow(scrollPos)
         lstTopApp.RowsOrg(scrollPos).Selected = True
     End Sub
