@@ -106,7 +106,7 @@ Partial Public Class TopCountriesPerYear
         Me.yearOvView.lstTopCc.Rows.Clear()
         Me.yearOvView.lstTopCc.Columns.Clear()
 
-        Dim codeClm As New DataGridViewColumn
+        Dim codeClm As New DataGridViewTextBoxColumn
         codeClm.Width = 100
         codeClm.SortMode = DataGridViewColumnSortMode.Automatic
         codeClm.HeaderText = "CC"
@@ -118,7 +118,7 @@ Partial Public Class TopCountriesPerYear
         useClm.Width = 75
         useClm.Name = "clmUse"
 
-        Dim tolClm As New DataGridViewColumn
+        Dim tolClm As New DataGridViewTextBoxColumn
         tolClm.Width = 100
         tolClm.SortMode = DataGridViewColumnSortMode.Automatic
         tolClm.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
@@ -144,8 +144,8 @@ Partial Public Class TopCountriesPerYear
             cell1.Value = Me.lst(0).Countries(idx).txt
             row.Cells.Add(cell1)
             For Each yr In Me.lst
-                ' A year without countries ends the sum, so any later years are not counted.
-                If yr.Countries.Count = 0 Then Exit For
+                ' A year without countries adds nothing; later years are still counted.
+                If yr.Countries.Count = 0 Then Continue For
 
                 cnt1 += yr.Countries(idx).cnt
             Next
@@ -236,7 +236,7 @@ Partial Public Class TopCountriesPerYear
         Dim msg As String = ""
         Dim crtExp As New CountryExport
         For Each row As SipViewRow In Me.yearOvView.lstTopCc.Rows
-            If CBool(row.Cells(0).Value) Then ccLst.Add(row.Cells(1).Value.ToString)
+            If CBool(row.Cells(0).Value) Then ccLst.Add(Convert.ToString(row.Cells(1).Value))
         Next
 
         crtExp.Start(Me.resStr, ccLst, Me.startYear, Me.endYear, msg)
@@ -246,7 +246,7 @@ Partial Public Class TopCountriesPerYear
 
         Dim ccLst As New List(Of String)
         For Each row As SipViewRow In Me.yearOvView.lstTopCc.Rows
-            If CBool(row.Cells(0).Value) Then ccLst.Add(row.Cells(1).Value.ToString)
+            If CBool(row.Cells(0).Value) Then ccLst.Add(Convert.ToString(row.Cells(1).Value))
         Next
         If Me.crtr Is Nothing Then Me.crtr = New ChartCreator.Itf(MeGlob.Glob.own, MeGlob.Glob.User)
         crtr.CreateCcPerYearAnl(Me.resStr, Me.startYear, Me.endYear, ccLst, MeGlob.Glob.serverTabId, m_AnlType, m_Memberbased, m_DteType)
