@@ -172,10 +172,10 @@ Public Class ImageDownload
                     bRet = False
                     Exit While
                 End If
-                SetProgress(pgTo, pgEnd - pgStart + 1)
-                RaiseEvent PageLoaded(k, v_Data(k))
+                SetProgress(i + k - pgStart + 1, pgEnd - pgStart + 1)
+                RaiseEvent PageLoaded(i + k, v_Data(k))
             Next k
-            RaiseEvent PagesLoaded(pgStart, pgEnd, v_Data)
+            RaiseEvent PagesLoaded(i, i + v_Len - 1, v_Data)
             i = i + v_Len
         End While
         Return bRet
