@@ -83,6 +83,8 @@ Public Class ServerOptions
             If v_Loaded Then
                 IxsaLix.Diagnostics.Log.Write("ImageServer: PatDownloadURL = " & sh_PatDownloadURL)
             Else
+                sh_UseNewImageServer = False
+                sh_PatDownloadURL = ""
                 IxsaLix.Diagnostics.Log.Write("ImageServer: Use image server = FALSE")
             End If
         Catch ex As Exception
