@@ -462,6 +462,7 @@ Public Class ComInterface
     Public Function getLcDocStatus(ByVal sCc As String, ByVal sDocno As String, ByVal sKd As String) As Integer
         ' The document is registered for status events before the status is read.
         Me.m_oEvntMngr.addToRaise(sCc, sDocno, sKd)
+        If (Me.m_oCache Is Nothing) Then Return CInt(IsDefs.IStatusCode.OS_UNKNOWN)
         Return Me.m_oCache.GetDocStatus(sCc, sDocno, sKd, 0)
     End Function
 
@@ -482,7 +483,7 @@ Public Class ComInterface
         bFound = Me.m_oCache.HandlePage(sCc, sDocno, sKd, iPgNo, lTyp, bData, newRot, newZoom)
         ' The second HandlePage call passes the host's rotation and zoom. It runs only when these
         ' differ from the stored values and the page was found.
-        If (newRot = lRot And newZoom = lZoom) Then Return True
+        If (newRot = lRot And newZoom = lZoom) Then Return bFound
         ' let viewer sets zoom and rot, sipView does not
         If (bFound) Then
             Me.m_oCache.HandlePage(sCc, sDocno, sKd, iPgNo, lTyp, bData, lRot, lZoom)
@@ -543,6 +544,7 @@ Public Class ComInterface
     '- @since V1.4
     Private Sub m_oEvntMngr_BoostAsync(ByVal sCc As String, ByVal sDocno As String,
                  ByVal sKd As String, ByVal iPgNo As Integer, ByVal iChId As Integer) Handles m_oEvntMngr.BoostAsync
+        If (Me.m_iChId <> iChId) Then Return
         ' Zero and negative page numbers both boost the whole document.
         If (iPgNo <= 0) Then
             DorviRenGlob.dwnldManager.boostPat(sCc, sDocno, sKd, m_iChId, 0)
