@@ -17,9 +17,9 @@ Module DorviRenGlob
 
 #Region "ServerOptions"
         ''' <summary>
-        ''' These defaults hold until InitServerOptions runs. The two fields are overwritten only
-        ''' when an options source enables the new image server; otherwise they keep their previous
-        ''' values.
+        ''' These defaults hold until InitServerOptions runs. The two fields are overwritten
+        ''' when an options source enables the new image server; otherwise the flag is set to
+        ''' False and the URL keeps its previous value.
         ''' </summary>
         Private mUseNewImageServer As Boolean = True
         Private mNewImageServerURL As String = ""
@@ -66,6 +66,8 @@ Module DorviRenGlob
                         If vt.ValBool("UseNewImageServer") Then
                             mUseNewImageServer = vt.ValBool("UseNewImageServer")
                             mNewImageServerURL = vt.ValStr("PatDownloadURL")
+                        Else
+                            mUseNewImageServer = False
                         End If
                     End If
 
@@ -180,11 +182,13 @@ Module DorviRenGlob
 
         Public Function getAsyncCache(ByVal chid As Integer) As common.AsyncCacheAccess
             Dim asyncCache As common.AsyncCacheAccess = Nothing
-            ' Existing wrappers are returned without taking the lock. A new wrapper is created
+            ' Existing wrappers are returned after a lookup under the lock. A new wrapper is created
             ' only for an id registered through AddCache; other ids return Nothing.
-            If m_oAsyncCaches.TryGetValue(chid, asyncCache) Then
-                Return asyncCache
-            End If
+            SyncLock m_oAsyncCaches
+                If m_oAsyncCaches.TryGetValue(chid, asyncCache) Then
+                    Return asyncCache
+                End If
+            End SyncLock
 
             Dim cache As common.ImgDwnldCache = getCache(chid)
             If cache Is Nothing Then
@@ -194,11 +198,12 @@ Module DorviRenGlob
             Threading.Monitor.Enter(m_oAsyncCaches)
             ' Checked again under the lock so that two callers passing the first check create only
             ' one wrapper per id.
-            If Not m_oAsyncCaches.ContainsKey(chid) Then
-                m_oAsyncCaches.Add(chid, New common.AsyncCacheAccess(cache))
+            If Not m_oAsyncCaches.TryGetValue(chid, asyncCache) Then
+                asyncCache = New common.AsyncCacheAccess(cache)
+                m_oAsyncCaches.Add(chid, asyncCache)
             End If
             Threading.Monitor.Exit(m_oAsyncCaches)
-            Return m_oAsyncCaches(chid)
+            Return asyncCache
         End Function
 
         ''' <summary>
