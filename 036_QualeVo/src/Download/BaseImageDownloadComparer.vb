@@ -10,13 +10,13 @@ Namespace Download
                 Dim oBILX As BaseImageDownload = CType(x, BaseImageDownload)
                 Dim oBILY As BaseImageDownload = CType(y, BaseImageDownload)
                 rc = Comparer.Default.Compare(oBILX.priority, oBILY.priority)
-                ' Equal priorities never compare as 0. Two image downloaders with the same
-                ' priority give -1 in either order.
-                If rc = 0 Then rc = 1
+                ' Equal priorities compare as 0. Two image downloaders with the same
+                ' priority are treated as equal.
+                If rc = 0 Then Return 0
                 Return rc * -1
             ElseIf Not TypeOf x Is BaseImageDownload And Not TypeOf y Is BaseImageDownload Then
-                ' Two non-image downloaders always give 1, whatever the order.
-                Return 1
+                ' Two non-image downloaders always compare as equal.
+                Return 0
             ElseIf TypeOf y Is BaseImageDownload Then
                 Return -1
             Else
