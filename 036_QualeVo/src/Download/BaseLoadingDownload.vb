@@ -364,7 +364,11 @@ Namespace Download
             ByRef opat As LoadItem) _
         As Boolean
             ' The document is finalized as success only once checkPatDone is True.
-            If checkPatDone(opat) = True Then Me.finalizeDocument(opat, DownloadManager.eLoadFinished.LF_SUCCESS)
+            If checkPatDone(opat) = True Then
+                Me.finalizeDocument(opat, DownloadManager.eLoadFinished.LF_SUCCESS)
+                Return True
+            End If
+            Return False
         End Function
         ''' <summary>
         ''' Tests if all pages of this Patent are processed.
