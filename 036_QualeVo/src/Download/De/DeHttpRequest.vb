@@ -407,7 +407,7 @@ Namespace Download.De
                         If (m_lSelfFollowRedirects > 0 And isRedirect()) Then
                             oTools.WriteLog(m_oPat.depDocId & " P: " & m_lPgNo & " 9. yes, abort and buildRequest again...")
                             oReq.Abort()
-                            oReq = buildRequest(getRedirectLocation)
+                            oReq = buildRequest(New Uri(oRes.ResponseUri, getRedirectLocation).AbsoluteUri)
                             m_lSelfFollowRedirects = m_lSelfFollowRedirects - 1
                         Else
                             oTools.WriteLog(m_oPat.depDocId & " P: " & m_lPgNo & " 9. no redirect, request failed; go back")
@@ -431,7 +431,12 @@ Namespace Download.De
                 Dim s As String = "Error in DepatisLoad: " & e.ToString()
                 oTools.LogStack(s)
                 m_bSuccessful = False
+                m_lRespCode = 0
                 oTools.WriteLog(m_oPat.depDocId & " P: " & m_lPgNo & " exception in sendSync!")
+            Finally
+                If (oRes IsNot Nothing) Then
+                    oRes.Close()
+                End If
             End Try
             oTools.WriteLog(m_oPat.depDocId & " P: " & m_lPgNo & " 11. execute = true")
             m_bExecuted = True
@@ -482,11 +487,18 @@ Namespace Download.De
             Dim oRDR As BinaryReader
             Dim iSize As Integer
 
-            ' ContentLength is -1 when the server sends no length. ReadBytes then throws, and
-            ' sendSync reports failure. If the stream ends early, fewer bytes are returned.
+            ' ContentLength is -1 when the server sends no length; the stream is then read to its
+            ' end. If the stream ends early, fewer bytes are returned.
             iSize = oRsp.ContentLength
             oRDR = New BinaryReader(oRsp.GetResponseStream())
-            m_bRecvData = oRDR.ReadBytes(iSize)
+            If (iSize < 0) Then
+                Using oMS As New MemoryStream()
+                    oRDR.BaseStream.CopyTo(oMS)
+                    m_bRecvData = oMS.ToArray()
+                End Using
+            Else
+                m_bRecvData = oRDR.ReadBytes(iSize)
+            End If
         End Sub
 
         Private Sub readTextResponseContent(oRsp As HttpWebResponse)
