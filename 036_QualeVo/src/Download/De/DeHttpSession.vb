@@ -89,8 +89,11 @@ Namespace Download.De
                 If lPos = (a_sCks.Length - 1) Then sVal = sKey
                 sPrvKey = sPrvKey.Trim
                 sVal = sVal.Trim
+                If sVal.IndexOf(";") >= 0 Then sVal = sVal.Substring(0, sVal.IndexOf(";")).Trim
                 If sPrvKey.Length > 0 And
                     sPrvKey.ToLower.CompareTo("path") <> 0 And
+                    sPrvKey.ToLower.CompareTo("expires") <> 0 And
+                    sPrvKey.ToLower.CompareTo("max-age") <> 0 And
                     sPrvKey.ToLower.CompareTo("domain") <> 0 Then
 
                     oCk = New System.Net.Cookie(sPrvKey, sVal)
