@@ -342,6 +342,10 @@ Namespace Download.De
 
         ' Only anchors between the start of funktionsNav and the next </ul> are read.
         iBeg = sData.IndexOf("<ul id=""funktionsNav"">")
+        If iBeg < 0 Then
+          oEx.num = 1
+          Return oEx
+        End If
         iEnd = sData.IndexOf("</ul>", iBeg)
 
         iHref = sData.IndexOf("<a href=""", iBeg)
