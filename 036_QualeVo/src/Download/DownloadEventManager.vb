@@ -66,6 +66,7 @@ Friend Class DownloadEventManager
     End Get
     Set(ByVal Value As Boolean)
       m_oBlockedEventsAccess.WaitOne()
+      Try
 
       m_iBlock += IIf(Value, 1, -1)
 
@@ -73,7 +74,9 @@ Friend Class DownloadEventManager
         raiseBlocked()
       End If
 
-      m_oBlockedEventsAccess.ReleaseMutex()
+      Finally
+        m_oBlockedEventsAccess.ReleaseMutex()
+      End Try
     End Set
   End Property
 
@@ -84,12 +87,16 @@ Friend Class DownloadEventManager
 
     ' Only blockable events are queued. PatRequestDone, ResponseStart and ResponseEnd always fire
     ' at once, so they can come before events queued earlier.
-    If block And oEventData.bCanBeBlocked Then
-
-      m_oBlockedEvents.Enqueue(oEventData)
-
-      Exit Sub
-
+    If oEventData.bCanBeBlocked Then
+      m_oBlockedEventsAccess.WaitOne()
+      Try
+        If block Then
+          m_oBlockedEvents.Enqueue(oEventData)
+          Exit Sub
+        End If
+      Finally
+        m_oBlockedEventsAccess.ReleaseMutex()
+      End Try
     End If
 
     lT1 = System.Environment.TickCount
