@@ -162,7 +162,7 @@ Friend Class IsCommunicator
           oExSingle = oEx
         End If
 
-        m_oEvents.RaisePatRequestDone(oPat, oEx)
+        m_oEvents.RaisePatRequestDone(oPat, oExSingle)
       Next
     End If
   End Sub
@@ -275,6 +275,7 @@ Friend Class IsCommunicator
         Dim sCc As String = oRes.getSubNodeValue("cc")
         Dim sDocno As String = oRes.getSubNodeValue("docno")
         Dim sKd As String = oRes.getSubNodeValue("kd")
+        Dim oDocNode As System.Xml.XmlNode = oRes.location
         Dim oPat As IsLoadItem
 
         If oPats.Contains(sCc & sDocno & sKd) Then
@@ -363,6 +364,7 @@ Friend Class IsCommunicator
             ' A missing or non-numeric value in this document's part of the reply marks only this
             ' document as not available. The loop then goes on to the next document.
             oPat.imgSrvStat = IsLoadItem.eImgSrvStat.IS_NOTAVAILABLE
+            oRes.location = oDocNode
           End Try
         End If
 
@@ -505,7 +507,12 @@ Friend Class IsCommunicator
               oPage1st = oPage
 
             ElseIf oPage2nd Is Nothing Then
-              oPage2nd = oPage
+              If oPage.boost > oPage1st.boost Then
+                oPage2nd = oPage1st
+                oPage1st = oPage
+              Else
+                oPage2nd = oPage
+              End If
 
             ElseIf oPage.boost > oPage1st.boost Then
               oPage2nd = oPage1st
