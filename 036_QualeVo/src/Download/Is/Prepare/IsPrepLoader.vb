@@ -15,6 +15,7 @@ Namespace Download.Is.Prepare
 
         Private WithEvents m_oIsEvents As DownloadEventManager
         Private m_oIsInstance As IsCommunicator
+        Private m_bClosing As Boolean = False
 
 #End Region
 
@@ -26,6 +27,7 @@ Namespace Download.Is.Prepare
 
         Public Overrides Sub Close()
             ' Assigning Nothing unhooks the event handlers below.
+            m_bClosing = True
             m_oIsEvents = Nothing
             If m_oIsInstance IsNot Nothing Then
                 m_oIsInstance.Close()
@@ -66,14 +68,15 @@ Namespace Download.Is.Prepare
             ' Each pass sends only one kind of batch. It checks first, prepares only if nothing
             ' needs checking, and queries only if neither applies. Each pass then pauses for 100
             ' ms.
-            While Not m_oDwnld.loadData.checkStatus
+            While Not m_bClosing AndAlso Not m_oDwnld.loadData.checkStatus
 
                 'Without online connection
                 If Not IsInstance.isOnline Then
                     m_oDwnld.Deactivate()
-                    While Not IsInstance.isOnline
+                    While Not m_bClosing AndAlso Not IsInstance.isOnline
                         Thread.Sleep(5000)
                     End While
+                    If m_bClosing Then Exit While
                     m_oDwnld.Activate()
                 End If
 
@@ -95,6 +98,11 @@ Namespace Download.Is.Prepare
 
                 Thread.Sleep(100)
             End While
+
+            If m_bClosing AndAlso m_oIsInstance IsNot Nothing Then
+                m_oIsInstance.Close()
+                m_oIsInstance = Nothing
+            End If
 
 
         End Sub
