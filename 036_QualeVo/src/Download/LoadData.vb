@@ -413,7 +413,9 @@ Friend Class LoadData
     End Function
 
     Public Function checkAndReportStatus() As Boolean
-        If checkStatus() AndAlso Not m_oLoader Is Nothing Then m_oLoader.raise_NothingToLoad(True)
+        Dim bRes As Boolean = checkStatus()
+        If bRes AndAlso Not m_oLoader Is Nothing Then m_oLoader.raise_NothingToLoad(True)
+        Return bRes
     End Function
 
 
