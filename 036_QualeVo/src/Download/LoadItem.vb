@@ -664,6 +664,7 @@ L0:             Return 0
         Public Sub SaveToFile(ByRef fn As String)
             ' Pages without data write nothing, and no file is opened.
             If DataLength <= 0 Then Return
+            If System.IO.File.Exists(fn) Then System.IO.File.Delete(fn)
             Dim f As Integer = FreeFile()
             FileOpen(f, fn, OpenMode.Binary, OpenAccess.Write)
             FilePut(f, m_bData)
