@@ -37,11 +37,13 @@ Friend Class OpsSOAPReader
 
         ' Every inquiry result under every document-inquiry node is compared, so nBest does not
         ' depend on which node a result came from.
+        If Not nRoot Is Nothing Then
         For Each nDoc As XmlNode In nRoot.SelectNodes("document-inquiry")
             For Each nInq As XmlNode In nDoc.SelectNodes("inquiry-result")
                 nBest = getBestMatch(nInq, nBest, opat)
             Next
         Next
+        End If
         If Not nBest Is Nothing Then
 
             Dim nId As XmlNode
