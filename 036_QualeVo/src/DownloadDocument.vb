@@ -228,7 +228,9 @@ Friend Class DownloadDocument
         If Not isSetMethod(eDocRequestMethod.DC_PREPARE_NOS) Then
             Return False
         Else
-            Return m_oDirectPgs.Contains(iPgNo)
+            SyncLock m_oDirectPgs
+                Return m_oDirectPgs.Contains(iPgNo)
+            End SyncLock
         End If
     End Function
 
