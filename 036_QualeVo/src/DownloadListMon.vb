@@ -87,7 +87,7 @@ Friend Class DictWrap : Inherits Dictionary(Of String, ILoadListItem)
             If mustSuspend() Then
                 m_oSuspended.Enqueue(New Operation(Operation.tTyp.Remove, key, Nothing))
             Else
-                MyBase.Remove(key)
+                bRet = MyBase.Remove(key)
             End If
         End SyncLock
         Return bRet
