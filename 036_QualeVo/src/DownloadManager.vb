@@ -25,6 +25,7 @@ Friend Class DownloadManager
     ''' Reset.
     ''' </summary>
     Dim m_oEVENTCANCEL As New ManualResetEvent(False)
+    Dim m_bClosing As Boolean = False
     Dim m_oThreadRecheck As Thread
     ''' <summary>
     ''' Auto-reset: repeated rechecks collapse into one pass, which is enough because
@@ -83,6 +84,7 @@ Friend Class DownloadManager
     Public Overrides Sub Close()
         Dim oLoader As BaseDownload
         ' The cancel event is set first, so both worker threads exit on their next wake.
+        m_bClosing = True
         m_oEVENTCANCEL.Set()
         gotoBackground()
         cancelDownload(IsDefs.eLdStat.DONE_FAILED)
@@ -109,6 +111,7 @@ Friend Class DownloadManager
         End If
         ' Reset so that threads started later do not exit at once.
         m_oEVENTCANCEL.Reset()
+        m_bClosing = False
     End Sub
     Public Shared ReadOnly Property loaderName() As String
         Get
@@ -224,6 +227,7 @@ Friend Class DownloadManager
         Else
             cancelDownload(IsDefs.eLdStat.DONE_PAUSED) ' The Cache object will not do anything!
             downloadGui.updateDocEntry(oDocEty)
+            Exit Sub
         End If
         oAsyncCache = DorviRenGlob.getAsyncCache(oDocEty.cacheId)
         If oAsyncCache Is Nothing Then Exit Sub
@@ -508,9 +512,9 @@ Friend Class DownloadManager
             Me.downloadGui.setDocProgressLocked(False)
         Finally
             updateLoadCounts()
-            ' Clears the shared cancel event so both worker threads go on waiting for work
-            ' after this batch.
-            m_oEVENTCANCEL.Reset()
+            ' Unless closing, clears the shared cancel event so both worker threads go on
+            ' waiting for work after this batch.
+            If m_bClosing = False Then m_oEVENTCANCEL.Reset()
             recheckLoad()
             Me.m_oCsAddRemoveItems.ReleaseMutex()
         End Try
@@ -658,10 +662,9 @@ Friend Class DownloadManager
         oDocEty.boost = lcBoost
     End Sub
     Private Function lCurrentTimedBoost() As Integer
-        ' Boosts grow by one every 100 ms, so a later request outranks an earlier one. For
-        ' example, TickCount 1234567 gives 12345.67, which is stored as 12346. TickCount turns
-        ' negative after about 24.9 days of uptime.
-        Return Environment.TickCount / 100
+        ' Boosts grow by one every 100 ms, so a later request outranks an earlier one. The
+        ' value is taken from the high-resolution timestamp, which does not wrap.
+        Return CInt(System.Diagnostics.Stopwatch.GetTimestamp() \ (System.Diagnostics.Stopwatch.Frequency \ 10))
     End Function
     Private Sub directDownload(ByVal oDocEty As DownloadDocument, ByVal iPgNo As Integer)
         oDocEty.reqMethod = DownloadDocument.eDocRequestMethod.DC_PREPARE_NOS
@@ -727,11 +730,13 @@ Friend Class DownloadManager
         Else
             Return False
         End If
+        Dim bFailCanceled As Boolean = False
         ' Prepare-method requests fail unless the document was fully loaded.
         If opat.isPartlySetMethod(DownloadDocument.eDocRequestMethod.DC_PREPARE_METHODS) Then
             If opat.isSetStat(IsDefs.eLdStat.DONE_SUCCESS_LOAD) Then
             Else
                 cancelDownload(opat, IsDefs.eLdStat.DONE_FAILED)
+                bFailCanceled = True
             End If
         End If
         'Check if preapre is Okay!
@@ -748,13 +753,16 @@ Friend Class DownloadManager
                     If oIsLd Is Nothing Then oIsLd = opat.getSubData(IsDownload.iGlobalId)
                     If oIsLd Is Nothing Then
                         cancelDownload(opat, IsDefs.eLdStat.DONE_FAILED)
+                        bFailCanceled = True
                     Else
                         If oIsLd.imgSrvStat = IsLoadItem.eImgSrvStat.IS_SERVERDOWN Then
                             cancelDownload(opat, IsDefs.eLdStat.DONE_FAILED)
+                            bFailCanceled = True
                         End If
                     End If
                 Else
                     cancelDownload(opat, IsDefs.eLdStat.DONE_FAILED)
+                    bFailCanceled = True
                 End If
             End If
         End If
@@ -764,7 +772,7 @@ Friend Class DownloadManager
             cancelDownload(opat, IsDefs.eLdStat.DONE_SUCCESS)
             bSuccessful = True
         Else
-            cancelDownload(opat, IsDefs.eLdStat.DONE_FAILED)
+            If bFailCanceled = False Then cancelDownload(opat, IsDefs.eLdStat.DONE_FAILED)
             bSuccessful = False
         End If
         If bRaiseAllStatis Then
