@@ -114,7 +114,7 @@ Namespace GUI
 
                 oListItem.Tag = oDocEty.getUniqueKey
                 setCellData(oListItem, COL_DOCNO, oDocEty.cc + oTxTlE.ExtendString(oDocEty.docno, 15, " ", False), oDocEty.getUniqueKey)
-                setCellData(oListItem, COL_KD, oDocEty.kd, "#UNSET#")
+                setCellData(oListItem, COL_KD, oDocEty.kd, oTxTlE.ExtendString(oDocEty.kd, 2, "0", True))
                 oGuiData = New tGuiData
                 oDocEty.attachSubData(oGuiData, LGUISUBDATAID)
                 oGuiData.oListItem = oListItem
@@ -226,7 +226,7 @@ Namespace GUI
                 Dim oGuiDataIS As Download.[Is].IsLoadItem = Nothing
                 oGuiDataIS = oDocEty.getSubData(IsPrepDownload.iGlobalId)
                 If oGuiDataIS Is Nothing Then
-                    oDocEty.getSubData(Download.[Is].IsDownload.iGlobalId)
+                    oGuiDataIS = oDocEty.getSubData(Download.[Is].IsDownload.iGlobalId)
                 End If
                 If oGuiDataIS IsNot Nothing Then
                     setCellData(oGuiData.oListItem, COL_ISSTATUS, oGuiDataIS.getIsStatusText, "#UNSET#")
