@@ -136,19 +136,25 @@ Namespace GUI
 
         Private Sub THREAD_FORM()
 
+            Dim oEvents As GuiEventManager = guiEvents
+
             'creates a new m_oFrm element running on the calling thread.
             m_oFrmObj = New fDwnldOverview
             m_oList = m_oFrmObj.lvPatents
 
+            Dim oFrm As fDwnldOverview = m_oFrmObj
+
             ' showForm resumes from here.
             m_oFormCreated.Set()
-            m_oFrmObj.guiEvents = guiEvents
+            m_oFrmObj.guiEvents = oEvents
 
             ' Pumps the form's messages on this thread, polling every 100 ms, until hideForm sets
-            ' m_oFormClosed.
-            While Not m_oFormClosed.WaitOne(100, False)
+            ' m_oFormClosed or the form is disposed.
+            While Not m_oFormClosed.WaitOne(100, False) AndAlso Not oFrm.IsDisposed
                 System.Windows.Forms.Application.DoEvents()
             End While
+
+            oFrm.Dispose()
 
         End Sub
 
@@ -158,13 +164,13 @@ Namespace GUI
 
             Try
 
-                ' Lets the form thread's message loop end.
-                m_oFormClosed.Set()
-
                 resetForm()
                 m_oFrm.Hide()
                 m_oList = Nothing
                 m_oFrm = Nothing
+
+                ' Lets the form thread's message loop end.
+                m_oFormClosed.Set()
 
             Finally
                 Me.m_oFrmObjLock.unlock()
