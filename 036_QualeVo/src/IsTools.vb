@@ -112,7 +112,7 @@ L0:
     p = GetUrlParamValue(URL, name)
     ' Returns def when the parameter is missing or not numeric.
     If (p.Length > 0) And IsNumeric(p) Then
-      Return Int32.Parse(p)
+      Return CLng(p)
     End If
     Return def
   End Function
@@ -123,7 +123,7 @@ L0:
     ' Example: for URL "a=1&b=22" and name "b", b = 5; there is no "&" after it, so e = 9, b moves
     ' to 7, and Mid(URL, 7, 2) gives "22". Positions are Short, so URLs longer than 32767
     ' characters overflow.
-    b = InStr(URL, name & "=")
+    b = FindUrlParam(URL, name)
     If b > 0 Then
       e = InStr(b, URL, "&")
       If e <= 0 Then
@@ -139,7 +139,7 @@ L0:
   Public Function SetUrlParam(ByVal URL As String, ByRef name As String, ByRef value As String) As String
     Dim b As Short
     Dim e As Short
-    b = InStr(URL, name & "=")
+    b = FindUrlParam(URL, name)
     If b > 0 Then
       e = InStr(b, URL, "&")
       If e <= 0 Then
@@ -156,6 +156,15 @@ L0:
       URL = Replace(URL, "&&", "&")
     End If
     Return URL
+  End Function
+
+  Private Function FindUrlParam(ByRef URL As String, ByRef name As String) As Integer
+    Dim p As Integer = InStr(URL, name & "=")
+    Do While p > 1
+      If InStr("&?", Mid(URL, p - 1, 1)) > 0 Then Exit Do
+      p = InStr(p + 1, URL, name & "=")
+    Loop
+    Return p
   End Function
 
 End Class
