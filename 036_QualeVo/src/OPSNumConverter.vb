@@ -7,9 +7,9 @@ Public Class OPSNumConverter
         oldDocNo = docNo
         docNo = docNo.ToUpper.Trim
 
-        ' Only bare JP numbers shorter than 9 characters are rewritten; everything else
+        ' Only bare JP numbers of 7 or 8 characters are rewritten; everything else
         ' returns the input unchanged.
-        If cc.ToUpper = "JP" AndAlso Not (docNo.StartsWith("S") Or docNo.StartsWith("H")) AndAlso docNo.Length < 9 Then
+        If cc.ToUpper = "JP" AndAlso Not (docNo.StartsWith("S") Or docNo.StartsWith("H")) AndAlso docNo.Length >= 7 AndAlso docNo.Length < 9 Then
 
             Dim ccNr As Integer = -1
             Dim jccNo As String = ""
