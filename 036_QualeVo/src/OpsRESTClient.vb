@@ -133,8 +133,7 @@ Public Class OpsRESTClient
                     rq.Headers.Add("Pragma", "no-cache")
 
                     'Get Response
-                    Dim rsp As HttpWebResponse
-                    rsp = rq.GetResponse()
+                    Using rsp As HttpWebResponse = rq.GetResponse()
 
                     Dim obr As BinaryReader
                     obr = New BinaryReader(rsp.GetResponseStream())
@@ -147,6 +146,7 @@ Public Class OpsRESTClient
                     bRet = obr.ReadBytes(CInt(rsp.ContentLength))
 
                     bSuc = bRet.Length > 0
+                    End Using
 
                 Catch exw As Net.WebException
                     ' The Retry-After value is only written to the log. The wait is always a
