@@ -21,6 +21,7 @@ Public Class OpsSOAPClient
         Dim oReq As HttpWebRequest = CreateHTTPRequest(Action.Inquiry, inReq)
         Dim oRsp As HttpWebResponse = CType(oReq.GetResponse, HttpWebResponse)
         bRet = GetTextResponseContent(oRsp, outResult)
+        oRsp.Close()
         If outResult.Length = 0 Then Return False
         ' The order matters: "ops:" goes first, then "xmlns:", then any remaining "xmlns" becomes
         ' "xx". So xmlns:exc="..." turns into exc="..." and xmlns="..." into xx="...". No default
@@ -40,6 +41,7 @@ Public Class OpsSOAPClient
         Dim oRsp As HttpWebResponse = CType(oReq.GetResponse, HttpWebResponse)
         Dim outData() As Byte = New Byte() {}
         GetBinaryResponseContent(oRsp, outData)
+        oRsp.Close()
         Return outData
     End Function
     ''' <summary>
