@@ -14,7 +14,7 @@ Namespace common
         Private Shared m_iUseCount As Int32 = 0
 
         Public Sub New(ByVal oCache As ImgDwnldCache)
-            m_oQuery = Queue.Synchronized(New Queue)
+            If m_oQuery Is Nothing Then m_oQuery = Queue.Synchronized(New Queue)
             m_oCache = oCache
 
             ' An ended thread cannot be restarted, so a dead worker is dropped and a new one
@@ -26,6 +26,7 @@ Namespace common
             End If
 
             If m_oThread Is Nothing Then
+                m_oClose = New System.Threading.ManualResetEvent(False)
                 m_oThread = New System.Threading.Thread(AddressOf THREAD_WORK)
                 m_oThread.Name = "ASYNCCACHE"
                 m_oThread.Start()
@@ -65,6 +66,7 @@ Namespace common
             ' auto-reset signal covering several jobs still runs all of them.
             m_oQuery.Enqueue(oNewJob)
             m_oWork.Set()
+            Return True
         End Function
 
         Public Function HandleDoc(ByRef cc As String, ByRef docno As String, ByRef kd As String, _
@@ -73,6 +75,7 @@ Namespace common
             Dim oNewJob As New JobHandleDoc(Me.m_oCache, Me.m_oEventMng, cc, docno, kd, pgCnt, bibs, dscs, clms, figs, reps)
             m_oQuery.Enqueue(oNewJob)
             m_oWork.Set()
+            Return True
         End Function
 
         Private Shared Sub THREAD_WORK()
