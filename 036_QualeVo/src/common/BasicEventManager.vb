@@ -25,11 +25,12 @@ Namespace common
 
         Public Sub Close()
             m_oClose.Set()
-            If Not m_oRaiseThread Is Nothing Then
+            Dim oThread As Threading.Thread = m_oRaiseThread
+            If Not oThread Is Nothing Then
                 ' Waits at most one second for the raiser thread to leave its loop before aborting
                 ' it.
-                If Not m_oRaiseThread.Join(1000) Then
-                    m_oRaiseThread.Abort()
+                If Not oThread.Join(1000) Then
+                    oThread.Abort()
                 End If
                 m_oRaiseThread = Nothing
             End If
