@@ -42,6 +42,7 @@ Namespace common
             Public iFigPos As Integer
             Public iRepPos As Integer
             Public bCanRaise As Boolean
+            Public iRet As Integer
             Public lEventTyp As Long
 #Region "Constructors"
             Public Sub New()
@@ -76,8 +77,10 @@ Namespace common
             oData.sDocNo = sDocNo
             oData.sKd = sKd
             oData.iStatus = iStatus
+            oData.iRet = iRet
             oData.lEventTyp = tEventTyp.ET_DOCSTATUSCHANGED
             raise(oData)
+            iRet = oData.iRet
         End Sub
 
         Public Sub RaiseGotDocInfo(ByVal sCc As String, ByVal sDocNo As String, ByVal sKd As String, ByVal iPgCnt As Integer, ByVal iBibPos As Integer, ByVal iDscPos As Integer, ByVal iClmPos As Integer, ByVal iFigPos As Integer, ByVal iRepPos As Integer)
@@ -130,8 +133,11 @@ Namespace common
             oData.iStatus = iStatus
             oData.iTyp = iTyp
             oData.bCanRaise = bRaiseData
+            oData.iRet = iRet
             oData.lEventTyp = tEventTyp.ET_PAGESTATUSCHANGED
             raise(oData)
+            iRet = oData.iRet
+            bRaiseData = oData.bCanRaise
         End Sub
 
         Public Sub RaiseGotPageData(ByVal sCc As String, ByVal sDocNo As String, ByVal sKd As String, ByVal iPgNo As Integer, ByRef oData As Byte(), ByVal iRot As Integer, ByVal iZoom As Integer)
@@ -146,6 +152,7 @@ Namespace common
             oEvntData.iZoom = iZoom
             oEvntData.lEventTyp = tEventTyp.ET_GOTPAGEDATA
             raise(oEvntData)
+            oData = oEvntData.oData
         End Sub
 #End Region
 
@@ -161,7 +168,7 @@ Namespace common
 
             Select Case oData.lEventTyp
                 Case tEventTyp.ET_DOCSTATUSCHANGED
-                    RaiseEvent DocStatusChanged(oData.sCc, oData.sDocNo, oData.sKd, oData.iStatus, iRet)
+                    RaiseEvent DocStatusChanged(oData.sCc, oData.sDocNo, oData.sKd, oData.iStatus, oData.iRet)
 
                 Case tEventTyp.ET_GOTDOCINFO
                     RaiseEvent GotDocInfo(oData.sCc, oData.sDocNo, oData.sKd, oData.iPgCnt, oData.iBibPos, oData.iDscPos, oData.iClmPos, oData.iFigPos, oData.iRepPos)
@@ -169,7 +176,7 @@ Namespace common
                 Case tEventTyp.ET_PAGESTATUSCHANGED
                     ' bCanRaise is passed ByRef, so any change a handler makes is written back
                     ' into the event record.
-                    RaiseEvent PageStatusChanged(oData.sCc, oData.sDocNo, oData.sKd, oData.iPgNo, oData.iStatus, oData.iTyp, iRet, oData.bCanRaise)
+                    RaiseEvent PageStatusChanged(oData.sCc, oData.sDocNo, oData.sKd, oData.iPgNo, oData.iStatus, oData.iTyp, oData.iRet, oData.bCanRaise)
 
                 Case tEventTyp.ET_GOTPAGEDATA
                     ' oData is passed ByRef, so a handler that replaces the array replaces the one
