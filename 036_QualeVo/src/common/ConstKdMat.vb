@@ -24,13 +24,17 @@ Public Class ConstKdMat
     ''' read tries the fill again.
     ''' </summary>
     Private Shared m_bFilled As Boolean = False
+    ''' <summary>
+    ''' One mutex for the whole class, so every instance waits on the same lock before filling.
+    ''' </summary>
+    Private Shared ReadOnly m_oFillMutex As New Mutex
 
     ''' <summary>
     ''' get the inter KdMatrix
     ''' </summary>
     Public ReadOnly Property oKdMat() As Dictionary(Of String, List(Of String))
         Get
-            Static m_mutex As New Mutex
+            Dim m_mutex As Mutex = m_oFillMutex
             ' This test runs without the mutex, so every read after the first fill returns
             ' straight away without waiting.
             If Not m_bFilled Then
