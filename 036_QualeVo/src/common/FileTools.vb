@@ -107,6 +107,7 @@ Namespace Common
         Private Declare Function GetFileTime Lib "kernel32" (ByVal hFile As Integer, ByRef lpCreationTime As FILETIME, ByRef lpLastAccessTime As FILETIME, ByRef lpLastWriteTime As FILETIME) As Integer
         Private Declare Function OpenFile Lib "kernel32" (ByVal lpFileName As String, ByRef lpReOpenBuff As OFSTRUCT, ByVal wStyle As Integer) As Integer
         Private Declare Function FindFirstFile Lib "kernel32" Alias "FindFirstFileA" (ByVal lpFileName As String, ByRef lpFindFileData As WIN32_FIND_DATA) As Integer
+        Private Declare Function FindClose Lib "kernel32" (ByVal hFindFile As Integer) As Integer
 
         Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
         Private Declare Function CopyFileApi Lib "kernel32" Alias "CopyFileA" (ByVal lpExistingFileName As String, ByVal lpNewFileName As String, ByVal bFailIfExists As Integer) As Integer
@@ -291,7 +292,9 @@ Namespace Common
 
             ' INVALID_HANDLE_VALUE is -1, so any positive handle means at least one match.
             ' Wildcards in fPath match any fitting file.
-            If FindFirstFile(fPath, tmpFFData) > 0 Then '' File Exists
+            Dim hFind As Integer = FindFirstFile(fPath, tmpFFData)
+            If hFind > 0 Then '' File Exists
+                FindClose(hFind)
                 FindFilePath = True
             Else
                 FindFilePath = False
@@ -373,7 +376,7 @@ L0:
             FileTimeToDate = DateSerial(st.wYear, st.wMonth, st.wDay)
 
             'load the time into the date
-            wSecs = (st.wHour + 1) * 3600 + st.wMinute * 60 + st.wSecond
+            wSecs = st.wHour * 3600 + st.wMinute * 60 + st.wSecond
 
             FileTimeToDate = DateAdd(Microsoft.VisualBasic.DateInterval.Second, wSecs, FileTimeToDate)
 
@@ -387,9 +390,10 @@ L0:
         '    returns -  Whether the file attribute(s) are set
         Public Function fileAttr_Renamed(ByRef fName As String, ByRef attr As Integer) As Boolean
             ' True when any bit of attr is set, not all; attr 0 gives False. For a path that
-            ' cannot be read GetFileAttributes returns -1 with all bits set, so the test is then
-            ' True.
-            If GetFileAttributes(fName) And attr Then
+            ' cannot be read GetFileAttributes returns -1 with all bits set, and the result is
+            ' then False.
+            Dim fa As Integer = GetFileAttributes(fName)
+            If fa <> -1 AndAlso (fa And attr) <> 0 Then
                 fileAttr_Renamed = True
             Else
                 fileAttr_Renamed = False
@@ -480,6 +484,7 @@ L0:
             ' IIf evaluates both branches. The null-filled buffer keeps the Left length at 0 or
             ' more even then.
             path = CStr(IIf(SHGetPathFromIDList(rslt, strPath) <> 0, Left(strPath, InStr(strPath, Chr(0)) - 1), Nothing))
+            Marshal.FreeCoTaskMem(New IntPtr(rslt))
 
             Return path
         End Function
@@ -503,6 +508,7 @@ L0:
 L0:
                 ' A failed Kill lands here and waits 500 ms before the loop goes on. Leaving the
                 ' loop returns the default False.
+                On Error GoTo -1
                 Sleep(500)
 
 
@@ -607,6 +613,7 @@ L0:
             Dim FILE_NAME As New System.IO.StreamWriter(System.IO.File.Open(path, System.IO.FileMode.Create, System.IO.FileAccess.Write))
             FILE_NAME.Write(sContent)
             FILE_NAME.Close()
+            Return True
         End Function
 
         Public Function appendToFile(ByVal path As String, ByVal sContent As String) As Boolean
