@@ -65,7 +65,7 @@ Namespace common
         '   ihre Reihenfolge wird durch FLAG_xxxx vorgegeben
         Public Overloads Overridable Sub unsetFlag(ByVal lFlag As Integer)
             ' Example: a field of 7 (0111) unset with 2 gives 5 (0101).
-            m_lFlagField = m_lFlagField And (Integer.MaxValue Xor lFlag)
+            m_lFlagField = m_lFlagField And (Not lFlag)
         End Sub
     End Class
 End Namespace
