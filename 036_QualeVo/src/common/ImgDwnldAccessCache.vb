@@ -201,7 +201,7 @@ Friend Class ImgDwnldAccessCache
     ' disconnect database and free all space
     ' after 120s of non use.
     '
-    If DateDiff(DateInterval.Second, Now, m_dLastUsed) > 120 Then
+    If DateDiff(DateInterval.Second, m_dLastUsed, Now) > 120 Then
       Me.Close()
     End If
   End Sub
@@ -909,7 +909,7 @@ Friend Class ImgDwnldAccessCache
   'GetDfOf calls GetFreeDataFile.
   Private Function GetFreeDataFile(ByRef crtnew As Boolean) As ImgDwnldAccessCache
     'Returns and underutilized datafile and the ctrl file if no datafile is available.
-    Static idx As Integer = 1
+    Static idx As Integer = 0
 
     ' Returns the first file, from the resume point on, whose CacheOkay is CO_YES. Entry 0 counts
     ' only when the control file stores images. Without a match it creates a data file when crtnew
@@ -923,7 +923,7 @@ Friend Class ImgDwnldAccessCache
       ' files added later are checked.
       For idx = idx To m_Df.Count
         Dim oDf As ImgDwnldAccessCache = CType(m_Df.Item(idx.ToString), ImgDwnldAccessCache)
-        If (m_InFileCache Or oDf.dfid <> 0) AndAlso oDf.CacheOkay() = eCacheOkay.CO_YES Then
+        If oDf IsNot Nothing AndAlso (m_InFileCache Or oDf.dfid <> 0) AndAlso oDf.CacheOkay() = eCacheOkay.CO_YES Then
           Return oDf
         End If
       Next
@@ -1121,6 +1121,7 @@ Friend Class ImgDwnldAccessCache
       sql = "select imgcnt from docinfo_5 where sisid=" & dfId
       rs = m_oDb.GetRecordSet(sql)
       If Not rs.HasRows Then
+        rs.Close()
         Return IsDefs.IStatusCode.PG_LOCALNA
       End If
       rs.ReadNext()
@@ -1242,6 +1243,9 @@ Friend Class ImgDwnldAccessCache
           'Remove ImgInfo table in datafile
           dfo.df_DeleteDoc(sisId)
         End If
+        ' A lookup with dontcreate clears the one-entry memo of GetDfOf.
+        Dim iMemoSis As Integer
+        GetDfOf("", "", "", iMemoSis, True)
         collectGarbage(cnt)
       End If
       pushDocToCache(cc, docno, kd, 0, 0, 0, 0, 0, 0)
@@ -1428,6 +1432,9 @@ Friend Class ImgDwnldAccessCache
 
       oSel = "delete from sisdocrel_5 where sisid in (" & sWSinIds & ")"
       m_oDb.Execute(oSel)
+      ' A lookup with dontcreate clears the one-entry memo of GetDfOf.
+      Dim iMemoSis As Integer
+      GetDfOf("", "", "", iMemoSis, True)
 
       dropTable(tmpTb)
 
@@ -1787,6 +1794,7 @@ Friend Class ImgDwnldAccessCache
             MessageBox.MBox(Language.getTxt(2086).Replace("%1", m_MaxSize & "KB"), MessageBox.SipmboxStyle.vbInformation)
             bNoSeparatData = True
           End If
+          rs.Close()
           Return False
         End If
         If pgCnt > 0 Then
