@@ -80,6 +80,7 @@ Namespace common
                 File.Delete(sFile)
             Next
             File.Delete(getDocFile(cc, docno, kd))
+            Return True
         End Function
 
         Public Overrides Function getConnectionId() As String
@@ -110,7 +111,17 @@ Namespace common
                 Return 10
             End If
             ' Since pgCnt is 0, HandleDoc reads the description instead of writing it.
-            If Me.HandleDoc(cc, docno, kd, iReadyPgCnt, bibs, dscs, clms, figs, reps) Then
+            Dim bRead As Boolean
+            Try
+                bRead = Me.HandleDoc(cc, docno, kd, iReadyPgCnt, bibs, dscs, clms, figs, reps)
+            Catch ex As FormatException
+                bRead = False
+            Catch ex As ArgumentNullException
+                bRead = False
+            Catch ex As OverflowException
+                bRead = False
+            End Try
+            If bRead Then
                 ' Infos gelesen -> ermittle, ob alle vorhanden sind
                 If (iReadyPgCnt = Directory.GetFiles(Me.m_sFolder, getFileFilter(cc, docno, kd)).Length) Then
                     Return 7
@@ -171,13 +182,16 @@ Namespace common
                 oReader = New StreamReader(File.OpenRead(sDocFile))
                 ' At end of file ReadLine returns Nothing, and Integer.Parse then throws, so a
                 ' file with fewer than six lines raises an exception here.
-                pgCnt = Integer.Parse(oReader.ReadLine)
-                bibs = Integer.Parse(oReader.ReadLine)
-                dscs = Integer.Parse(oReader.ReadLine)
-                clms = Integer.Parse(oReader.ReadLine)
-                figs = Integer.Parse(oReader.ReadLine)
-                reps = Integer.Parse(oReader.ReadLine)
-                oReader.Close()
+                Try
+                    pgCnt = Integer.Parse(oReader.ReadLine)
+                    bibs = Integer.Parse(oReader.ReadLine)
+                    dscs = Integer.Parse(oReader.ReadLine)
+                    clms = Integer.Parse(oReader.ReadLine)
+                    figs = Integer.Parse(oReader.ReadLine)
+                    reps = Integer.Parse(oReader.ReadLine)
+                Finally
+                    oReader.Close()
+                End Try
                 Return True
             End If
         End Function
@@ -194,7 +208,7 @@ Namespace common
 
                 Dim bytesConverted As Byte() = convertToDestFormat(data)
                 If bytesConverted Is Nothing Then Return False ' Format fehlerhaft; Bild nicht speichern
-                Dim oWriter As New BinaryWriter(File.OpenWrite(Me.m_sFolder & sFilter))
+                Dim oWriter As New BinaryWriter(File.Create(Me.m_sFolder & sFilter))
                 oWriter.Write(bytesConverted)
                 oWriter.Close()
                 Return True
