@@ -73,14 +73,18 @@ Public Class Language
     End Get
   End Property
   Private Shared Function GetLanguageObject() As Object
-    Static objLng As Object = Nothing
+    Dim objLng As Object = Nothing
     Dim lId As Integer = 0
-    ' objLng is static, so once created the object is kept for the rest of the process.
+    ' objLng is local, so each call creates a new object; the loaded object is kept in gObjLngSel.
     If objLng IsNot Nothing Then
       Return objLng
     End If
     lId = 2
-    objLng = CreateObject("LngSelect.Itf")
+    Try
+      objLng = CreateObject("LngSelect.Itf")
+    Catch e As Exception
+      objLng = Nothing
+    End Try
     ' When the COM class gives Nothing, LngSelect.dll is loaded from the calling assembly's folder
     ' instead.
     If objLng Is Nothing Then
