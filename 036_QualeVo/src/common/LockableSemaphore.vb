@@ -28,9 +28,14 @@ Friend Class LockableSemaphore
 
   Private Sub initThread()
     ' Registers the thread with zero accesses so later Item reads do not throw.
-    If (m_oOwners.ContainsKey(Thread.CurrentThread.ManagedThreadId) = False) Then
-      m_oOwners.Item(Thread.CurrentThread.ManagedThreadId) = 0
-    End If
+    Call m_oInternalLock.WaitOne()
+    Try
+      If (m_oOwners.ContainsKey(Thread.CurrentThread.ManagedThreadId) = False) Then
+        m_oOwners.Item(Thread.CurrentThread.ManagedThreadId) = 0
+      End If
+    Finally
+      Call m_oInternalLock.ReleaseMutex()
+    End Try
   End Sub
 
   Protected Function getAccess() As Integer
@@ -80,16 +85,20 @@ Friend Class LockableSemaphore
     Dim bLockedInternal As Boolean = False
     Dim lCurrentThreadId As Long = Thread.CurrentThread.ManagedThreadId
     Call initThread()
+    Call m_oInternalLock.WaitOne()
     Dim lLastSnapshot As Long = m_oOwners.Item(Thread.CurrentThread.ManagedThreadId)
     ' The caller's own shared accesses are removed from the counts while it waits for m_oLocker,
     ' then added back once it holds it.
     m_oOwners.Item(Thread.CurrentThread.ManagedThreadId) -= lLastSnapshot
     m_lAccCount -= lLastSnapshot
+    Call m_oInternalLock.ReleaseMutex()
     If (lLastSnapshot > 0) Then Call m_oOwnerCheck.Set()
 
     Call m_oLocker.WaitOne()
+    Call m_oInternalLock.WaitOne()
     m_oOwners.Item(Thread.CurrentThread.ManagedThreadId) += lLastSnapshot
     m_lAccCount += lLastSnapshot
+    Call m_oInternalLock.ReleaseMutex()
 
     Do Until (bExitLoop = True)
       Dim c As Integer
