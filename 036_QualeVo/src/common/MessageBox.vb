@@ -49,7 +49,7 @@ Module MessageBox
       curCursor = Cursor.Current
       Cursor.Current = Cursors.Default
 
-      If (b_First = True) Then
+      If (oSipmbox IsNot Nothing) Then
         MBox = oSipmbox.Paint(prompt, buttons, title, toAllPrompt, , autoapplytime, autoapplyvalue)
       Else
         If (title.Length = 0) Then
@@ -62,7 +62,7 @@ Module MessageBox
       Cursor.Current = curCursor
     Catch ex As Exception
       ' Any failure falls back to the VB MsgBox with the same prompt, style and title.
-      MsgBox(prompt, buttons, title)
+      MBox = CType(MsgBox(prompt, buttons, title), SipmboxStyle)
     End Try
   End Function
 
@@ -71,9 +71,9 @@ Module MessageBox
   ''' values 0 to 6, so they do not affect which buttons are chosen.
   ''' </summary>
   Private Function getNetButtons(ByVal lSipButtons As SipmboxStyle) As MessageBoxButtons
+    If (isSet(lSipButtons, SipmboxStyle.vbYesNoCancel)) Then Return MessageBoxButtons.YesNoCancel
     If (isSet(lSipButtons, SipmboxStyle.vbAbortRetryIgnore)) Then Return MessageBoxButtons.AbortRetryIgnore
     If (isSet(lSipButtons, SipmboxStyle.vbRetryCancel)) Then Return MessageBoxButtons.RetryCancel
-    If (isSet(lSipButtons, SipmboxStyle.vbYesNoCancel)) Then Return MessageBoxButtons.YesNoCancel
     If (isSet(lSipButtons, SipmboxStyle.vbYesNo)) Then Return MessageBoxButtons.YesNo
     If (isSet(lSipButtons, SipmboxStyle.vbOKCancel)) Then Return MessageBoxButtons.OKCancel
     ' vbOKOnly is 0, so isSet always matches here.
