@@ -56,19 +56,21 @@ Friend Class NetworkSettings
                     ' ProxyServer must hold "host:port" and is split at the last colon. For
                     ' example "proxy:8080" gives host "proxy" and port "8080".
                     Dim iPlace As Integer = sProxyServer.LastIndexOf(":")
-                    sProxyPort = sProxyServer.Substring(iPlace + 1)
-                    sProxyServer = sProxyServer.Substring(0, iPlace)
+                    If iPlace > 0 Then
+                        sProxyPort = sProxyServer.Substring(iPlace + 1)
+                        sProxyServer = sProxyServer.Substring(0, iPlace)
 
-                    ' authorization info
-                    sProxyUser = oIniFile.getValueStr("Network", "ProxyUser", "")
-                    sProxyPassword = oIniFile.getValueStr("Network", "ProxyPassword", "")
+                        ' authorization info
+                        sProxyUser = oIniFile.getValueStr("Network", "ProxyUser", "")
+                        sProxyPassword = oIniFile.getValueStr("Network", "ProxyPassword", "")
 
-                    Dim oCredentials As New System.Net.NetworkCredential(sProxyUser, sProxyPassword)
+                        Dim oCredentials As New System.Net.NetworkCredential(sProxyUser, sProxyPassword)
 
-                    m_oWebProxy = New System.Net.WebProxy(sProxyServer & ":" & sProxyPort, False, Nothing, oCredentials)
-                    ' Set as the process-wide default, so requests that never call GetProxy also
-                    ' go through the INI proxy.
-                    System.Net.WebRequest.DefaultWebProxy = m_oWebProxy
+                        m_oWebProxy = New System.Net.WebProxy(sProxyServer & ":" & sProxyPort, False, Nothing, oCredentials)
+                        ' Set as the process-wide default, so requests that never call GetProxy also
+                        ' go through the INI proxy.
+                        System.Net.WebRequest.DefaultWebProxy = m_oWebProxy
+                    End If
                 End If
 
             End If
@@ -175,17 +177,20 @@ Friend Class NetworkSettings
             Try
                 ' The per-user data path is tried first. The install path under LocalMachine is
                 ' used only when the INI is not found there.
-                sIniPath = Registry.CurrentUser.OpenSubKey("Software\ValteTor\InventionNavigator").GetValue("DataPath")
-                sIniPath &= "\MessageComp\MessageComp.ini"
-                ' Collapses the doubled backslash left when the registry value already ends in
-                ' one. For example "C:\Data\" plus "\MessageComp\..." gives
-                ' "C:\Data\MessageComp\...".
-                sIniPath = sIniPath.Replace("\\", "\")
-                If oFT.FileExists(sIniPath) = False Then
+                Dim oUserKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\ValteTor\InventionNavigator")
+                If oUserKey IsNot Nothing Then
+                    sIniPath = oUserKey.GetValue("DataPath")
+                    sIniPath &= "\MessageComp\MessageComp.ini"
+                    ' Collapses the doubled backslash left when the registry value already ends in
+                    ' one. For example "C:\Data\" plus "\MessageComp\..." gives
+                    ' "C:\Data\MessageComp\...".
+                    sIniPath = sIniPath.Substring(0, 1) & sIniPath.Substring(1).Replace("\\", "\")
+                End If
+                If sIniPath = "" OrElse oFT.FileExists(sIniPath) = False Then
                     ' data path information is in the registry and the file not in this directory
                     sIniPath = Registry.LocalMachine.OpenSubKey("Software\ValteTor\InventionNavigator").GetValue("Path")
                     sIniPath &= "\comp\MessageComp\MessageComp.ini"
-                    sIniPath = sIniPath.Replace("\\", "\")
+                    sIniPath = sIniPath.Substring(0, 1) & sIniPath.Substring(1).Replace("\\", "\")
                 End If
             Catch ex As Exception
                 ErrorReporting.ReportError(ex)
