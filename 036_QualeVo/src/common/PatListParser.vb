@@ -419,7 +419,7 @@ Namespace common
                                     End If
 
                                 End If
-                            Else
+                            ElseIf oDoc.cc <> "DE" And oDoc.cc <> "EP" And oDoc.cc <> "WO" Then
                                 lstDocs.Add(oDoc)
                             End If
                         Next oDoc
