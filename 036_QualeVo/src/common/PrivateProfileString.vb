@@ -36,12 +36,18 @@ Namespace Common
     Public Function getValueStr(sApp As String, sEntry As String, sDefault As String) As String
 
       '--- prepare some var
-      Dim sb As New StringBuilder(255)
+      Dim lSize As Integer = 255
+      Dim sb As New StringBuilder(lSize)
       Dim sDef As String = "#DEF#"
       Dim lRet As Integer
 
       '--- do call
-      lRet = GetPrivateProfileString(sApp, sEntry, sDef, sb, sb.Capacity, m_sPath)
+      lRet = GetPrivateProfileString(sApp, sEntry, sDef, sb, lSize, m_sPath)
+      Do While lRet = lSize - 1
+        lSize = lSize * 2
+        sb = New StringBuilder(lSize)
+        lRet = GetPrivateProfileString(sApp, sEntry, sDef, sb, lSize, m_sPath)
+      Loop
 
       Dim s As String = sb.ToString()
       If s = sDef Then
