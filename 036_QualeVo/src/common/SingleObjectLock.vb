@@ -36,20 +36,22 @@ Class SingleObjectLock
 
         ' Read access is allowed while the thread holds other objects only if all of them are
         ' read-only. A write hold on a different object throws before any waiting.
-        If m_oOwned.TryGetValue(System.Threading.Thread.CurrentThread.ManagedThreadId, ol) Then
-            For Each oac As ObjectAccess In ol
-                If oac.oObj Is oObj Then
-                    bNotOwnedObject = False
-                Else
-                    If oac.bReadOnly = False Then
-                        Throw New Exception("ERROR: requesting read access with open write access on a different object")
+        SyncLock m_oOwned
+            If m_oOwned.TryGetValue(System.Threading.Thread.CurrentThread.ManagedThreadId, ol) Then
+                For Each oac As ObjectAccess In ol
+                    If oac.oObj Is oObj Then
+                        bNotOwnedObject = False
+                    Else
+                        If oac.bReadOnly = False Then
+                            Throw New Exception("ERROR: requesting read access with open write access on a different object")
+                        End If
                     End If
-                End If
-            Next
-        Else
-            ol = New List(Of ObjectAccess)
-            m_oOwned.Add(System.Threading.Thread.CurrentThread.ManagedThreadId, ol)
-        End If
+                Next
+            Else
+                ol = New List(Of ObjectAccess)
+                m_oOwned.Add(System.Threading.Thread.CurrentThread.ManagedThreadId, ol)
+            End If
+        End SyncLock
 
         If MyBase.WaitOne(millisecondsTimeout, exitContext) Then
             ' An object the thread already holds gets no second entry, so a single release or
@@ -70,19 +72,21 @@ Class SingleObjectLock
         Dim bNotOwnedObject As Boolean = True
         ' Write access throws if the thread holds any other object. If the same object is already
         ' held read-only, that entry is upgraded in place to write.
-        If m_oOwned.TryGetValue(System.Threading.Thread.CurrentThread.ManagedThreadId, ol) Then
-            For Each oac As ObjectAccess In ol
-                If oac.oObj Is oObj Then
-                    bNotOwnedObject = False
-                    oac.bReadOnly = False
-                Else
-                    Throw New Exception("ERROR: requesting access on a different object while keeping write lock")
-                End If
-            Next
-        Else
-            ol = New List(Of ObjectAccess)
-            m_oOwned.Add(System.Threading.Thread.CurrentThread.ManagedThreadId, ol)
-        End If
+        SyncLock m_oOwned
+            If m_oOwned.TryGetValue(System.Threading.Thread.CurrentThread.ManagedThreadId, ol) Then
+                For Each oac As ObjectAccess In ol
+                    If oac.oObj Is oObj Then
+                        bNotOwnedObject = False
+                        oac.bReadOnly = False
+                    Else
+                        Throw New Exception("ERROR: requesting access on a different object while keeping write lock")
+                    End If
+                Next
+            Else
+                ol = New List(Of ObjectAccess)
+                m_oOwned.Add(System.Threading.Thread.CurrentThread.ManagedThreadId, ol)
+            End If
+        End SyncLock
 
         MyBase.lock()
 
@@ -104,26 +108,30 @@ Class SingleObjectLock
 
         ' Item throws if this thread never locked anything. Exit For is required because Remove
         ' changes the list being enumerated.
-        For Each oac As ObjectAccess In m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId)
-            If oac.oObj Is oObj Then
-                m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId).Remove(oac)
-                Exit For
-            End If
-        Next
+        SyncLock m_oOwned
+            For Each oac As ObjectAccess In m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId)
+                If oac.oObj Is oObj Then
+                    m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId).Remove(oac)
+                    Exit For
+                End If
+            Next
+        End SyncLock
 
         MyBase.unlock()
     End Sub
 
     Overloads Sub release(ByVal oObj As Object)
 
-        For Each oac As ObjectAccess In m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId)
-            ' Only a read-only entry is removed here, so a write entry stays recorded until
-            ' unlock(oObj). The base release runs either way.
-            If oac.oObj Is oObj And oac.bReadOnly = True Then
-                m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId).Remove(oac)
-                Exit For
-            End If
-        Next
+        SyncLock m_oOwned
+            For Each oac As ObjectAccess In m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId)
+                ' Only a read-only entry is removed here, so a write entry stays recorded until
+                ' unlock(oObj). The base release runs either way.
+                If oac.oObj Is oObj And oac.bReadOnly = True Then
+                    m_oOwned.Item(System.Threading.Thread.CurrentThread.ManagedThreadId).Remove(oac)
+                    Exit For
+                End If
+            Next
+        End SyncLock
 
         MyBase.release()
     End Sub
