@@ -46,8 +46,11 @@ Friend Class CcHttpRequest
                 oRequest.ContentType = "text/xml"
                 ' Write the data into the request stream
                 oStreamOutput = New System.IO.StreamWriter(oRequest.GetRequestStream())
-                oStreamOutput.Write(sData)
-                oStreamOutput.Close()
+                Try
+                    oStreamOutput.Write(sData)
+                Finally
+                    oStreamOutput.Close()
+                End Try
 
                 oResponse = CType(oRequest.GetResponse(), HttpWebResponse)
                 m_bSuccessful = True
@@ -84,7 +87,7 @@ Friend Class CcHttpRequest
 
         Dim iLoopCount As Int32 = 3
 
-        ' Makes up to 3 attempts on the same request object with no pause, and any exception
+        ' Makes up to 3 attempts, each on a new request object, with no pause, and any exception
         ' counts as a failed attempt.
         While iLoopCount > 0
             Try
@@ -93,6 +96,7 @@ Friend Class CcHttpRequest
                 m_bSuccessful = True
             Catch ex As Exception
                 iLoopCount = iLoopCount - 1
+                If iLoopCount > 0 Then oRequest = getRequest("GET")
             End Try
         End While
 
@@ -140,7 +144,7 @@ Friend Class CcHttpRequest
 
     Private Function readTextResponseContent(ByVal oRsp As HttpWebResponse) As String
         ' Get the response stream into a reader.
-        Dim oReader As System.IO.StreamReader
+        Dim oReader As System.IO.StreamReader = Nothing
         Dim s As String
 
         ' Any read error yields "", which looks the same as a failed request.
@@ -149,6 +153,9 @@ Friend Class CcHttpRequest
             s = oReader.ReadToEnd
         Catch ex As Exception
             s = ""
+        Finally
+            If oReader IsNot Nothing Then oReader.Close()
+            oRsp.Close()
         End Try
         Return s
     End Function
