@@ -143,6 +143,7 @@ Namespace common.SipClientCommunicator
       ElseIf oResp.resTyp = RQID_SERVERSTATUS Then
         If oResp.getSubNodeValue("response") = "1" Then
           m_sServerShortStatusMsg = "online"
+          m_sServerStatusMsg = "Server is online"
           m_bServerAvailable = True
         Else
           m_sServerShortStatusMsg = "server down"
