@@ -264,7 +264,11 @@ Friend Class SipListViewExt
     End Sub
     Public Sub buildHeaders()
         ' Clear also drops all items and embedded controls.
-        If (Columns.Count > 0) Then Clear()
+        If (Columns.Count > 0) Then
+            Clear()
+            Return
+        End If
+        m_oColumnOrder = Nothing
         For Each oCh As ColumnHeader In m_oMyColumns
             Columns.Add(oCh)
         Next
@@ -520,19 +524,30 @@ Friend Class SipListViewExt
         ec.vDock = oDocVert
         ec.Item = Me.Items(row)
         m_oEmbeddedAccess.WaitOne()
-        m_oEmbeddedControls.Add(ec)
-        AddHandler c.MouseClick, AddressOf _embeddedControl_MouseClick
+        Try
+            m_oEmbeddedControls.Add(ec)
+            AddHandler c.MouseClick, AddressOf _embeddedControl_MouseClick
+        Finally
+            m_oEmbeddedAccess.ReleaseMutex()
+        End Try
         addToControl(c)
-        refreshEmbedded(ec)
-        m_oEmbeddedAccess.ReleaseMutex()
+        If InvokeRequired Then
+            Invoke(New MethodInvoker(Sub() refreshEmbedded(ec)))
+        Else
+            refreshEmbedded(ec)
+        End If
     End Sub
     Private Sub addToControl(ByVal c1 As Control)
         Dim o(0) As Object
         o(0) = c1
         Try
-            Invoke(New _addToControlDelegate(AddressOf _addToControl), o)
+            If InvokeRequired Then
+                Invoke(New _addToControlDelegate(AddressOf _addToControl), o)
+            Else
+                _addToControl(c1)
+            End If
         Catch ex As Exception
-
+            removeEmbeddedControl(c1)
         End Try
     End Sub
     Private Sub _addToControl(c1 As Control)
@@ -578,7 +593,7 @@ Friend Class SipListViewExt
     Public Function getEmbeddedControl(ByVal col As Int32, ByVal row As Int32) As Control
         m_oEmbeddedAccess.WaitOne()
         For Each ec As EmbeddedControl In m_oEmbeddedControls
-            If row = ec.Row And col = ec.Column Then
+            If row = ec.Item.Index And col = ec.Column Then
                 m_oEmbeddedAccess.ReleaseMutex()
                 Return ec.Control
             End If
