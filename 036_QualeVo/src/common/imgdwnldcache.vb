@@ -49,6 +49,7 @@ Namespace common
                 CacheOkay(True)
             End Set
             Get
+                Return m_MaxSize
             End Get
         End Property
 
