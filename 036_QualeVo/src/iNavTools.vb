@@ -21,7 +21,7 @@ Public Class iNavTools
             Dim oSt As New System.Diagnostics.StackTrace
             Dim oWriter As New Common.FileTools
             Dim fName As String = INavOptions.tmpPath & "\imgDwnldExcept.log"
-            Dim val As String = vbCrLf & vbCrLf & "----------  Exception: " & txt & " (" & DateTime.Now & ")  -----------" & vbCrLf
+            Dim val As String = vbCrLf & vbCrLf & "----------  Exception: " & txt & " (" & DateTime.Now & ")  -----------" & vbCrLf & oSt.ToString()
             SyncLock sh_WrtLock
                 oWriter.appendToFile(fName, val)
             End SyncLock
