@@ -144,10 +144,10 @@ Public Class FamilyRTFTable
             row.Cells.Add(New Table.Cell(pat.Filed.ToString("yyyy-MM-dd")))
         End If
 
-        ' A member whose AddFldList lacks an id gets no cell for it. A missing value yields an
-        ' empty cell.
+        ' Every shown field gets a cell, even for a member whose AddFldList lacks the id. A
+        ' missing value yields an empty cell.
         For Each fldId As Integer In mShownCols
-            If pat.AddFldList.ContainsKey(fldId) Then
+            If Not (fldId = 20 Or fldId = 35 Or fldId = 40 Or fldId = 50) Then
                 Dim val As String = GetFieldValue(pat.DocId, fldId, pat.AddFldData)
                 Dim rVal As New Text(val)
                 row.Cells.Add(New Table.Cell(rVal))
@@ -197,6 +197,7 @@ Public Class FamilyRTFTable
             g.Clear(Drawing.Color.White)
             g.DrawImage(clonedIcon, 0, 0)
             g.Dispose()
+            clonedIcon.Dispose()
             outImg = bmp
         Else
             outImg = New Drawing.Bitmap(20, 20)
@@ -390,6 +391,7 @@ Public Class FamilyRTFTable
         Dim dpiX As Integer = g.DpiX, twipsPerPixel As Integer = 1440 / dpiX
 
         g.Dispose()
+        img.Dispose()
         ' Uses ANSI code page 1252 with Verdana as the only font, 9 pt text (\fs18 is in
         ' half-points) and 300-twip line spacing.
         sb.Append("{\rtf1\ansi\ansicpg1252\deff0{\fonttbl{\f0\fnil\fcharset0 Verdana;}}" & rtfDoc.ColorTable.RTF & "\fs18\sl300")
