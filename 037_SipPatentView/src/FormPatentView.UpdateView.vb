@@ -60,7 +60,11 @@ Partial Public Class FormPatentView
     Private Sub FormPatentView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The flag is held true for the whole load and cleared at the end.
         Me.noSplitSave = True
-        Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.patentView.GetHicon)
+        Dim hIcon As IntPtr = My.Resources.patentView.GetHicon
+        Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+            Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+        End Using
+        IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
         Me.Text = LngSelect.ExtendedInterface.DetailsView
 
         tMnuBackground = New SipControlBackGround(pnlBottomBar)
@@ -410,8 +414,7 @@ Partial Public Class FormPatentView
             ' The width is the icon plus 3 pixels. With no icon the panel collapses to zero width.
             pnlDocNoIco.Width = ico.Width + 3
             pnlDocNoIco.Image = ico
-            Dim ttip As New ToolTip
-            ttip.SetToolTip(pnlDocNoIco, text)
+            toolTipLs.SetToolTip(pnlDocNoIco, text)
         Else
             pnlDocNoIco.Width = 0
             pnlDocNoIco.Image = Nothing
@@ -454,8 +457,10 @@ Partial Public Class FormPatentView
     Private Sub INVOKE_SetDocNoText(ByVal d As DocNoValue)
         ' The huge layout box keeps MeasureString from wrapping. Example: a measured width of
         ' 120.4 gives CInt(130.4) = 130 pixels.
-        Dim itmSize As System.Drawing.SizeF = Me.txtDocNo.CreateGraphics.MeasureString(d.FullDocNo, New Font("Verdana", 9), New SizeF(1000000.0!, 1000000.0!))
-        Me.txtDocNo.Width = CInt(itmSize.Width + 10)
+        Using g As System.Drawing.Graphics = Me.txtDocNo.CreateGraphics, f As New Font("Verdana", 9)
+            Dim itmSize As System.Drawing.SizeF = g.MeasureString(d.FullDocNo, f, New SizeF(1000000.0!, 1000000.0!))
+            Me.txtDocNo.Width = CInt(itmSize.Width + 10)
+        End Using
         txtDocNo.Text = d.FullDocNo
     End Sub
 #End Region
