@@ -177,7 +177,8 @@ Partial Public Class FormPatentView
         Try
             If isFailedOrCancelled Then
                 prgImg.GreenPercent = 0
-                prgImg.RedPercent = 0
+                prgImg.GrayPercent = 0
+                prgImg.RedPercent = 100
             Else
                 prgImg.RedPercent = 0
                 prgImg.GreenPercent = 0
