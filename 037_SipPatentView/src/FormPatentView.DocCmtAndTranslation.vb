@@ -16,6 +16,7 @@ Partial Public Class FormPatentView
         End If
         If meAddFldChanged Then
             tabAddFld.Save(meDocId, meMemId, GLOB.User.Id, Nothing)
+            SetDocCmtAddFldChange(False, False)
             UpdateFamilyTable(True)
         End If
     End Sub
@@ -167,7 +168,7 @@ Partial Public Class FormPatentView
     Private Sub btnShowAllImgBtn_Click() Handles btnShowAllImgBtn.Click
         ' Leaves 340 px minus the splitter width to the right panel, above the 320 px limit that
         ' shows the show-all button.
-        splitMain.SplitterDistance = splitMain.Width + splitMain.SplitterWidth - 340
+        splitMain.SplitterDistance = splitMain.Width - 340
     End Sub
     Private Sub itmCleverSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         RaiseEvent StartCleverSearch(meDocId, meMemId)
