@@ -179,7 +179,7 @@ Public Class FullTextHandler
             from2 = "\highlight" & srcClr.Index.ToString
             to2 = "\highlight#" & srcClr.Index.ToString & "#"
 
-            inText = inText.Replace(from1, to1).Replace(from2, to2)
+            inText = Regex.Replace(Regex.Replace(inText, Regex.Escape(from1) & "(?![0-9])", to1), Regex.Escape(from2) & "(?![0-9])", to2)
         Next
 
         For Each srcClr In clrTable.Values
