@@ -588,9 +588,10 @@ Public Class ViewHandler
             If ico Is Nothing Then
                 DoRaiseEvent(New DocNoIcoValue(maxStatVal, ico, txt), EventType.DocNoIco)
             Else
-                ' The icon is cloned once more before CreateBmp, so the viewer gets its own image
+                ' CreateBmp draws the icon into a new bitmap, so the viewer gets its own image
                 ' and the one returned by GetMaxDocCmtVal is not handed on.
-                DoRaiseEvent(New DocNoIcoValue(maxStatVal, GlobMain.Glob.CreateBmp(CType(ico.Clone, Image)), txt), EventType.DocNoIco)
+                DoRaiseEvent(New DocNoIcoValue(maxStatVal, GlobMain.Glob.CreateBmp(ico), txt), EventType.DocNoIco)
+                ico.Dispose()
             End If
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
