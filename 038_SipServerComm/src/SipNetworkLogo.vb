@@ -46,6 +46,10 @@ Public Class SipNetworkLogo
             End If
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
+        Finally
+            If img IsNot Nothing Then
+                img.Dispose()
+            End If
         End Try
 
     End Sub
@@ -122,12 +126,12 @@ Public Class SipNetworkLogo
         Try
             Dim byteImage1() As Byte = Convert.FromBase64String(txt)
             Dim img As Image
-            Using ms As New MemoryStream
-                ms.Write(byteImage1, 0, byteImage1.Count())
-                ' Rewinds after writing so FromStream reads from the first byte.
-                ms.Position = 0
-                img = Image.FromStream(ms)
-            End Using
+            ' The stream stays open for the image's lifetime, as FromStream requires.
+            Dim ms As New MemoryStream
+            ms.Write(byteImage1, 0, byteImage1.Count())
+            ' Rewinds after writing so FromStream reads from the first byte.
+            ms.Position = 0
+            img = Image.FromStream(ms)
 
             Return img
         Catch ex As Exception
