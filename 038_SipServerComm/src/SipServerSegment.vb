@@ -52,6 +52,7 @@ Public Class SipServerSegment
         inSgt.FilterId = FilterId
         inSgt.IsGarbageCollector = IsGarbageCollector
         inSgt.IsObservated = IsObservated
+        inSgt.IsTopLevel = IsTopLevel
         inSgt.IsMyFolder = IsMyFolder
         inSgt.IsMemBased = IsMemBased
         Return inSgt
