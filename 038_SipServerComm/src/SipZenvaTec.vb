@@ -25,7 +25,7 @@ Public Class SipZenvaTec
         ' With no Family rows the result is Nothing, not an empty array.
         If resMng.IsValid AndAlso resMng.SetTable("Family") Then
             While Not resMng.EOF
-                ReDim Preserve tmpFam(tmpIdx + 1)
+                ReDim Preserve tmpFam(tmpIdx)
                 tmpFam(tmpIdx) = New SipPatentMember
                 tmpFam(tmpIdx).CC = resMng.ValStr("cc")
                 tmpFam(tmpIdx).DocNo = resMng.ValStr("docno")
@@ -178,10 +178,9 @@ Public Class SipPatentMember
     Public WriteOnly Property StrServerVersion() As String
         Set(value As String)
             Try
-                ' Parses yyyyMMdd, formats it as dd.MM.yyyy, then CDate reparses that text with
-                ' the current culture's rules. A parse failure is reported and leaves
+                ' Parses yyyyMMdd. A parse failure is reported and leaves
                 ' ServerVersion unchanged.
-                ServerVersion = CDate(DateTime.ParseExact(value, "yyyyMMdd", Nothing).ToString("dd.MM.yyyy"))
+                ServerVersion = DateTime.ParseExact(value, "yyyyMMdd", Nothing)
             Catch ex As Exception
                 ErrorReporting.ReportError(ex)
             End Try
