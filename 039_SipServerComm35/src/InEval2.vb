@@ -235,7 +235,7 @@ Public Class InEval2
 
         xml = GetResponse(xml)
 
-        xml.SetTable("eveval")
+        xml.SetTable("evevals")
         CheckStatus(xml, "UPDATED")
     End Sub
 
