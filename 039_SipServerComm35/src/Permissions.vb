@@ -208,6 +208,7 @@ Public Class Permissions
 		Dim resXml As String = ""
 		m_svr.ExecuteProcess(m_procno, xml, resXml, objId)
 		Dim resMng As New IxsaLix.Data.XML.Manager(resXml)
+		If resMng.IsValid = False Then Throw New Exception(resXml)
 		' Only tables present in the response are passed to CheckStatus. A missing table goes
 		' unchecked.
 		If resMng.SetTable("treepms") Then Me.CheckStatus(resMng, "OK")
