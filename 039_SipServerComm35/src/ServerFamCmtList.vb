@@ -30,9 +30,9 @@ Public Class ServerFamCmtList
             Dim revId As Long = 0
             If svr.ExecuteProcessF(ServerObject.Type.SetLeadFamData, _
                 CreateSetRequest(syncIdList.ToArray), "", revId, False) Then
-                ' The queue is cleared only when the server call succeeds. On failure the ids
+                ' Sent ids leave the queue only when the server call succeeds. On failure the ids
                 ' stay queued for a later Upload.
-                ClearSyncList()
+                syncIdList.RemoveAll(Function(m As Long) famMemId.ContainsKey(m))
             End If
         End If
     End Sub
