@@ -7,7 +7,7 @@ Public Class ServerOptions
     Inherits Dictionary(Of String, ServerOptions.ServerOption)
 
     ''' <summary>
-    ''' Set only by the constructors that take a user id.
+    ''' Set by every constructor.
     ''' </summary>
     Private svr As SimpleInterface = Nothing
     ''' <summary>
@@ -37,6 +37,7 @@ Public Class ServerOptions
     ''' <summary>Ohne Benutzer (Globale Daten)</summary>
     ''' =======================================================================================================
     Public Sub New()
+        svr = New SimpleInterface()
     End Sub
 
     ''' =======================================================================================================
