@@ -74,6 +74,7 @@ Public Class ServerSegmentDetail
                 End While
             End If
             ' The Hashtable must not already hold -1, or Add throws ArgumentException.
+            If filterLst Is Nothing Then filterLst = New Hashtable
             filterLst.Add(-1, "none")
             'hier ist die aktive FilterId
             If myXmlManager.SetTable("sgt") Then
