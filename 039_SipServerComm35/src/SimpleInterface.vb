@@ -8,6 +8,7 @@ Public Class SimpleInterface
   ''' </summary>
   Private Shared msgCmp As MsgCompClient.IMessageComp
   Private Shared procCount As Integer = 0
+  <ThreadStatic()> Private Shared resendingChange As Boolean
 
   Private meCancelDialogTimeS As Integer = 60
 
@@ -94,13 +95,22 @@ Public Class SimpleInterface
   Public Function ExecuteProcessINav(ByVal procNoIn As Long, ByVal inXML As String, ByRef outResult As String, ByRef outRetId As Long, Optional ByVal silent As Boolean = False, Optional ByVal firstReq As Boolean = False) As Boolean
     ' The Long is cast to the enum without a range check, so numbers with no name are still sent.
     Dim procNo As ServerObject.Type = CType(procNoIn, ServerObject.Type)
-    ' Silent mode turns off both windows on the shared connection, and nothing here turns them
-    ' back on.
+    ' Silent mode turns off both windows on the shared connection for this call only, and they
+    ' are set back afterwards.
+    Dim prevWaitWindow As Boolean = ShowWaitWindow
+    Dim prevErrorWindow As Boolean = ShowErrorWindow
     If silent Then
       ShowWaitWindow = False
       ShowErrorWindow = False
     End If
-    Return ExecuteServerProcess(procNo, inXML, outResult, outRetId, False, firstReq)
+    Try
+      Return ExecuteServerProcess(procNo, inXML, outResult, outRetId, False, firstReq)
+    Finally
+      If silent Then
+        ShowWaitWindow = prevWaitWindow
+        ShowErrorWindow = prevErrorWindow
+      End If
+    End Try
   End Function
 
   Public Function ExecuteProcessF(ByVal procNo As ServerObject.Type, ByVal inXML As String, ByRef outResult As String, ByRef outRetId As Long, Optional ByVal firstReq As Boolean = False) As Boolean
@@ -124,12 +134,21 @@ Public Class SimpleInterface
     Log.Write("Vor" & GetProcNo(procNo, procCountVal, True))
     Dim retval As Boolean = False
     ' The error window is turned off on the shared connection when the request holds both "pw" and
-    ' "usrnme". It is not turned back on here, so later calls stay silent. A Nothing inXML throws
-    ' at Contains.
+    ' "usrnme". It is set back after the request, so later calls are not affected. A Nothing inXML
+    ' throws at Contains.
+    Dim restoreErrorWindow As Boolean = False
+    Dim prevErrorWindow As Boolean = msgCmp.ShowErrorWindow
     If inXML.Contains("pw") And inXML.Contains("usrnme") Then
+      restoreErrorWindow = True
       msgCmp.ShowErrorWindow = False
     End If
-    retval = msgCmp.ExecuteProcessInQueue(procNo, inXML, outResult, outRetId, firstReq)
+    Try
+      retval = msgCmp.ExecuteProcessInQueue(procNo, inXML, outResult, outRetId, firstReq)
+    Finally
+      If restoreErrorWindow Then
+        msgCmp.ShowErrorWindow = prevErrorWindow
+      End If
+    End Try
     If retval Then
       Log.Write(GetProcNo(procNo, procCountVal, False) & "Success - RetLength: " & outResult.Length.ToString)
     Else
@@ -139,7 +158,7 @@ Public Class SimpleInterface
 
     ' A reply of "change" makes the client switch connections and resend the same request on the
     ' new one.
-    If outResult = "change" Then
+    If outResult = "change" And Not resendingChange Then
       SyncLock Me
         If Not handled Then
           msgCmp = CommunicationTyp.GetOtherCommObj()
@@ -147,9 +166,14 @@ Public Class SimpleInterface
         ' The outputs are cleared so that the caller sees only the resent call's result and id.
         outResult = ""
         outRetId = 0
-        ' firstReq is dropped on the resend, and another "change" reply would switch and resend
-        ' again.
-        ExecuteServerProcess(procNo, inXML, outResult, outRetId, forceCall, False)
+        ' firstReq is dropped on the resend, and another "change" reply to the resend is returned
+        ' as it is.
+        resendingChange = True
+        Try
+          retval = ExecuteServerProcess(procNo, inXML, outResult, outRetId, forceCall, False)
+        Finally
+          resendingChange = False
+        End Try
       End SyncLock
     End If
     Return retval
