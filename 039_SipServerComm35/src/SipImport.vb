@@ -27,6 +27,7 @@ Public Class SipImport
                     docids.Add(Convert.ToInt64(men.get_ValStr("docId")), men.get_ValStr("cc") & " " & men.get_ValStr("docno") & " " & men.get_ValStr("kd"))
                     men.MoveNext()
                 End While
+                GetMemIdDocIds = True
             End If
         End If
     End Function
