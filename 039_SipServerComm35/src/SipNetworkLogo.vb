@@ -42,6 +42,8 @@ Public Class SipNetworkLogo
             End If
         Catch ex As Exception
 
+        Finally
+            If bm IsNot Nothing Then bm.Dispose()
         End Try
 
     End Sub
@@ -122,7 +124,9 @@ Public Class SipNetworkLogo
             Using stream As New System.IO.MemoryStream()
                 stream.Write(buffer, 0, buffer.Count)
                 stream.Position = 0
-                img = Image.FromStream(stream)
+                Using src As Image = Image.FromStream(stream)
+                    img = New Bitmap(src)
+                End Using
             End Using
         Catch ex As Exception
             img = Nothing
