@@ -85,7 +85,7 @@ Public Class SipPatentMember
             Dim exTxt As String
 
             Try
-                ServerVersion = DateTime.ParseExact(value, "yyyyMMdd", Nothing).ToString("dd.MM.yyyy")
+                ServerVersion = DateTime.ParseExact(value, "yyyyMMdd", Nothing)
             Catch ex
                 exTxt = ex.Message
             End Try
