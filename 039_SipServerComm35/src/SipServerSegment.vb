@@ -41,6 +41,7 @@ Public Class SipServerSegment
         segClone.IsObservated = IsObservated
         segClone.IsMyFolder = IsMyFolder
         segClone.IsMemBased = IsMemBased
+        segClone.IsTopLevel = IsTopLevel
 
         Return segClone
     End Function
