@@ -30,7 +30,7 @@ Public Class SipZenvaTec
         If xMan.IsValid Then
             If xMan.SetTable("Family") Then
                 While Not xMan.EOF
-                    ReDim Preserve memberLst(idx + 1)
+                    ReDim Preserve memberLst(idx)
                     memberLst(idx) = New SipPatentMember
                     memberLst(idx).CC = xMan.get_ValStr("cc")
                     memberLst(idx).DocNo = xMan.get_ValStr("docno")
