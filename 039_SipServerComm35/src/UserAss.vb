@@ -520,9 +520,10 @@ Public Class UserAss
             End If
             If xmlMngr.SetTable("AssUni") Then
                 While xmlMngr.EOF = False
-                    ' There is no duplicate check here, unlike the Terms and RefTerms loops; a
-                    ' repeated auid makes Dictionary.Add throw ArgumentException.
-                    assLst.Add(xmlMngr.ValNum("auid"), New Ass(Me, xmlMngr.ValNum("auid"), xmlMngr.ValStr("name")))
+                    ' As in the Terms and RefTerms loops, only the first row of a repeated auid is kept.
+                    If assLst.ContainsKey(xmlMngr.ValNum("auid")) = False Then
+                        assLst.Add(xmlMngr.ValNum("auid"), New Ass(Me, xmlMngr.ValNum("auid"), xmlMngr.ValStr("name")))
+                    End If
                     xmlMngr.MoveNext()
                 End While
             End If
@@ -590,7 +591,9 @@ Public Class UserAss
             End If
             If xmlMngr.SetTable("AssUni") Then
                 While xmlMngr.EOF = False
-                    assLst.Add(xmlMngr.ValNum("auid"), New Ass(Me, xmlMngr.ValNum("auid"), xmlMngr.ValStr("name")))
+                    If assLst.ContainsKey(xmlMngr.ValNum("auid")) = False Then
+                        assLst.Add(xmlMngr.ValNum("auid"), New Ass(Me, xmlMngr.ValNum("auid"), xmlMngr.ValStr("name")))
+                    End If
                     xmlMngr.MoveNext()
                 End While
             End If
