@@ -143,7 +143,11 @@ Public Class WordList
                             If wordLen = i Then
                                 ' A second digit makes a two-digit length, so lengths above 99
                                 ' cannot be encoded.
-                                countStr = charWordList(i + 1).ToString
+                                If i + 1 <= charWordList.Length - 1 Then
+                                    countStr = charWordList(i + 1).ToString
+                                Else
+                                    countStr = ""
+                                End If
                                 If IsNumeric(countStr) Then
                                     countStr = charWordList(i).ToString + charWordList(i + 1).ToString
                                     i = i + 1
@@ -165,7 +169,7 @@ Public Class WordList
                                     returnValue = Nothing
                                     Exit For
                                 Else
-                                    If i > charWordList.Length - 1 Then
+                                    If wordLen > charWordList.Length Then
                                         returnValue = Nothing
                                         Exit For
                                     Else
