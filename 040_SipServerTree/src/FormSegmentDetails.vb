@@ -560,7 +560,7 @@ Public Class FormSegmentDetails
             If r.Cells(0).Value <> val Or r.Cells(5).Value <> val Then
                 r.Cells(0).Value = val
                 r.Cells(5).Value = val
-                r.Cells(7).Value = val
+                r.Cells(7).Value = True
             End If
         Next
         AddChange("famObs")
