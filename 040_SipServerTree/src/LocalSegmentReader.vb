@@ -236,7 +236,7 @@ Public Class LocalSegmentReader
                 ' Segment anlegen
                 success = db.Execute(String.Format("insert into sgtTerm (id, txt, type, dsc, cmt) values({0},'{1}',{2},'{3}','{4}')", newId, Replace(txt, "'", "''"), 2, "", ""))
                 If success = True Then
-                    db.Execute("insert into sgthry (parId, id) values(" & parId.ToString & ", " & newId.ToString & ")")
+                    success = db.Execute("insert into sgthry (parId, id) values(" & parId.ToString & ", " & newId.ToString & ")")
                 End If
 
                 If success = True Then
@@ -373,7 +373,10 @@ Public Class LocalSegmentReader
 
     Private Sub UpdateSeqTab(ByVal db As IxsaLix.Data.Database.Connector, ByVal sgtId As Long)
         ' Counter der vorhanden Sparten aktualisieren
-        db.Execute("update SEQ set seqNo = " & sgtId.ToString & " where seqName = 'default'")
+        Dim affected As Integer = 0
+        db.Execute("update SEQ set seqNo = " & sgtId.ToString & " where seqName = 'default'", affected)
+        ' A file without the default row gets it, so the next add does not reuse this id.
+        If affected = 0 Then db.Execute("insert into SEQ (seqName, seqNo) values('default', " & sgtId.ToString & ")")
     End Sub
 
     ''' <summary>
