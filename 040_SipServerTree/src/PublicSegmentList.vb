@@ -37,8 +37,8 @@ Public Class PublicSegmentList
 
     ''' <summary>
     ''' Status is set to loadingList before the list is cleared, so readers that wait until
-    ''' listLoaded never see a half-built list as finished. If CreateList throws, Status stays
-    ''' loadingList.
+    ''' listLoaded never see a half-built list as finished. If CreateList throws, Status goes
+    ''' back to nothingLoaded and the exception is passed on.
     ''' </summary>
     Public Sub Refresh()
         Try
@@ -48,6 +48,9 @@ Public Class PublicSegmentList
             RaiseEvent ListChanged(New Long() {}, ListChangeType.all)
             RaiseEvent SegmentSelectionChanged(meSelSgt.ToArray, True)
         Catch ex As Threading.ThreadAbortException
+        Catch ex As Exception
+            If Status = LoadStatus.loadingList Then Status = LoadStatus.nothingLoaded
+            Throw
         End Try
     End Sub
 
@@ -446,7 +449,7 @@ Public Class PublicSegmentList
         If Me.Status = LoadStatus.nothingLoaded Then
             Me.Refresh()
         ElseIf Me.Status = LoadStatus.loadingList Then
-            Do Until Me.Status = LoadStatus.listLoaded
+            Do While Me.Status = LoadStatus.loadingList
 
                 Thread.Sleep(500)
             Loop
@@ -616,7 +619,7 @@ Public Class PublicSegmentList
         If Me.Status = LoadStatus.nothingLoaded Then
             Me.Refresh()
         ElseIf Me.Status = LoadStatus.loadingList Then
-            Do Until Me.Status = LoadStatus.listLoaded
+            Do While Me.Status = LoadStatus.loadingList
 
                 Thread.Sleep(500)
             Loop
@@ -635,7 +638,7 @@ Public Class PublicSegmentList
         If Me.Status = LoadStatus.nothingLoaded Then
             Me.Refresh()
         ElseIf Me.Status = LoadStatus.loadingList Then
-            Do Until Me.Status = LoadStatus.listLoaded
+            Do While Me.Status = LoadStatus.loadingList
 
                 Thread.Sleep(500)
             Loop
