@@ -101,7 +101,8 @@ Public Class PublicSegmentTreeView
         ' The mutex and the loading check keep a second refresh thread from starting while one is
         ' still loading.
         LockThread(Glob.RefreshMutex)
-        If meSegmentList.Status <> PublicSegmentList.LoadStatus.loadingList Then
+        If meSegmentList.Status <> PublicSegmentList.LoadStatus.loadingList AndAlso _
+            (meRefreshThread Is Nothing OrElse Not meRefreshThread.IsAlive) Then
             AddInitNode()
             StartRefreshNodes()
         End If
@@ -359,22 +360,28 @@ Public Class PublicSegmentTreeView
                              ByVal data As DataObject)
         If data.GetDataPresent("memIdList") Then
             Dim selMIds() As Long = data.GetData("memIdList")
-            Dim retSuccess As Boolean = False
+            Dim retSuccess As Boolean = True
             If Not selMIds Is Nothing Then
                 ' Handlers run synchronously on this thread before the assignment thread starts.
+                ' A handler that sets retSuccess to False cancels the drop.
                 RaiseEvent BeforeNodeDragDrop(node, selMIds, True, retSuccess)
 
-                Dim dragThread As New System.Threading.Thread(AddressOf THREAD_AssignMemIds)
-                dragThread.Name = "AssignMemIds"
-                dragThread.Start(New Object() {node, selMIds, True})
-                ' This does not wait for the assignment thread, so AfterNodeDragDrop handlers can
-                ' run before the server call has finished.
-                RaiseAfterNodeDragDrop(node, selMIds)
+                If retSuccess Then
+                    Dim dragThread As New System.Threading.Thread(AddressOf THREAD_AssignMemIds)
+                    dragThread.Name = "AssignMemIds"
+                    dragThread.Start(New Object() {node, selMIds, True})
+                End If
             End If
         End If
     End Sub
     Private Sub THREAD_AssignMemIds(ByVal par() As Object)
         AssignMemIds(par(0), par(1), par(2))
+        ' AfterNodeDragDrop is raised only once the server call has finished.
+        RaiseAfterNodeDragDrop(par(0), par(1))
+    End Sub
+    Private Sub INVOKE_ShowAssignError(ByVal errMsg As String)
+        Dim errDialog As New DialogBox
+        errDialog.ShowError(errMsg)
     End Sub
 
     Public Sub AssignMemIds(ByVal ids() As Long)
@@ -397,10 +404,10 @@ Public Class PublicSegmentTreeView
 
             ' A local node gets no server call. It counts as success with addCount 0, so only a
             ' refresh and progress reset follow.
+            Dim errMsg As String = ""
             If node.IsLocal Then
                 isSuccess = True
             Else
-                Dim errMsg As String = ""
                 If isAssign Then
                     isSuccess = meSegmentList.AssignMemIds(node.SegmentId, ids, errMsg)
                     addCount = ids.Length
@@ -414,6 +421,9 @@ Public Class PublicSegmentTreeView
 
             If isSuccess Then
                 UpdateNode(node, addCount)
+            Else
+                SetNodeProgress(node, False)
+                Me.BeginInvoke(New OneParameterHandler(AddressOf INVOKE_ShowAssignError), errMsg)
             End If
         End If
     End Sub
@@ -961,13 +971,15 @@ Public Class PublicSegmentTreeView
             If newSgtId > 0 Then
                 Dim newNodeToCheck As PublicSegmentNode = GetNode(newSgtId)
                 If Not newNodeToCheck Is Nothing Then
-                    If ctrlPressed Then
-                        newNodeToCheck.SetIconIndex(newNodeToCheck.DeAssignIconIndex)
-                    Else
-                        newNodeToCheck.SetIconIndex(newNodeToCheck.AssignIconIndex)
+                    If setIcon Then
+                        If ctrlPressed Then
+                            newNodeToCheck.SetIconIndex(newNodeToCheck.DeAssignIconIndex)
+                        Else
+                            newNodeToCheck.SetIconIndex(newNodeToCheck.AssignIconIndex)
+                        End If
                     End If
 
-                    newNodeToCheck.ForceSelection = True
+                    If setSelection Then newNodeToCheck.ForceSelection = True
                 End If
             End If
 
