@@ -442,6 +442,7 @@ Public Class FormSegmentAssignViewModel
     ''' </summary>
     Public Sub DeAssignFamIds(ByVal sgtId As Int64, ByVal ids As Int64(), ByVal isFromThread As Boolean)
         Dim sgt As Segment = GlobSegmentTree.GetSegment(sgtId)
+        If sgt Is Nothing Then Return
         If sgt.Pms > 1 Then
             If ids IsNot Nothing Then
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, False, isFromThread)
@@ -456,6 +457,7 @@ Public Class FormSegmentAssignViewModel
     ''' </summary>
     Public Sub DeAssignMemIds(ByVal sgtId As Int64, ByVal ids As Int64(), ByVal isFromThread As Boolean)
         Dim sgt As Segment = GlobSegmentTree.GetSegment(sgtId)
+        If sgt Is Nothing Then Return
         If sgt.Pms > 1 Then
             If ids IsNot Nothing Then
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, False, isFromThread)
