@@ -33,6 +33,10 @@ Public Class FormSegmentDetailsModelView
     ''' segment as changed.
     ''' </summary>
     Private meNoChng As Boolean = False
+    ''' <summary>
+    ''' Dispatcher of the thread that created the dialog; the search list is rebuilt on it.
+    ''' </summary>
+    Private meUiDispatcher As System.Windows.Threading.Dispatcher = System.Windows.Threading.Dispatcher.CurrentDispatcher
 
 
     Private meFilterLst As Hashtable
@@ -365,7 +369,11 @@ Public Class FormSegmentDetailsModelView
             ActualEmailInterval = 2
         End If
 
-        SendEmailActive = actEmailActive
+        ' A checkbox value the user already set is kept, and loading is not recorded as a change.
+        If Not meChngList.Contains("ntfy") Then
+            meSendEmailActive = actEmailActive
+            OnPropertyChanged("SendEmailActive")
+        End If
         If ActualEmailInterval = 1 Then
             ChkSendMailText = Glob(228)
         Else
@@ -420,7 +428,7 @@ Public Class FormSegmentDetailsModelView
     Private Sub THREAD_InitSearchList()
         Try
             meSrchList = GetSearchList()
-            UpdateDropDownSearch()
+            meUiDispatcher.Invoke(New Action(AddressOf UpdateDropDownSearch))
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
         End Try
@@ -558,7 +566,7 @@ Public Class FormSegmentDetailsModelView
         If bOk Then
 
 
-            If meChngList.Contains("famObs") And Not bTitle And Not bText And Not bSrch Then
+            If meChngList.Contains("famObs") And Not bTitle And Not bText And Not bSrch And Not bfilter Then
 
 
             Else
