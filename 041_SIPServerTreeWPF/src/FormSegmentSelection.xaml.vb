@@ -144,9 +144,9 @@ Partial Public Class FormSegmentSelection
       Dim mousePos As Point = e.GetPosition(Nothing)
       Dim diff As Vector = Me.m_startPoint - mousePos
 
-      ' Only horizontal movement counts. A purely vertical drag never starts a drag, and with a
-      ' threshold of 4 a move from x=100 to x=103 does not either.
-      If e.LeftButton = MouseButtonState.Pressed AndAlso Math.Abs(diff.X) > SystemParameters.MinimumHorizontalDragDistance Then
+      ' Horizontal and vertical movement both count once past the system drag distance. With a
+      ' threshold of 4, a move from x=100 to x=103 with no vertical movement does not start a drag.
+      If e.LeftButton = MouseButtonState.Pressed AndAlso (Math.Abs(diff.X) > SystemParameters.MinimumHorizontalDragDistance OrElse Math.Abs(diff.Y) > SystemParameters.MinimumVerticalDragDistance) Then
 
          Dim s As StackPanel = TryCast(sender, StackPanel)
          If s IsNot Nothing Then
