@@ -86,6 +86,11 @@ Public Class Itf
         ' Dictionary.Add throws on a duplicate key. If a tree with this key is already pooled,
         ' the new form is created but never shown.
         m_FormAssignPool.Add(inKey, frm)
+        AddHandler frm.Closed, Sub(sender, e)
+                                   If m_FormAssignPool.ContainsKey(inKey) AndAlso m_FormAssignPool(inKey) Is frm Then
+                                       m_FormAssignPool.Remove(inKey)
+                                   End If
+                               End Sub
 
         frm.Show()
 
@@ -145,7 +150,7 @@ Public Class Itf
             End If
         End If
 
-        For Each frmAssign In m_FormAssignPool.Values
+        For Each frmAssign In New List(Of FormSegmentAssign)(m_FormAssignPool.Values)
             ' Every pooled assign form is closed, whether visible or not.
             frmAssign.Dispatcher.Invoke(New m_CloseAssignFormHandler(AddressOf DISPATCHER_CloseAssignForm), frmAssign)
         Next
