@@ -754,6 +754,7 @@ Public Class Segment
             SelectBorderBrush = Brushes.Transparent
         Else
             WPFDialog.Show(GlobModule.Glob(2849), "Error", Forms.MessageBoxButtons.OK, Forms.MessageBoxIcon.Error)
+            SelectBorderBrush = Brushes.Transparent
         End If
     End Sub
 
