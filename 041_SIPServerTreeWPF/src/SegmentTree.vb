@@ -57,6 +57,10 @@ Public Class SegmentTree
 
     Private m_SegmentTreeReady As Boolean = False
 
+    Private m_RebuildLock As New Object()
+    Private m_RebuildRunning As Boolean = False
+    Private m_RebuildPending As Boolean = False
+
     Public ReadOnly Property SegmentTreeReady As Boolean
         Get
             Return m_SegmentTreeReady
@@ -148,6 +152,15 @@ Public Class SegmentTree
         ' finishes.
         m_SegmentTreeReady = False
 
+        ' A rebuild asked for while one is running is started when that one ends.
+        SyncLock m_RebuildLock
+            If m_RebuildRunning Then
+                m_RebuildPending = True
+                Return
+            End If
+            m_RebuildRunning = True
+        End SyncLock
+
         'building list could take some time, so set a "loading information" - segment to the collection
         Dim infoSgt As New Segment()
         infoSgt.Name = "Loading information ..."
@@ -176,6 +189,16 @@ Public Class SegmentTree
 
         ' Needs m_FastAccessList from this build, so it must come after the new tree is in place.
         SetSegmentSelection()
+
+        Dim rerun As Boolean
+        SyncLock m_RebuildLock
+            m_RebuildRunning = False
+            rerun = m_RebuildPending
+            m_RebuildPending = False
+        End SyncLock
+        If rerun Then
+            RebuildLocalTree()
+        End If
 
     End Sub
 
@@ -206,8 +229,8 @@ Public Class SegmentTree
             Next
             tempSegmentList.Clear()
 
-            ' Only the first two top-level segments are put back. The one whose ParId is 0 goes
-            ' second.
+            ' Of the first two top-level segments, the one whose ParId is 0 goes second. The
+            ' others follow in their order.
             If sortLst(0).ParId = 0 Then
                 tempSegmentList.Add(sortLst(1))
                 tempSegmentList.Add(sortLst(0))
@@ -215,6 +238,9 @@ Public Class SegmentTree
                 tempSegmentList.Add(sortLst(0))
                 tempSegmentList.Add(sortLst(1))
             End If
+            For i As Integer = 2 To sortLst.Count - 1
+                tempSegmentList.Add(sortLst(i))
+            Next
 
         End If
 
@@ -456,8 +482,9 @@ Public Class SegmentTree
         Dim t As New Thread(AddressOf THREAD_AddServerSegment)
         t.Name = "AddServerSegment"
         ' Layout read by THREAD_AddServerSegment: parent segment, parent id, name, description,
-        ' comment, member-based flag. The new segment goes under sgt.
-        t.Start(New Object() {sgt, sgt.Id, sgtName, "", "", isMemberbased})
+        ' comment, member-based flag, dispatcher of the calling thread. The new segment goes
+        ' under sgt.
+        t.Start(New Object() {sgt, sgt.Id, sgtName, "", "", isMemberbased, Dispatcher.CurrentDispatcher})
     End Sub
 
     Private Sub THREAD_AddServerSegment(par As Object())
@@ -476,9 +503,9 @@ Public Class SegmentTree
 
                 'add new segment to tree
                 Try
-                    ' Dispatcher.CurrentDispatcher is the dispatcher of this worker thread, so
-                    ' AddSegmentToTree runs right here on the worker thread.
-                    Dispatcher.CurrentDispatcher.Invoke(New TwoParameterHandler(AddressOf AddSegmentToTree), New Object() {sgt, par(1)})
+                    ' The dispatcher captured in AddSegment runs AddSegmentToTree on the calling
+                    ' thread.
+                    CType(par(6), Dispatcher).Invoke(New TwoParameterHandler(AddressOf AddSegmentToTree), New Object() {sgt, par(1)})
                 Catch ex As Exception
                     ErrorReporting.ReportError(ex)
                 End Try
@@ -1017,10 +1044,9 @@ Public Class SegmentTree
             RebuildLocalTree()
         End If
 
-        ' The wait ends once the list holds any item, including the loading placeholder that
-        ' RebuildLocalTree adds at once. SegmentTreeReady tells when the built tree is in place.
-        ' If the server delivers no segments, the list stays empty and this loop does not end.
-        While SegmentList.Count = 0
+        ' The wait ends once SegmentTreeReady tells that the built tree is in place. If the
+        ' server delivers no segments, the built tree is empty and the wait still ends.
+        While Not m_SegmentTreeReady
             Thread.Sleep(500)
         End While
 
@@ -1059,7 +1085,7 @@ Public Class SegmentTree
             RebuildLocalTree()
         End If
 
-        While SegmentList.Count = 0
+        While Not m_SegmentTreeReady
             Thread.Sleep(500)
         End While
 
