@@ -76,7 +76,7 @@ Public Class SipQParserSearch
             Dim lStr As String = lExp.Expression.Trim
             ' Comparison uses the same separator replacement and trimming as the request. The
             ' first equal expression wins, so duplicates all map to it.
-            If DoReplace(lStr).Equals(exp.Trim) Then
+            If DoReplace(lStr).Trim.Equals(exp.Trim) Then
                 lRet = lExp
                 Return lRet
             End If
@@ -107,7 +107,7 @@ Public Class SipQParserSearch
         lB.Append("<RN><terms>")
         For Each lExp As ISearchExpr In inExp
             ' One element per expression, in input order.
-            lB.Append("<V typ='wc' data='" & DoReplace(lExp.Expression) & "' />")
+            lB.Append("<V typ='wc' data='" & DoReplace(lExp.Expression).Replace("&", "&amp;").Replace("'", "&apos;") & "' />")
         Next
         lB.Append("</terms></RN>")
         Return lB.ToString
