@@ -33,7 +33,8 @@ Public Class Editor
                 scintilla.ConfigurationManager.Configure()
             Catch ex As Exception
                 IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
-                ' Drops the partly configured control and uses a plain one without highlighting.
+                ' Disposes the partly configured control and uses a plain one without highlighting.
+                scintilla.Dispose()
                 scintilla = New ScintillaNET.Scintilla
                 MsgBox("(1) syntax highlighting initialisation failed! " & vbNewLine & "error: " & ex.Message)
             End Try
@@ -63,7 +64,7 @@ Public Class Editor
     ''' </summary>
     Public Sub ShowEditor(ByRef txt As String)
         Try
-            Dim frmEditor As New FormEditor
+            Using frmEditor As New FormEditor
             Dim scintilla As ScintillaNET.Scintilla = GetNewEditor()
 
             scintilla.Font = frmEditor.Font
@@ -75,6 +76,7 @@ Public Class Editor
             If frmEditor.sveChngs = True Then
                 txt = scintilla.Text.Trim
             End If
+            End Using
         Catch ex As Exception
             IxsaLix.Diagnostics.ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
