@@ -63,16 +63,20 @@ Public Class FormatStyleDialog
     End Sub
 
     Private Sub cmdChangeForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdChangeForeColor.Click
-        m_style.ForeColor.ShowDialog()
-        ' Refresh the text from the style, because SaveStyle writes the text back and would
+        ' The picker works on a copy of the colour shown, so the style keeps its colour until
+        ' SaveStyle applies the text on OK.
+        Dim pick As New FormatColor(txtForeColor.BackColor.R, txtForeColor.BackColor.G, txtForeColor.BackColor.B)
+        pick.ShowDialog()
+        ' Refresh the text from the picked colour, because SaveStyle writes the text back and would
         ' otherwise overwrite the picked colour.
-        txtForeColor.BackColor = m_style.ForeColor.WindowsColor
-        txtForeColor.Text = m_style.ForeColor.ToString()
+        txtForeColor.BackColor = pick.WindowsColor
+        txtForeColor.Text = pick.ToString()
     End Sub
 
     Private Sub cmdChangeBgColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdChangeBgColor.Click
-        m_style.BackColor.ShowDialog()
-        txtBackColor.BackColor = m_style.BackColor.WindowsColor
-        txtBackColor.Text = m_style.BackColor.ToString()
+        Dim pick As New FormatColor(txtBackColor.BackColor.R, txtBackColor.BackColor.G, txtBackColor.BackColor.B)
+        pick.ShowDialog()
+        txtBackColor.BackColor = pick.WindowsColor
+        txtBackColor.Text = pick.ToString()
     End Sub
 End Class
