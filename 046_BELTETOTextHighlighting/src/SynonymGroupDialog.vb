@@ -13,6 +13,8 @@ Public Class SynonymGroupDialog
 	End Sub
 
 	Public Sub New()
+		InitializeComponent()
+		Me.Translate()
 	End Sub
 
     Public Property SynonymGroup() As SynonymGroup
@@ -21,6 +23,7 @@ Public Class SynonymGroupDialog
         End Get
         Set(ByVal Value As SynonymGroup)
             m_synonymGroup = Value
+            SetSyngroup(Value)
         End Set
     End Property
 
