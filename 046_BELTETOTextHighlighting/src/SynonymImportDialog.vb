@@ -101,6 +101,9 @@ Public Class SynonymImportDialog
         ' Synonyme hinzufügen
         For Each snyLine As String In txtSynList.Lines
             synTrimmedLine = snyLine.Trim()
+            If (String.IsNullOrEmpty(synTrimmedLine)) Then
+                Continue For
+            End If
             firstPart = ""
             If (oneGroup) Then
                 synGroup = New SynonymGroup(m_schema, "", CType(Nothing, List(Of Synonym)))
