@@ -49,9 +49,11 @@ Public Class FormTopAppAutoClass
                     End If
                 Next
 
-                ' Dictionary.Add throws when two ticked rows resolve to the same atid, including
-                ' two unmatched rows that both give 0.
-                list.Add(atId, CStr(row.Cells(2).Value))
+                ' Only the first ticked row for each atid is kept when two rows resolve to the
+                ' same atid, including two unmatched rows that both give 0.
+                If Not list.ContainsKey(atId) Then
+                    list.Add(atId, CStr(row.Cells(2).Value))
+                End If
             End If
         Next
         RaiseEvent AddToSearch(list)
@@ -78,7 +80,11 @@ Public Class FormTopAppAutoClass
     End Sub
 
     Private Sub FormTopApp_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
-        Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.diagram4.GetHicon)
+        Dim hIcon As IntPtr = My.Resources.diagram4.GetHicon
+        Using tmpIcon = System.Drawing.Icon.FromHandle(hIcon)
+            Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+        End Using
+        IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
         ' Setting the index from -1 raises SelectedIndexChanged, so this line triggers the first
         ' load of 100 applicants.
         cmbTopCnt.SelectedIndex = 0
@@ -103,9 +109,9 @@ Public Class FormTopAppAutoClass
             Exit Sub
         End If
 
-        Dim index As Integer
+        Dim index As Integer = -1
         For Each row As IxsaLix.Controls.SipViewRow In lstTopApp.Rows
-            ' When no name matches, index stays 0 and the first row is scrolled to and selected.
+            ' When no name matches, index stays -1, no row is selected and a beep sounds.
             ' With duplicate names the last match wins.
             If row.Cells(2).Value = smrtTxtBox.Text Then
                 index = row.Index
@@ -115,6 +121,11 @@ Public Class FormTopAppAutoClass
         For Each row As DataGridViewRow In lstTopApp.RowsOrg
             row.Selected = False
         Next
+
+        If index < 0 Then
+            Beep()
+            Exit Sub
+        End If
 
         lstTopApp.ScrollToRow(index)
         lstTopApp.RowsOrg(index).Selected = True
@@ -147,7 +158,7 @@ Public Class FormTopAppAutoClass
 
     Sub AssignSelectedToGroup()
 
-        Dim frm As New SelectUserAssGroupDialog(MeGlob.Glob.User.Id)
+        Using frm As New SelectUserAssGroupDialog(MeGlob.Glob.User.Id)
         If frm.ShowDialog() = DialogResult.OK Then
             ' Add selected list to group
             Dim atIds = GetSelectedAtIds()
@@ -167,6 +178,7 @@ Public Class FormTopAppAutoClass
 
             Next
         End If
+        End Using
     End Sub
 
     Private Sub SipSimpleButton1_Click(sender As System.Object, e As System.EventArgs)
