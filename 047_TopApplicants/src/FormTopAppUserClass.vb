@@ -80,7 +80,11 @@ Public Class FormTopAppUserClass
     End Sub
 
     Private Sub FormTopApp_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.diagram4.GetHicon())
+        Dim hIcon As IntPtr = My.Resources.diagram4.GetHicon()
+        Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+            Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+        End Using
+        IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
         btnHelp.Text = "?"
         btnHelp.Font = New Font(btnHelp.Font, FontStyle.Bold)
         btnHelp.ForeColor = Color.Blue
@@ -102,7 +106,8 @@ Public Class FormTopAppUserClass
                 Exit Sub
             End If
             ' The name must match exactly, and the last match wins. If no row matches, iSrcRow
-            ' stays 0 and the first row gets selected.
+            ' stays -1, nothing gets selected and a beep sounds.
+            iSrcRow = -1
             For Each srcRow In Me.lstTopApp.Rows
                 If srcRow.Cells(2).Value = Me.smrtTxtBox.Text Then
                     iSrcRow = srcRow.Index
@@ -112,6 +117,10 @@ Public Class FormTopAppUserClass
             For Each orgRow As DataGridViewRow In Me.lstTopApp.RowsOrg
                 orgRow.Selected = False
             Next
+            If iSrcRow < 0 Then
+                Beep()
+                Exit Sub
+            End If
             Me.lstTopApp.ScrollToRow(iSrcRow)
             Me.lstTopApp.RowsOrg(iSrcRow).Selected = True
         End If
