@@ -83,7 +83,7 @@ Public Class IpcDataManager
    ''' them. An empty result is returned as it is.
    ''' </summary>
    Public Function GetHighestLevelItem(key As String) As IPCSelect.IPCItem()
-       Dim itms() As IPCSelect.IPCItem = GetItemsByKey(key)
+       Dim itms() As IPCSelect.IPCItem = _ipcData.GetItemsByKey(TrimIpcKey(key), 5 * 60 * 1000)
        Dim lvl As Integer = -1
        For Each itm As IPCSelect.IPCItem In itms
            ' -1 means no level has been seen yet.
