@@ -142,6 +142,7 @@ Public Class TopCpcCreator
                 ' Moves to the first letter, dropping the leading blank and any digits or
                 ' punctuation.
                 Dim chrArr() As Char = txt.ToCharArray
+                spcCount = 0
                 For iChr As Integer = 0 To chrArr.Length - 1
                     If Char.IsLetter(chrArr(iChr)) = True Then
                         spcCount = iChr
@@ -212,9 +213,6 @@ Public Class TopCpcCreator
 
         _topCpcFrm.lstTopIpc.Visible = True
 
-        ' Puts the most frequent classes first, whatever order the server returned.
-        _topCpcFrm.lstTopIpc.Sort(_topCpcFrm.lstTopIpc.Columns("clmCount"), System.ComponentModel.ListSortDirection.Descending)
-
         _topCpcFrm.lstTopIpc.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
 
         _topCpcFrm.ipcSelected = True
@@ -225,6 +223,9 @@ Public Class TopCpcCreator
             rowVal = ipcLst(viewRow.Index).Cnt / rowVal
             viewRow.Cells(4).Value = rowVal
         Next
+
+        ' Puts the most frequent classes first, whatever order the server returned.
+        _topCpcFrm.lstTopIpc.Sort(_topCpcFrm.lstTopIpc.Columns("clmCount"), System.ComponentModel.ListSortDirection.Descending)
 
         _topCpcFrm.lstTopIpc.Columns(1).AutoSizeMode = DataGridViewAutoSizeColumnMode.None
     End Sub
