@@ -186,8 +186,9 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
     _topIpcFrm.lstTopIpc.Sort(_topIpcFrm.lstTopIpc.Columns("clmCount"), System.ComponentModel.ListSortDirection.Descending)
 
     For Each row As SipViewRow In _topIpcFrm.lstTopIpc.Rows
-      Dim perc As Double = ipcLst(row.Index).MaxVal / 100
-      perc = ipcLst(row.Index).Cnt / perc
+      Dim idx As Integer = CInt(row.Cells(0).Value) - 1
+      Dim perc As Double = ipcLst(idx).MaxVal / 100
+      perc = ipcLst(idx).Cnt / perc
       ' The cell value is the unrounded percentage; the label text keeps the rounded one.
       row.Cells(4).Value = perc
     Next
