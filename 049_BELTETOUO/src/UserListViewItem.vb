@@ -156,6 +156,9 @@ Public Class UserListViewItem(Of t As IUserObject)
         Dim ac As New AttributeChanger(attName, newText)
 
         Dim attr As IASObject = TryCast(m_obj, IASObject)
+        If attr Is Nothing Then
+            Return
+        End If
         attr.GetAttributes(ac)
 
     End Sub
