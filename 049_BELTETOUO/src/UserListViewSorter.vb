@@ -37,12 +37,16 @@ Public Class UserListViewSorter(Of t As IUserObject)
         Dim sx As String = listx.SubItems(m_col).Text
         Dim sy As String = listy.SubItems(m_col).Text
 
+        Dim numx As Boolean = False
+        Dim numy As Boolean = False
         If m_sortNumeric Then
             Dim ix As Long = 0
             Dim iy As Long = 0
-            ' If either text is not a Long, numeric sorting is switched off for the rest of this
-            ' sorter's life. Numerically 9 < 10, but as text "10" < "9".
-            If Long.TryParse(sx, ix) AndAlso Long.TryParse(sy, iy) Then
+            ' Texts that are a Long sort numerically and ahead of texts that are not; those sort
+            ' as text. Numerically 9 < 10, but as text "10" < "9".
+            numx = Long.TryParse(sx, ix)
+            numy = Long.TryParse(sy, iy)
+            If numx AndAlso numy Then
                 If ix > iy Then
                     Return m_order
                 ElseIf ix = iy Then
@@ -50,12 +54,14 @@ Public Class UserListViewSorter(Of t As IUserObject)
                 ElseIf ix < iy Then
                     Return m_order * -1
                 End If
-            Else
-                m_sortNumeric = False
+            ElseIf numx Then
+                Return m_order * -1
+            ElseIf numy Then
+                Return m_order
             End If
         End If
 
-        If Not m_sortNumeric Then
+        If Not (numx OrElse numy) Then
 
             ' Visual Basic string operators follow the file's Option Compare setting.
             If sx > sy Then
