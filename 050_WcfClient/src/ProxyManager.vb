@@ -84,8 +84,10 @@ Public Class ProxyManager
                 Dim iniTools As New Tools
                 If iniTools.IsIpAdr(result) Then
                     If iniTools.GetIniVal("config.ini", "Client", "Hostname", "", iniTools.GetConfigPath) <> result Then
-                        iniTools.SetIniVal("config.ini", "Client", "Hostname", result, iniTools.GetConfigPath)
-                        MsgBox("server address switched to:  " & result)
+                        If MsgBox("switch server address to:  " & result & " ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                            iniTools.SetIniVal("config.ini", "Client", "Hostname", result, iniTools.GetConfigPath)
+                            MsgBox("server address switched to:  " & result)
+                        End If
                     End If
                     Return True
                 Else : MsgBox(result) : Return False
