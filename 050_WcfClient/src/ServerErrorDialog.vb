@@ -73,6 +73,13 @@ Public Class ServerErrorDialog
         End If
     End Sub
 
+    Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
+        MyBase.OnHandleCreated(e)
+        If meIsCancelled Then
+            Me.BeginInvoke(New NoParameterHandler(AddressOf KillMe))
+        End If
+    End Sub
+
     Private Sub KillMe()
         Try
             CType(Me, SipSimpleForm).Hide(True)
