@@ -2,6 +2,7 @@ Imports System.Threading
 Public Class SvrObjConnection
 
     Private Shared svrObjHatl As Object  'Object ohne eine Interface-Klasse zu referenzieren
+    Private Shared ReadOnly svrObjLock As New Object
 
     Private snId As Integer
     Private msgTyp As Integer           ' AktionsSchlüssel
@@ -65,7 +66,12 @@ Public Class SvrObjConnection
     Private Sub DcomThrd()
         Try
             If CallSvrObjHAtl() Then retVal = 1 : Exit Sub
-            Try : svrObjHatl = Nothing : Catch ex As Exception : End Try
+            Try
+                SyncLock svrObjLock
+                    svrObjHatl = Nothing
+                End SyncLock
+            Catch ex As Exception
+            End Try
             Log.SvrLog.Wrte("   sessionID: " & snId & " creating new SvrObjHatl object and calling again: " & svrAdr, True)
             If CallSvrObjHAtl() Then : retVal = 1 : Else : retVal = 0 : End If
         Catch ex As Exception
@@ -75,16 +81,20 @@ Public Class SvrObjConnection
 #Region " wcf calls"
     Private Function CallSvrObjHAtl() As Boolean
         Try
-            If svrObjHatl Is Nothing Then
-                SyncLock Me
+            Dim svrObj As Object
+            SyncLock svrObjLock
+                If svrObjHatl Is Nothing Then
                     svrObjHatl = CreateObject("SvrObjHatl.Interface", svrAdr)
-                End SyncLock
-            End If
+                End If
+                svrObj = svrObjHatl
+            End SyncLock
             Dim startTme As Date = Date.Now  ' zählt für alle SvrAdr
-            svrObjHatl.SyncRequest(snId, msgId, msgTyp, msgStr, retId, retStr)
+            svrObj.SyncRequest(snId, msgId, msgTyp, msgStr, retId, retStr)
             Dim callDuration As TimeSpan = (Date.Now - startTme) ' nur dieserAdr
             timeLog.SetSvrObjHatlCallDuration(callDuration)
             Return True
+        Catch ex1 As Threading.ThreadAbortException
+            Return False
         Catch ex As Exception
             Log.SvrLog.Wrte(CStr(snId) & ": procNo: " & CStr(msgTyp) & " : CallSvrObjHAtl: " & ex.Message, True)
             retStr = ex.Message
@@ -96,6 +106,7 @@ Public Class SvrObjConnection
     Private Sub CntrlThrd()
         Try
             If WaitTmeOut(cntrl) Then
+                If dcom IsNot Nothing Then dcom.Abort()
                 syncReq.Abort()
                 Log.SvrLog.Wrte(CStr(snId) & ": calling: " & svrAdr & " ( " & dsc & " )  timed out!", True)
             End If
