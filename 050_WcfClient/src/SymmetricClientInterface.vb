@@ -43,7 +43,9 @@ Public Class SymmetricClientInterface
                                 ByRef retCode As Integer, ByRef snStr As String, ByRef showerrorwindow As Boolean, Optional ByRef retErrMsg As String = "", Optional ByVal firstReq As Boolean = False) As String
 
         If procNo = 131 Or procNo = 9 Then
-            Return DoLogin(typStr, xmlInStr, procNo, retCode, showerrorwindow, retErrMsg, firstReq)
+            Dim loginStr As String = DoLogin(typStr, xmlInStr, procNo, retCode, showerrorwindow, retErrMsg, firstReq)
+            snStr = m_SnStr
+            Return loginStr
         Else
             Return DoEncRequest(typStr, xmlInStr, procNo, retCode, showerrorwindow, retErrMsg, firstReq)
         End If
@@ -153,6 +155,9 @@ Public Class SymmetricClientInterface
                     ElseIf retVal = -10 Then
                         retCode = -1
                         Return "Your Session was terminated. Please login again."
+                    Else
+                        retCode = -1
+                        Return "-1"
                     End If
                 End If
                 m_cnt += 1
@@ -279,6 +284,7 @@ Public Class SymmetricClientInterface
                             MsgBox(retErrMsg)
                         End If
                     End If
+                    retCode = -1
                     Return retErrMsg
 
                 End If
