@@ -46,6 +46,13 @@ Public Class WcfManager
                     Return Nothing
                 End If
                 If forceNewProxyObj Then
+                    Dim oldChannel As ICommunicationObject = TryCast(proxy, ICommunicationObject)
+                    If oldChannel IsNot Nothing Then
+                        Try
+                            oldChannel.BeginClose(Nothing, Nothing)
+                        Catch ex As Exception
+                        End Try
+                    End If
                     proxy = Nothing
                 End If
                 If proxy Is Nothing Then
