@@ -20,6 +20,8 @@ Public Class WebCall
                 Return False
             End If
 
+            errMsg = Nothing
+            result = Nothing
             readComplete = False
             webLoader.Proxy = proxy
             webLoader.OpenReadAsync(myUri)
