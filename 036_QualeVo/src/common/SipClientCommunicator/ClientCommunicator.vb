@@ -44,7 +44,7 @@ Namespace common.SipClientCommunicator
           Try
             sIni = CStr(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\ValteTor\InventionNavigator").GetValue("DataPath"))
             sIni += "\MessageComp\MessageComp.ini"
-            sIni = sIni.Replace("\\", "\")
+            sIni = sIni.Substring(0, 1) & sIni.Substring(1).Replace("\\", "\")
           Catch e As Exception
             'ignore
             sIni = ""
