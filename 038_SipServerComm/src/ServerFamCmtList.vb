@@ -32,7 +32,7 @@ Public Class ServerFamCmtList
     Public Sub Upload()
         Dim reqId As Int64 = 0
 
-        ' The sync list is cleared only when the server call succeeds, so a failed upload is
+        ' Sent ids leave the sync list only when the server call succeeds, so a failed upload is
         ' retried with the same ids next time.
         If syncIdList.Count > 0 Then
             Dim reqType As Integer = ServerObject.Type.SBOGETNetComments
@@ -40,14 +40,14 @@ Public Class ServerFamCmtList
             Dim outXml As String = ""
 
             If SimpleInterface.ExecuteProcessF(reqType, reqXml, outXml, reqId, False) Then
-                Me.ClearSyncList()
+                syncIdList.RemoveAll(Function(m As Int64) famMemId.ContainsKey(m))
             End If
         End If
     End Sub
 
     ''' <summary>
     ''' The first family id recorded for a member wins. Members without one are left out of the
-    ''' upload but are still dropped from the sync list after a successful upload.
+    ''' upload and stay in the sync list until they have one.
     ''' </summary>
     Public Sub SetFamMemId(ByVal memId As Int64, ByVal famId As Int64)
         If Not famMemId.ContainsKey(memId) Then
