@@ -7,7 +7,7 @@ Public Class SipImport
 
     ''' <summary>
     ''' Each value in both dictionaries is "cc docno kd", joined by single spaces. The return value
-    ''' is False in every case, whatever was read.
+    ''' is True when the Result table was read.
     ''' </summary>
     Public Function GetMemIdDocIds(ByRef memids As Dictionary(Of Long, String), ByRef docids As Dictionary(Of Long, String), ByVal res As String) As Boolean
         Dim rngResult As Boolean = False
@@ -22,6 +22,7 @@ Public Class SipImport
                 docids.Add(Convert.ToInt64(resMng.ValStr("docId")), resMng.ValStr("cc") & " " & resMng.ValStr("docno") & " " & resMng.ValStr("kd"))
                 resMng.MoveNext()
             End While
+            rngResult = True
         End If
 
         Return rngResult
