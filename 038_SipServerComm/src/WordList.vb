@@ -195,7 +195,7 @@ Public Class WordList
                     wordList = Nothing
                     Exit For
                 End If
-                If i > cChars.Length - 1 Then
+                If lOffSet > cChars.Length Then
                     wordList = Nothing
                     Exit For
                 End If
