@@ -99,6 +99,21 @@ Public Class SipServerCommTests
     End Sub
 
     ''' <summary>
+    ''' The segment details of a segment whose group has no filter: the filter list offers "none".
+    ''' </summary>
+    <Fact>
+    Public Sub SegmentDetails_WithoutFilters_OfferNone()
+        Dim usr As IxsaLix.Types.User = ServerLogin.GetUserInfo("tester", "secret", 1)
+        Dim filterLst As Hashtable = Nothing
+        Dim actFilterId As Long = 0
+
+        Call New ServerSegmentDetail(New SimpleInterface).GetAllUsrAndFilter(usr.Id, usr.PW, 1, filterLst, actFilterId)
+
+        Assert.Equal(1, filterLst.Count)
+        Assert.Equal("none", filterLst(-1))
+    End Sub
+
+    ''' <summary>
     ''' A failed call makes the client switch transports (WCF to Remoting, Remoting to plain WCF)
     ''' and throws; the next call goes over the other transport.
     ''' </summary>
