@@ -132,6 +132,7 @@ Public Class ClientInterface
         End If
         If errMsg <> "" Then
             ShowErrorMessage(errMsg)
+            retCode = -1
             Return Nothing
         End If
 
@@ -203,6 +204,8 @@ Public Class ClientInterface
                 ElseIf result = -5 Then
                     retCode = -1
                     Return "Server currently not available!"
+                Else
+                    initRetries = initRetries + 1
                 End If
             End While
 
@@ -331,6 +334,7 @@ Public Class ClientInterface
                 End If
 
                 ' communication failed because of uncatchabel errors (final message)
+                retCode = -1
                 Return retErrMsg
             End SyncLock
         End Try
@@ -365,6 +369,7 @@ Public Class ClientInterface
 
             Dim conObj As New SvrObjConnection
             Dim tmpRetCode As Int32 = conObj.SyncRequest(99, procNo, xml, GetLocalTimeout)
+            If tmpRetCode = 1 Then retCode = 0 Else retCode = -1
             resStr = xml
         Catch ex As Exception
             Log.SvrLog.Wrte("SendLocalRequest failed: " + ex.Message, False)
@@ -476,6 +481,7 @@ Public Class ClientInterface
         End While
 
         If result < 0 Then retCode = result Else retCode = 0
+        If result = 0 Then retCode = -1
         Return xmlOut
 
     End Function
