@@ -308,9 +308,11 @@ Public Class ClientInterface
                     Return "-1"
                 End If
                 If tls.IsIpAdr(testConError) Then
-                    tls.SetIniVal("config.ini", "Client", "Hostname", testConError, confPath2)
-                    proxyObj = wcfMngr.GetProxyObj(True, False)
-                    retErrMsg = "server adress switched to:  " & testConError
+                    If MsgBox("switch server address to:  " & testConError & " ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                        tls.SetIniVal("config.ini", "Client", "Hostname", testConError, confPath2)
+                        proxyObj = wcfMngr.GetProxyObj(True, False)
+                        retErrMsg = "server adress switched to:  " & testConError
+                    End If
                 ElseIf testConError.Trim.Length = 0 Then
                     ' check if remoting should be tried as a prefered alternative to WCF
                     If tls.GetIniVal("config.ini", "Client", "useRemotingIfWcfFails", "y", confPath2) = "y" And _
