@@ -383,6 +383,9 @@ Public Class SymmetricClientInterface
                     ElseIf retVal = -10 Then
                         retCode = -1
                         Return "Your Session was terminated. Please login again."
+                    Else
+                        retCode = -1
+                        Return "-1"
                     End If
                 End If
                 m_cnt += 1
@@ -488,6 +491,7 @@ Public Class SymmetricClientInterface
                             MsgBox(retErrMsg)
                         End If
                     End If
+                    retCode = -1
                     Return retErrMsg
 
                 End If
