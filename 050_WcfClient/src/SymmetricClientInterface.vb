@@ -260,11 +260,13 @@ Public Class SymmetricClientInterface
                     End If
                     'check if reply is ipAdress
                     If toolBox.IsIpAdr(msgStr) Then
-                        'save new server address to ini
-                        toolBox.SetIniVal("config.ini", "Client", "Hostname", msgStr, pathStr)
-                        'resolve server new adress transmitted from server
-                        m_ProxyObj = Me.m_WcfMngr.GetProxyObj(True, False)
-                        retErrMsg = "server adress switched to:  " & msgStr
+                        If MsgBox("switch server address to:  " & msgStr & " ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                            'save new server address to ini
+                            toolBox.SetIniVal("config.ini", "Client", "Hostname", msgStr, pathStr)
+                            'resolve server new adress transmitted from server
+                            m_ProxyObj = Me.m_WcfMngr.GetProxyObj(True, False)
+                            retErrMsg = "server adress switched to:  " & msgStr
+                        End If
                     Else
                         If msgStr.Trim.Length = 0 Then
                             Dim stngStr As String = toolBox.GetIniVal("config.ini", "Client", "useRemotingIfWcfFails", "y", pathStr)
@@ -467,11 +469,13 @@ Public Class SymmetricClientInterface
                     End If
                     'check if reply is ipAdress
                     If toolBox.IsIpAdr(msgStr) Then
-                        'save new server address to ini
-                        toolBox.SetIniVal("config.ini", "Client", "Hostname", msgStr, pathStr)
-                        'resolve server new adress transmitted from server
-                        m_ProxyObj = Me.m_WcfMngr.GetProxyObj(True, False)
-                        retErrMsg = "server adress switched to:  " & msgStr
+                        If MsgBox("switch server address to:  " & msgStr & " ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                            'save new server address to ini
+                            toolBox.SetIniVal("config.ini", "Client", "Hostname", msgStr, pathStr)
+                            'resolve server new adress transmitted from server
+                            m_ProxyObj = Me.m_WcfMngr.GetProxyObj(True, False)
+                            retErrMsg = "server adress switched to:  " & msgStr
+                        End If
                     Else
                         If msgStr.Trim.Length = 0 Then
                             Dim stngStr As String = toolBox.GetIniVal("config.ini", "Client", "useRemotingIfWcfFails", "y", pathStr)
