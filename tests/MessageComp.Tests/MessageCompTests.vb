@@ -77,6 +77,37 @@ Public Class MessageCompTests
         Assert.Equal(0L, retId)
     End Sub
 
+    ''' <summary>
+    ''' A code that the client knows no branch for (-6) also counts as a try, so the request ends.
+    ''' </summary>
+    <Fact>
+    Public Sub WcfClient_ServerKeepsAnsweringAnUnknownCode_GivesUpAfterTheTries()
+        Dim client As New WcfClient.SimpleInterface With {.ShowErrorWindow = False}
+        Dim result As String = "", retId As Long = 0
+        fixture.Server.FailWith = -6
+        Try
+            Dim req As Task(Of Boolean) = Task.Run(Function() client.ExecuteProcess(121, "<memLst id='8'/>", result, retId))
+            Assert.True(req.Wait(60000), "the request never ended")
+            Assert.False(req.Result)
+            Assert.Equal(-1L, retId)
+        Finally
+            fixture.Server.FailWith = 0
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The connection test reads the second status file when the first is not reachable.
+    ''' </summary>
+    <Fact>
+    Public Sub WebCall_SecondDownloadAfterAFailedOne_ReadsTheStatusFile()
+        Dim webCll As New WcfClient.WebCall
+        Dim ret As String = ""
+        Assert.False(webCll.DownloadStringData("http://127.0.0.1:" & FreePort() & "/download/inav/downMsg.txt", Nothing, 5, ret))
+
+        Assert.True(webCll.DownloadStringData("http://www.conntest-two.example/download/inav/downMsg.txt", New Net.WebProxy("127.0.0.1", fixture.Proxy.Port), 5, ret))
+        Assert.Equal("msg:", ret)
+    End Sub
+
     <Fact>
     Public Sub WcfMsgCompUnencrypted_SendsRequest_AndReadsTheAnswer()
         Dim res As MessageCompClient.MessageCompResponse = New MessageCompClient.WcfMsgCompUnencrypted().ExecuteProcess(7, "<req/>")
