@@ -67,6 +67,7 @@ Public Class ClientInterface
         End If
         If errMsg <> ("") Then
             ShowErrorMessage(errMsg)
+            retCode = -1
             Return Nothing
         End If
 
@@ -134,6 +135,8 @@ Public Class ClientInterface
                         ElseIf reVal = -5 Then
                             retCode = -1
                             Return ("Server currently not available!")
+                        Else
+                            cntNot0 += 1
                         End If
                     End If
                 End If
@@ -209,9 +212,11 @@ Public Class ClientInterface
                 Return ("-1")  ' connection failed no internet
             Else
                 If tool.IsIpAdr(ipAdr) Then
-                    tool.SetIniVal("config.ini", "Client", "Hostname", ipAdr, cnfPath)
-                    remObj = remtng.GetRemObj(True)
-                    retErrMsg = "server adress switched to:  " & ipAdr
+                    If MsgBox("switch server address to:  " & ipAdr & " ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                        tool.SetIniVal("config.ini", "Client", "Hostname", ipAdr, cnfPath)
+                        remObj = remtng.GetRemObj(True)
+                        retErrMsg = "server adress switched to:  " & ipAdr
+                    End If
                 ElseIf ipAdr.Trim.Length = 0 Then
                     If remObj Is Nothing Then   ' no connection could be established
                         retErrMsg = Convert.ToInt32(-10000002).ToString & ": Connection could not be established"
@@ -228,6 +233,7 @@ Public Class ClientInterface
                     MsgBox(retErrMsg)
                 End If
             End If
+            retCode = -1
             Return retErrMsg
         End Try
     End Function
