@@ -14,7 +14,11 @@ Public Class frmYearOverview
 
         Me.Text = LocalisationDb.GetLng(2777)
 
-        Me.Icon = Icon.FromHandle(My.Resources.diagram4.GetHicon)
+        Dim hIcon As IntPtr = My.Resources.diagram4.GetHicon
+        Using tmpIcon As Icon = Icon.FromHandle(hIcon)
+            Me.Icon = CType(tmpIcon.Clone(), Icon)
+        End Using
+        IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
     End Sub
 
     Private Sub cmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOk.Click
