@@ -54,7 +54,11 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     End Sub
 
     Private Sub frmSelectIPC_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Me.Icon = System.Drawing.Icon.FromHandle(My.Resources.diagram4.GetHicon)
+        Dim hIcon As IntPtr = My.Resources.diagram4.GetHicon
+        Using tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon)
+            Me.Icon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+        End Using
+        IxsaLix.WindowsAPI.User32.DestroyIcon(hIcon)
         If Glob.User IsNot Nothing Then
 
             If LicenceInfo.LicenceInfo.IsStandard Then
