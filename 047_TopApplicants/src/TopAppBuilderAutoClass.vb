@@ -148,7 +148,7 @@ Partial Public Class TopAppBuilderAutoClass
         newColCheck.HeaderText = LngSelect.LocalisationDb.GetLng(2778)  '"Active"   
         newColCheck.Name = "clmCheck"
 
-        newColRank = New DataGridViewColumn
+        newColRank = New DataGridViewTextBoxColumn
         newColRank.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
         newColRank.Width = 50
         newColRank.SortMode = DataGridViewColumnSortMode.Automatic
@@ -156,14 +156,14 @@ Partial Public Class TopAppBuilderAutoClass
         newColRank.HeaderText = LngSelect.LocalisationDb.GetLng(1021)  '"Rank" 
         newColRank.Name = "clmRank"
 
-        newColApp = New DataGridViewColumn
+        newColApp = New DataGridViewTextBoxColumn
         newColApp.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
         newColApp.SortMode = DataGridViewColumnSortMode.Automatic
         newColApp.HeaderText = LngSelect.LocalisationDb.GetLng(78)  '"Applicant" 
         newColApp.Width = 210
         newColApp.Name = "clmApp"
 
-        newColCount = New DataGridViewColumn
+        newColCount = New DataGridViewTextBoxColumn
         newColCount.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
         newColCount.Width = 60
         newColCount.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
