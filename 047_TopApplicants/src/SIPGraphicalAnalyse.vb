@@ -109,7 +109,7 @@ Partial Public Class TopApplicantsPerYear
         n.Name = "clmCheck"
 
 
-        h1 = New DataGridViewColumn
+        h1 = New DataGridViewTextBoxColumn
         h1.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
         h1.Width = 55
         h1.SortMode = DataGridViewColumnSortMode.Automatic
@@ -117,13 +117,13 @@ Partial Public Class TopApplicantsPerYear
         h1.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         h1.Name = "clmRank"
 
-        a = New DataGridViewColumn
+        a = New DataGridViewTextBoxColumn
         a.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
         a.SortMode = DataGridViewColumnSortMode.Automatic
         a.HeaderText = LocalisationDb.GetLng(78)
         a.Name = "clmApp"
 
-        h = New DataGridViewColumn
+        h = New DataGridViewTextBoxColumn
         h.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
         h.Width = 90
         h.SortMode = DataGridViewColumnSortMode.Automatic
