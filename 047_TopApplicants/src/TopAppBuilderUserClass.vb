@@ -97,20 +97,20 @@ Partial Public Class TopAppBuilderUserClass
         check.Width = 75
         check.HeaderText = LngSelect.LocalisationDb.GetLng(2778)
         check.Name = "clmCheck"
-        Dim clmRank As New DataGridViewColumn
+        Dim clmRank As New DataGridViewTextBoxColumn
         clmRank.HeaderCell = New Controls.SipSortArrowColumnHeaderCell
         clmRank.Width = 55
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
         clmRank.HeaderText = LngSelect.LocalisationDb.GetLng(1021)
         clmRank.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         clmRank.Name = "clmRank"
-        Dim clmApp As New DataGridViewColumn
+        Dim clmApp As New DataGridViewTextBoxColumn
         clmApp.HeaderCell = New Controls.SipSortArrowColumnHeaderCell
         clmApp.SortMode = DataGridViewColumnSortMode.Automatic
         clmApp.HeaderText = LngSelect.LocalisationDb.GetLng(78)
         clmApp.Name = "clmApp"
         clmApp.Width = 200
-        Dim clmCount As New DataGridViewColumn
+        Dim clmCount As New DataGridViewTextBoxColumn
         clmCount.HeaderCell = New Controls.SipSortArrowColumnHeaderCell
         clmCount.Width = 80
         clmCount.SortMode = DataGridViewColumnSortMode.Automatic
