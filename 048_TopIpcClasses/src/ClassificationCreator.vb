@@ -59,7 +59,7 @@ Public MustInherit Class ClassificationCreator
             Exit Sub
         End If
 
-        Dim clmRank As New DataGridViewColumn
+        Dim clmRank As New DataGridViewTextBoxColumn
         clmRank.HeaderCell = New SipSortArrowColumnHeaderCell
         clmRank.Width = 50
         clmRank.SortMode = DataGridViewColumnSortMode.Automatic
@@ -67,7 +67,7 @@ Public MustInherit Class ClassificationCreator
         clmRank.HeaderText = LocalisationDb.GetLng(1021)  '"Rank"
         clmRank.Name = "clmRank"
 
-        Dim clmClass As New DataGridViewColumn
+        Dim clmClass As New DataGridViewTextBoxColumn
         clmClass.HeaderCell = New SipSortArrowColumnHeaderCell
         clmClass.Width = 100
         clmClass.SortMode = DataGridViewColumnSortMode.Automatic
@@ -78,14 +78,14 @@ Public MustInherit Class ClassificationCreator
         End If
         clmClass.Name = "clmClass"
 
-        Dim clmText As New DataGridViewColumn
+        Dim clmText As New DataGridViewTextBoxColumn
         clmText.HeaderCell = New SipSortArrowColumnHeaderCell
         clmText.Width = 300
         clmText.SortMode = DataGridViewColumnSortMode.Automatic
         clmText.HeaderText = LocalisationDb.GetLng(65)
         clmText.Name = "clmClassTxt"
 
-        Dim clmCount As New DataGridViewColumn
+        Dim clmCount As New DataGridViewTextBoxColumn
         clmCount.HeaderCell = New SipSortArrowColumnHeaderCell
         clmCount.Width = 60
         clmCount.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
