@@ -270,14 +270,14 @@ Namespace Classification
             cmdOK.Width = 75
             cmdOK.Name = "clmUse"
 
-            Dim clmRank As New DataGridViewColumn
+            Dim clmRank As New DataGridViewTextBoxColumn
             clmRank.HeaderCell = New SipSortArrowColumnHeaderCell
             clmRank.Width = 55
             clmRank.SortMode = DataGridViewColumnSortMode.Automatic
             clmRank.HeaderText = LocalisationDb.GetLng(1021)
             clmRank.Name = "clmRank"
 
-            Dim clmCode As New DataGridViewColumn
+            Dim clmCode As New DataGridViewTextBoxColumn
             clmCode.HeaderCell = New SipSortArrowColumnHeaderCell
             clmCode.SortMode = DataGridViewColumnSortMode.Automatic
 
@@ -289,13 +289,13 @@ Namespace Classification
 
             clmCode.Name = "clmClass"
 
-            Dim clmTxt As New DataGridViewColumn
+            Dim clmTxt As New DataGridViewTextBoxColumn
             clmTxt.HeaderCell = New SipSortArrowColumnHeaderCell
             clmTxt.SortMode = DataGridViewColumnSortMode.Automatic
             clmTxt.HeaderText = LocalisationDb.GetLng(65)
             clmTxt.Name = "clmClassTxt"
 
-            Dim clmCount As New DataGridViewColumn
+            Dim clmCount As New DataGridViewTextBoxColumn
             clmCount.HeaderCell = New SipSortArrowColumnHeaderCell
             clmCount.Width = 60
             clmCount.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
