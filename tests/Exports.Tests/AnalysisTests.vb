@@ -190,6 +190,28 @@ Public Class AnalysisTests
         CloseAll()
     End Sub
 
+    ''' <summary>
+    ''' A year without countries in the middle of the range adds nothing to the totals; the years
+    ''' after it still count.
+    ''' </summary>
+    <Fact>
+    Public Sub AYearWithoutCountriesLeavesTheLaterYearsInTheTotals()
+        InternServer.Register(
+            Function(p, req) If(p = ServerObject.Type.AnlTopCc,
+                "<RN><years><c><id>7</id><cnt>3</cnt></c><c><id>21</id><cnt>0</cnt></c></years><years></years>" &
+                "<years><c><id>7</id><cnt>4</cnt></c><c><id>21</id><cnt>2</cnt></c></years></RN>", TopAppReply()),
+            ServerObject.Type.AnlTopApp, ServerObject.Type.AnlTopCc)
+        OpenTopApplicants()
+        Try
+            Call New SIPGraphicalAnalyse.TopCountriesPerYear().Start(2019, 2021, CountryAnalise.eCC, False, AnalyseDate.Published, Nothing)
+
+            Dim frm As SIPGraphicalAnalyse.frmYearOverview = Application.OpenForms.OfType(Of SIPGraphicalAnalyse.frmYearOverview).Single()
+            Assert.Equal({"Germany|7", "United States|2"}, Rows(InternServer.Find(Of SipExtendedView)(frm, "lstTopCc"), 1, 2))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
     Private Shared Function AllTexts(ByVal c As Control) As IEnumerable(Of String)
         Return {c.Text}.Concat(c.Controls.Cast(Of Control).SelectMany(Function(ch) AllTexts(ch)))
     End Function
