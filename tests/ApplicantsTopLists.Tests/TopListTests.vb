@@ -231,6 +231,30 @@ Public Class TopListTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The percentage that each row's bar holds is its own class's share, also where the server
+    ''' does not list the classes by count, in the IPC and in the CPC list.
+    ''' </summary>
+    <Fact>
+    Public Sub EachRowKeepsItsOwnPercentageAfterTheSort()
+        CreateIpcDataFile()
+        InternServer.Register(Function(procNo, req) ClsReply({100004, 25, 200}, {100005, 60, 200}),
+                              CInt(ServerObject.Type.AnlTopIpcNew))
+        Dim itf As New TopIpcClasses.Itf(Nothing, Anna)
+        Dim frm As TopIpcClasses.FormTopIpc = Nothing
+        For Each isCpc As Boolean In {False, True}
+            If isCpc Then itf.CreateCpcLst(55, 100) Else itf.CreateIpcLst(55, 100)
+            TopClassRows(frm)
+            Try
+                Dim rows() As DataGridViewRow = InternServer.Find(Of SipExtendedView)(frm, "lstTopIpc").RowsOrg.Cast(Of DataGridViewRow).ToArray()
+                Assert.Equal({"A01B 5/02", "A01B 5/00"}, rows.Select(Function(r) CStr(r.Cells(1).Value)))
+                Assert.Equal({30.0, 12.5}, rows.Select(Function(r) CDbl(r.Cells(4).Value)))
+            Finally
+                frm.Dispose()
+            End Try
+        Next
+    End Sub
+
 #End Region
 
 End Class
