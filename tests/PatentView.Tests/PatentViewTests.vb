@@ -96,4 +96,24 @@ Public Class PatentViewTests
         Assert.Equal(1, SipServerComm.ServerDocComment.GetCommentList(101, 201, CentralServer.Procedures.UserId("tester")).Count)
     End Sub
 
+    ''' <summary>
+    ''' The family table has a row for every member, also for one whose additional fields lack a
+    ''' field that the shown member has.
+    ''' </summary>
+    <Fact>
+    Public Sub F_FamilyTable_ListsAMemberWithoutTheShownMembersAdditionalField()
+        Dim family As New Dictionary(Of Long, SipServerComm.SipPatentMember)
+        For Each m As SipServerComm.SipPatentMember In {New SipServerComm.SipPatentMember(201, 101, "EP", "1000001", "A1"),
+                                                         New SipServerComm.SipPatentMember(202, 102, "US", "2019123456", "A1")}
+            m.AddFldList = New SipServerComm.AdditionalFieldList
+            family.Add(m.DocId, m)
+        Next
+        family(101).AddFldList.Add(5, New SipServerComm.AdditionalField(5, "Priority"))
+
+        Dim rtf As String = Nothing
+        fx.OnUi(Sub() rtf = New SipPatentView.FamilyRTFTable().CreateRTF(101, family, SipPatentView.Column.Doc, SortOrder.Ascending))
+        Assert.Contains("1000001", rtf)
+        Assert.Contains("2019123456", rtf)
+    End Sub
+
 End Class
