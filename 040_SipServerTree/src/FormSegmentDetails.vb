@@ -373,9 +373,9 @@ Public Class FormSegmentDetails
 
 
         If chg = True Then
-            ' If observation edits come with only a filter change, the segment-level call is
-            ' skipped, because every per-user call below also sends GetActFilterId().
-            If chngList.Contains("famObs") And titChg = False And dscChg = False And srchChg = False Then
+            ' A filter change needs the segment-level call, because the per-user calls below send
+            ' it only for users whose observation is on.
+            If chngList.Contains("famObs") And titChg = False And dscChg = False And srchChg = False And filterChg = False Then
                 'No observation was set it was only the family Observated already handled in the other Area with all users. So ignore it here
             Else
                 If meSegmentList.SetSegmentDetails(meSgt.Id, False, titChg, dscChg, True, srchChg, False, txtTitle.Text, False, txtComment.Text, txtDescription.Text, GetActFilterId(), GetSelSrchId(), 0, "") = True Then
