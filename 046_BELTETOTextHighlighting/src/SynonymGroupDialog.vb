@@ -50,8 +50,8 @@ Public Class SynonymGroupDialog
 	End Sub
 
 	''' <summary>
-	''' Only the name and the four attributes are copied here; colours go to the group through the
-	''' picker buttons. Assumes a group has been set.
+	''' The name, the four attributes and the colours shown are copied here. Assumes a group has
+	''' been set.
 	''' </summary>
 	Private Sub cmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOk.Click
 		m_synonymGroup.Name = txtSynGrpName.Text
@@ -59,6 +59,8 @@ Public Class SynonymGroupDialog
 		m_synonymGroup.Style.Italic = cbItalic.Checked
 		m_synonymGroup.Style.Bold = cbBold.CHecked
 		m_synonymGroup.Style.StrikeOut = cbStrikeout.Checked
+		m_synonymGroup.Style.ForeColor = New TextFormatting.FormatColor(txtForeColor.BackColor.R, txtForeColor.BackColor.G, txtForeColor.BackColor.B)
+		m_synonymGroup.Style.BackColor = New TextFormatting.FormatColor(txtBackColor.BackColor.R, txtBackColor.BackColor.G, txtBackColor.BackColor.B)
 
 		Me.DialogResult = System.Windows.Forms.DialogResult.OK
 		Me.Close()
@@ -70,18 +72,19 @@ Public Class SynonymGroupDialog
 	End Sub
 
 	Private Sub cmdChangeForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdChangeForeColor.Click
-        ' The preview box is refreshed from the group's colour after the picker closes, whichever
-        ' button ended it.
-        m_synonymGroup.Style.ForeColor.ShowDialog()
-        txtForeColor.BackColor = m_synonymGroup.Style.ForeColor.WindowsColor
-        txtForeColor.Text = m_synonymGroup.Style.ForeColor.ToString
+        ' The picker works on a copy of the colour shown, so the group keeps its colour until OK.
+        Dim pick As New TextFormatting.FormatColor(txtForeColor.BackColor.R, txtForeColor.BackColor.G, txtForeColor.BackColor.B)
+        pick.ShowDialog()
+        txtForeColor.BackColor = pick.WindowsColor
+        txtForeColor.Text = pick.ToString
 
 	End Sub
 
 	Private Sub cmdChangeBgColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdChangeBgColor.Click
-        m_synonymGroup.Style.BackColor.ShowDialog()
-        txtBackColor.BackColor = m_synonymGroup.Style.BackColor.WindowsColor
-        txtBackColor.Text = m_synonymGroup.Style.BackColor.ToString
+        Dim pick As New TextFormatting.FormatColor(txtBackColor.BackColor.R, txtBackColor.BackColor.G, txtBackColor.BackColor.B)
+        pick.ShowDialog()
+        txtBackColor.BackColor = pick.WindowsColor
+        txtBackColor.Text = pick.ToString
 	End Sub
 
 	Private Sub Translate()
