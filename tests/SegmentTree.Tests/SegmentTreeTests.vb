@@ -238,4 +238,19 @@ Public Class SegmentTreeTests
         CloseTree()
     End Sub
 
+    <Fact>
+    Public Sub G_PortableFileWithoutSequence_EachNewFolderGetsItsOwnId()
+        Dim noSeq As String = IO.Path.Combine(IO.Path.GetDirectoryName(fx.PortableDb), "noseq2.db")
+        TreeFixture.CreatePortableDb(noSeq)
+        Dim db As New IxsaLix.Data.Database.Connector
+        db.Connect(noSeq)
+        db.Execute("delete from SEQ")
+        db.Close()
+        Dim first As SipServerSegment = Nothing
+        Dim second As SipServerSegment = Nothing
+        Assert.True(New LocalSegmentReader(noSeq).AddSegment(50, "First", first))
+        Assert.True(New LocalSegmentReader(noSeq).AddSegment(50, "Second", second))
+        Assert.NotEqual(first.Id, second.Id)
+    End Sub
+
 End Class
