@@ -40,4 +40,22 @@ Public Class IniFileTests
         Assert.Throws(Of FileNotFoundException)(Function() IniFile.Open(missing))
     End Sub
 
+    ''' <summary>
+    ''' A number in the file loads as a number; it still reads as text, and text assigned to it, or
+    ''' to a key the file lacks, is saved (as the options dialog saves the proxy into config.ini).
+    ''' </summary>
+    <Fact>
+    Public Sub IniFile_NumbersReadAsTextAndTakeAssignedText()
+        File.WriteAllText(meFile, "[Client]" & vbCrLf & "WcfPort=8731" & vbCrLf & "ProxyPort=8734" & vbCrLf)
+        Dim ini As IniFile = IniFile.Open(meFile)
+        Assert.Equal("8731", ini.GetValue("Client", "WcfPort", "443"))
+        ini.ValStr("Client", "ProxyPort") = "3128"
+        ini.ValStr("Client", "username") = "proxyuser"
+        Assert.True(ini.Save())
+
+        Dim back As IniFile = IniFile.Open(meFile)
+        Assert.Equal(3128L, back.ValInt64("Client", "ProxyPort"))
+        Assert.Equal("proxyuser", back.ValStr("Client", "username"))
+    End Sub
+
 End Class
