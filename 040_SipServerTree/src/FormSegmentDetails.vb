@@ -375,16 +375,12 @@ Public Class FormSegmentDetails
         If chg = True Then
             ' A filter change needs the segment-level call, because the per-user calls below send
             ' it only for users whose observation is on.
-            If chngList.Contains("famObs") And titChg = False And dscChg = False And srchChg = False And filterChg = False Then
-                'No observation was set it was only the family Observated already handled in the other Area with all users. So ignore it here
+            If meSegmentList.SetSegmentDetails(meSgt.Id, False, titChg, dscChg, True, srchChg, False, txtTitle.Text, False, txtComment.Text, txtDescription.Text, GetActFilterId(), GetSelSrchId(), 0, "") = True Then
+                ' A successful general save resets IsObservated, and the per-user loop below
+                ' may set it again, so this call has to run first.
+                meSgt.IsObservated = False
             Else
-                If meSegmentList.SetSegmentDetails(meSgt.Id, False, titChg, dscChg, True, srchChg, False, txtTitle.Text, False, txtComment.Text, txtDescription.Text, GetActFilterId(), GetSelSrchId(), 0, "") = True Then
-                    ' A successful general save resets IsObservated, and the per-user loop below
-                    ' may set it again, so this call has to run first.
-                    meSgt.IsObservated = False
-                Else
-                    'Fehler Änderungen nicht gesichert
-                End If
+                'Fehler Änderungen nicht gesichert
             End If
         End If
 

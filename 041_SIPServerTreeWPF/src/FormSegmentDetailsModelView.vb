@@ -564,17 +564,10 @@ Public Class FormSegmentDetailsModelView
         bOk = bTitle Or bText Or bSrch Or bfilter
 
         If bOk Then
-
-
-            If meChngList.Contains("famObs") And Not bTitle And Not bText And Not bSrch And Not bfilter Then
-
-
-            Else
-                If GlobSegmentTree.SetSegmentDetails(meLocSgt.Id, False, bTitle, bText, True, bSrch, False, meLocSgt.Name, False, meLocSgt.Comment, meLocSgt.Description, GetActFilterId(), GetSelSrchId, 0, "") Then
-                    ' After a details save the flag is reset. The observation loop below may set
-                    ' it again.
-                    meLocSgt.IsObservated = False
-                End If
+            If GlobSegmentTree.SetSegmentDetails(meLocSgt.Id, False, bTitle, bText, True, bSrch, False, meLocSgt.Name, False, meLocSgt.Comment, meLocSgt.Description, GetActFilterId(), GetSelSrchId, 0, "") Then
+                ' After a details save the flag is reset. The observation loop below may set
+                ' it again.
+                meLocSgt.IsObservated = False
             End If
         End If
 
