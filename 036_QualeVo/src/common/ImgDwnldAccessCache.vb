@@ -1137,7 +1137,7 @@ Friend Class ImgDwnldAccessCache
       End If
     Catch ex As Exception
       Static cnt As Int32
-      DocStatus = CType(IsDefs.IStatusCode.OS_UNKNOWN, IsDefs.IStatusCode)
+      DocStatus = IsDefs.IStatusCode.OS_UNKNOWN
       If cnt < 3 Then
         cnt += 1
         DocStatus = CType(GetDocStatus(cc, docno, kd, iPgCnt), IsDefs.IStatusCode)
