@@ -2022,7 +2022,7 @@ Friend Class ImgDwnldAccessCache
       Dim figc As Integer
       Dim repc As Integer
 
-      Dim pguper As Integer
+      Dim pgno As Integer
 
       If bibs < 1 Then bibc = bibs Else bibc = -2
       If dscs < 1 Then dscc = dscs Else dscc = -2
@@ -2034,13 +2034,13 @@ Friend Class ImgDwnldAccessCache
       Dim rs As RecordSet = m_oDb.GetRecordSet(sql)
 
       While rs.ReadNext()
-        pguper = rs.ValNum("pgno")
-        If pguper > 0 Then
-          If pguper = bibs Then bibc = bibs
-          If pguper = dscs Then dscc = dscs
-          If pguper = clms Then clmc = clms
-          If pguper = figs Then figc = figs
-          If pguper = reps Then repc = reps
+        pgno = rs.ValNum("pgno")
+        If pgno > 0 Then
+          If pgno = bibs Then bibc = bibs
+          If pgno = dscs Then dscc = dscs
+          If pgno = clms Then clmc = clms
+          If pgno = figs Then figc = figs
+          If pgno = reps Then repc = reps
         End If
       End While
       rs.Close()
