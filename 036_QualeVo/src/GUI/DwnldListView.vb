@@ -97,7 +97,7 @@ Namespace GUI
         Private Sub addDocEntries(ByVal oDocLst As List(Of ILoadListItem))
             Dim i As Integer
             Dim j As Integer
-            Dim oTxTlE As New IsTools
+            Dim oTools As New IsTools
             Dim oListItem As ListViewItem
             Dim oGuiData As tGuiData
             ' Sized to the input, so an empty list adds nothing. Every entry must be a
@@ -113,8 +113,8 @@ Namespace GUI
                 Next
 
                 oListItem.Tag = oDocEty.getUniqueKey
-                setCellData(oListItem, COL_DOCNO, oDocEty.cc + oTxTlE.ExtendString(oDocEty.docno, 15, " ", False), oDocEty.getUniqueKey)
-                setCellData(oListItem, COL_KD, oDocEty.kd, oTxTlE.ExtendString(oDocEty.kd, 2, "0", True))
+                setCellData(oListItem, COL_DOCNO, oDocEty.cc + oTools.ExtendString(oDocEty.docno, 15, " ", False), oDocEty.getUniqueKey)
+                setCellData(oListItem, COL_KD, oDocEty.kd, oTools.ExtendString(oDocEty.kd, 2, "0", True))
                 oGuiData = New tGuiData
                 oDocEty.attachSubData(oGuiData, LGUISUBDATAID)
                 oGuiData.oListItem = oListItem
@@ -128,7 +128,7 @@ Namespace GUI
 
         Private Function addDocEntry(ByVal oDocEty As DownloadDocument) As tGuiData
             Dim j As Integer
-            Dim oTxTlE As New IsTools
+            Dim oTools As New IsTools
             Dim oListItem As ListViewItem
             Dim oGuiData As tGuiData
             Dim sKey As String = oDocEty.getUniqueKey
@@ -139,8 +139,8 @@ Namespace GUI
                 oListItem.SubItems.Add("")
             Next
 
-            setCellData(oListItem, COL_DOCNO, oDocEty.cc + oTxTlE.ExtendString(oDocEty.docno, 15, " ", False), sKey)
-            setCellData(oListItem, COL_KD, oDocEty.kd, oTxTlE.ExtendString(oDocEty.kd, 2, "0", True))
+            setCellData(oListItem, COL_DOCNO, oDocEty.cc + oTools.ExtendString(oDocEty.docno, 15, " ", False), sKey)
+            setCellData(oListItem, COL_KD, oDocEty.kd, oTools.ExtendString(oDocEty.kd, 2, "0", True))
 
             oGuiData = New tGuiData
             oDocEty.attachSubData(oGuiData, LGUISUBDATAID)
