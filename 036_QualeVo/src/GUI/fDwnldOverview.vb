@@ -142,25 +142,25 @@ Partial Friend Class fDwnldOverview
     End Sub
 
     Private Sub menCopyAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menCopyAll.Click
-        Dim sFoo As String
-        Dim sFoos As String = ""
+        Dim sDocNumber As String
+        Dim sDocNumbers As String = ""
         Dim oLI As ListViewItem
         Try
             ' Cleared first, so if nothing matches, the clipboard ends up empty rather than
             ' keeping older text.
             Clipboard.Clear()
             For Each oLI In lvPatents.Items
-                sFoo = oLI.SubItems(0).Text & " " & oLI.SubItems(1).Text
+                sDocNumber = oLI.SubItems(0).Text & " " & oLI.SubItems(1).Text
                 ' Removes every space, including any inside the cells. Cells "AB 12" and "C" give
                 ' "AB12C".
-                sFoo = sFoo.Replace(" ", "")
-                sFoos &= vbCrLf & sFoo
+                sDocNumber = sDocNumber.Replace(" ", "")
+                sDocNumbers &= vbCrLf & sDocNumber
             Next
             ' Clipboard.SetText throws on an empty string, so an empty list skips the call.
-            If sFoos.Length > 0 Then
+            If sDocNumbers.Length > 0 Then
                 ' Mid from position 3 drops the leading vbCrLf (two characters). "\r\nA\r\nB"
                 ' becomes "A\r\nB".
-                Clipboard.SetText(Mid(sFoos, 3))
+                Clipboard.SetText(Mid(sDocNumbers, 3))
             End If
         Catch ex As Exception
             Common.MessageBox.DEBUG_MBox("CopyAll(Clipboard) failed: " & ex.Message, "", "", 0, 0)
@@ -168,18 +168,18 @@ Partial Friend Class fDwnldOverview
     End Sub
 
     Private Sub menCopySelected_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menCopySelected.Click
-        Dim sFoo As String
-        Dim sFoos As String = ""
+        Dim sDocNumber As String
+        Dim sDocNumbers As String = ""
         Dim oLI As ListViewItem
         Try
             Clipboard.Clear()
             For Each oLI In lvPatents.SelectedItems
-                sFoo = oLI.SubItems(0).Text & " " & oLI.SubItems(1).Text
-                sFoo = sFoo.Replace(" ", "")
-                sFoos &= vbCrLf & sFoo
+                sDocNumber = oLI.SubItems(0).Text & " " & oLI.SubItems(1).Text
+                sDocNumber = sDocNumber.Replace(" ", "")
+                sDocNumbers &= vbCrLf & sDocNumber
             Next
-            If sFoos.Length > 0 Then
-                Clipboard.SetText(Mid(sFoos, 3))
+            If sDocNumbers.Length > 0 Then
+                Clipboard.SetText(Mid(sDocNumbers, 3))
             End If
         Catch ex As Exception
             Common.MessageBox.DEBUG_MBox("CopySelected(Clipboard) failed: " & ex.Message, "", "", 0, 0)
@@ -187,8 +187,8 @@ Partial Friend Class fDwnldOverview
     End Sub
 
     Private Sub menCopyFailed_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menCopyFailed.Click
-        Dim sFoo As String
-        Dim sFoos As String = ""
+        Dim sDocNumber As String
+        Dim sDocNumbers As String = ""
         Dim oLI As ListViewItem
         Try
             Dim sStat As String
@@ -198,13 +198,13 @@ Partial Friend Class fDwnldOverview
                 ' Matches the status column's displayed text against the current language strings,
                 ' so this depends on the list showing text from the same language table.
                 If sStat = Language.getTxt(2080) Or sStat = Language.getTxt(2081) Then
-                    sFoo = oLI.SubItems(0).Text & " " & oLI.SubItems(1).Text
-                    sFoo = sFoo.Replace(" ", "")
-                    sFoos &= vbCrLf & sFoo
+                    sDocNumber = oLI.SubItems(0).Text & " " & oLI.SubItems(1).Text
+                    sDocNumber = sDocNumber.Replace(" ", "")
+                    sDocNumbers &= vbCrLf & sDocNumber
                 End If
             Next
-            If sFoos.Length > 0 Then
-                Clipboard.SetText(Mid(sFoos, 3))
+            If sDocNumbers.Length > 0 Then
+                Clipboard.SetText(Mid(sDocNumbers, 3))
             End If
         Catch ex As Exception
             Common.MessageBox.DEBUG_MBox("CopyFailed(Clipboard) failed: " & ex.Message, "", "", 0, 0)
