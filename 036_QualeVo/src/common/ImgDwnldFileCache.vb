@@ -89,8 +89,8 @@ Namespace common
         End Function
 
         Public Overrides Function GetContent() As String
-            Dim xniaoFct As New iNavTools
-            xniaoFct.ThrowException("Not implemented")
+            Dim oTools As New iNavTools
+            oTools.ThrowException("Not implemented")
             GetContent = ""
         End Function
 
@@ -139,8 +139,8 @@ Namespace common
         End Function
 
         Public Overrides Function GetReadyPageCount(ByRef sisid As Integer) As Integer
-            Dim xniaoFct As New iNavTools
-            xniaoFct.ThrowException("Not implemented")
+            Dim oTools As New iNavTools
+            oTools.ThrowException("Not implemented")
 
         End Function
 
@@ -151,14 +151,14 @@ Namespace common
         ''' </summary>
         Public Overrides Function HandleDoc(ByRef cc As String, ByRef docno As String, ByRef kd As String, ByRef pgCnt As Integer, ByRef bibs As Integer, ByRef dscs As Integer, ByRef clms As Integer, ByRef figs As Integer, ByRef reps As Integer) As Boolean
             Dim sDocFile As String = getDocFile(cc, docno, kd)
-            Dim oInfoFile As Boolean = File.Exists(sDocFile)
+            Dim bInfoFileExists As Boolean = File.Exists(sDocFile)
             Dim oWriter As StreamWriter = Nothing
             Dim oReader As StreamReader = Nothing
             ' The existing file is deleted first because File.OpenWrite does not truncate, so a
             ' shorter new content would keep old trailing lines.
             If pgCnt > 0 Then
                 ' Dokumentbeschreibung soll gespeichert werden
-                If oInfoFile Then
+                If bInfoFileExists Then
                     ' vorhandene Datei löschen
                     File.Delete(sDocFile)
                 End If
@@ -176,7 +176,7 @@ Namespace common
                 Return True
             Else
                 ' Dokumentbeschreibung soll geladen werden
-                If Not oInfoFile Then
+                If Not bInfoFileExists Then
                     Return False
                 End If
                 oReader = New StreamReader(File.OpenRead(sDocFile))
