@@ -108,7 +108,7 @@ Namespace common
             Dim figs As Integer = 0
             Dim reps As Integer = 0
             If Not File.Exists(sDocFile) Then
-                Return 10
+                Return IsDefs.IStatusCode.DC_LOCALNA
             End If
             ' Since pgCnt is 0, HandleDoc reads the description instead of writing it.
             Dim bRead As Boolean
@@ -124,18 +124,18 @@ Namespace common
             If bRead Then
                 ' Infos gelesen -> ermittle, ob alle vorhanden sind
                 If (iReadyPgCnt = Directory.GetFiles(Me.m_sFolder, getFileFilter(cc, docno, kd)).Length) Then
-                    Return 7
+                    Return IsDefs.IStatusCode.DC_COMPLETE
                 Else
-                    Return 3
+                    Return IsDefs.IStatusCode.DC_INITAVAIL
                 End If
             Else
                 ' fehlerhafte Infs-Datei -> behandle sie wie nicht vorhanden
-                Return 10
+                Return IsDefs.IStatusCode.DC_LOCALNA
             End If
         End Function
 
         Public Overrides Function GetPageStatus(ByRef cc As String, ByRef docno As String, ByRef kd As String, ByRef pgno As Integer) As Integer
-            Return 10
+            Return IsDefs.IStatusCode.PG_LOCALNA
         End Function
 
         Public Overrides Function GetReadyPageCount(ByRef sisid As Integer) As Integer
