@@ -217,7 +217,7 @@ Friend Class DownloadManager
         oDocEty.iFigPos = iFigS
         oDocEty.iRepPos = iRepS
         m_oEvntMng.RaiseGotDocInfo(oDocEty.cc, oDocEty.docno, oDocEty.kd, iPgCnt, iBibS, iDscS, iClmS, iFigS, iRepS)
-        m_oEvntMng.RaiseDocStatusChanged(oDocEty.cc, oDocEty.docno, oDocEty.kd, 3, 0)
+        m_oEvntMng.RaiseDocStatusChanged(oDocEty.cc, oDocEty.docno, oDocEty.kd, IsDefs.IStatusCode.DC_INITAVAIL, 0)
         'This is an Errorstate for the cache, the database is not writable!
         oCache = getCache(oDocEty.cacheId)
         If oCache Is Nothing Then Exit Sub
@@ -248,7 +248,7 @@ Friend Class DownloadManager
             updateLoadCounts()
         End If
         setPgDone(oDocEty, iPgNo)
-        m_oEvntMng.RaisePageStatusChanged(oDocEty.cc, oDocEty.docno, oDocEty.kd, iPgNo, 1, iPgCnt, arrLng, False)
+        m_oEvntMng.RaisePageStatusChanged(oDocEty.cc, oDocEty.docno, oDocEty.kd, iPgNo, IsDefs.IStatusCode.PG_AVAILABLE, iPgCnt, arrLng, False)
         m_oEvntMng.RaisePageLoaded(oDocEty, data, iPgNo)
         If data Is Nothing Then Exit Sub
         Dim oCache As ImgDwnldCache
@@ -539,7 +539,7 @@ Friend Class DownloadManager
         If oDocEty IsNot Nothing Then
             ' For target states with any of the low four bits set, other than DONE_SUCCESS,
             ' the per-loader sub data is dropped before the loaders are told.
-            If (lSetToStat And 15) > 0 And lSetToStat <> IsDefs.eLdStat.DONE_SUCCESS Then
+            If (lSetToStat And IsDefs.eLdStat.DONE_FINISHSTATS) > 0 And lSetToStat <> IsDefs.eLdStat.DONE_SUCCESS Then
                 oDocEty.dropSubData()
             End If
         End If
@@ -563,7 +563,7 @@ Friend Class DownloadManager
         If oDocEty IsNot Nothing Then
             If lSetToStat <> IsDefs.eLdStat.DONE_SUCCESS Then
                 ' Every ending other than success raises status 1001 to listeners.
-                m_oEvntMng.RaiseDocStatusChanged(oDocEty.cc, oDocEty.docno, oDocEty.kd, 1001, lLastRemove)
+                m_oEvntMng.RaiseDocStatusChanged(oDocEty.cc, oDocEty.docno, oDocEty.kd, IsDefs.IStatusCode.OS_NOTFOUND, lLastRemove)
             End If
         End If
     End Sub
