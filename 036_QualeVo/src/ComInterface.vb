@@ -533,9 +533,9 @@ Public Class ComInterface
             DorviRenGlob.dwnldManager.boostPat(sCc, sDocno, sKd, m_iChId, iPgNo)
             ' Not cached: the page is boosted and status 10 is raised. Cached: status 1 is raised,
             ' then the data.
-            m_oEvntMngr.RaisePageStatusChanged(sCc, sDocno, sKd, iPgNo, 10, 0, False, False)
+            m_oEvntMngr.RaisePageStatusChanged(sCc, sDocno, sKd, iPgNo, IsDefs.IStatusCode.PG_LOCALNA, 0, False, False)
         Else
-            m_oEvntMngr.RaisePageStatusChanged(sCc, sDocno, sKd, iPgNo, 1, 0, False, False)
+            m_oEvntMngr.RaisePageStatusChanged(sCc, sDocno, sKd, iPgNo, IsDefs.IStatusCode.PG_AVAILABLE, 0, False, False)
             m_oEvntMngr.RaiseGotPageData(sCc, sDocno, sKd, iPgNo, bData, Rot, zoom)
         End If
 
