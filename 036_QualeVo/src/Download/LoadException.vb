@@ -78,10 +78,10 @@ Friend Class LoadException
     ''' constructor, an override runs before the derived constructor body.
     ''' </summary>
     Protected Overridable Sub registerErrors()
-        registerError(New LoadError(0, ""))
-        registerError(New LoadError(1, ERR_REQUESTEDDOCNOTFOUND_DESC))
-        registerError(New LoadError(2, ERR_REQUESTEDPAGENOTFOUND_DESC))
-        registerError(New LoadError(3, ERR_REQUESTFAILED_DESC))
+        registerError(New LoadError(ERR_NONE, ""))
+        registerError(New LoadError(ERR_REQUESTEDDOCNOTFOUND, ERR_REQUESTEDDOCNOTFOUND_DESC))
+        registerError(New LoadError(ERR_REQUESTEDPAGENOTFOUND, ERR_REQUESTEDPAGENOTFOUND_DESC))
+        registerError(New LoadError(ERR_REQUESTFAILED, ERR_REQUESTFAILED_DESC))
     End Sub
     Protected Sub registerError(ByVal oErr As LoadError)
         Dim oTls As New iNavTools
