@@ -137,7 +137,7 @@ Friend Class IsCommunicator
     Dim oExSingle As IsException
     Dim oReq As Request = createRequest()
 
-    oEx = New IsException(0)
+    oEx = New IsException(IsException.ERR_NONE)
 
     ' An empty table sends nothing and raises no events. oEx keeps code 0.
     If oPats.Count = 0 Then
@@ -157,7 +157,7 @@ Friend Class IsCommunicator
       For Each oPat In oPats.Values
         oEx.pat = oPat
         If oPat.imgSrvStat = IsLoadItem.eImgSrvStat.IS_NOTAVAILABLE Then
-          oExSingle = New IsException(1, oPat)
+          oExSingle = New IsException(IsException.ERR_REQUESTEDDOCNOTFOUND, oPat)
         Else
           oExSingle = oEx
         End If
@@ -194,7 +194,7 @@ Friend Class IsCommunicator
 
     ' No response at all: every document is marked server down with code 300.
     If oRes Is Nothing Then
-      oEx = New IsException(300)
+      oEx = New IsException(IsException.IS_TIMEOUT)
       For Each oPat As IsLoadItem In oPats.Values
         oPat.imgSrvStat = IsLoadItem.eImgSrvStat.IS_SERVERDOWN
       Next
@@ -227,11 +227,11 @@ Friend Class IsCommunicator
     Dim sTxt As String = ""
 
     If oRes.moveTo("error") Is Nothing Then
-      oEx = New IsException(302)
+      oEx = New IsException(IsException.IS_OFFLINE)
     Else
       Integer.TryParse(oRes.getSubNodeValue("number"), iNo)
       sTxt = oRes.getSubNodeValue("message")
-      oEx = New IsException(301)
+      oEx = New IsException(IsException.IS_OFFLINEMESSAGE)
       oEx.param = sTxt
     End If
 

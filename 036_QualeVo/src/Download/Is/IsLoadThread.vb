@@ -32,7 +32,7 @@ Namespace Download.Is
             oTp.IsInstance.downloadFromServer(m_oPats, oExc)
 
             ' Error number 3 makes the communicator re-check the server status.
-            If oExc.num = 3 Then
+            If oExc.num = LoadException.ERR_REQUESTFAILED Then
                 oTp.IsInstance.regainServerStatus()
             End If
 
