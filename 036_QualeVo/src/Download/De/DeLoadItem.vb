@@ -225,10 +225,10 @@ Namespace Download.De
         Dim iFr, iTo As Integer
         Dim oT As IsTools
 
-        If Not oReq.wasSuccessful Then Return New DeException(3, oReq.pat, oReq.pgno)
+        If Not oReq.wasSuccessful Then Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat, oReq.pgno)
 
         Dim sData As String
-        Dim oEx As DeException = New DeException(0, oReq.pat, oReq.pgno)
+        Dim oEx As DeException = New DeException(DeException.ERR_NONE, oReq.pat, oReq.pgno)
         Dim oPg As DeLoadItemPage
         iFr = 0
         iTo = 0
@@ -267,17 +267,17 @@ Namespace Download.De
 
         Return oEx
       Catch
-        Return New DeException(3, oReq.pat, oReq.pgno)
+        Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat, oReq.pgno)
       End Try
     End Function
 
 
     Public Function readPdfResponse(ByVal oReq As DeHttpRequest) As DeException
       Try
-        If Not oReq.wasSuccessful Then Return New DeException(3, oReq.pat, oReq.pgno)
-        If oReq.recvDataBinary Is Nothing Then Return New DeException(2, oReq.pat, oReq.pgno)
+        If Not oReq.wasSuccessful Then Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat, oReq.pgno)
+        If oReq.recvDataBinary Is Nothing Then Return New DeException(DeException.ERR_REQUESTEDPAGENOTFOUND, oReq.pat, oReq.pgno)
 
-        Dim oEx As DeException = New DeException(0, oReq.pat, oReq.pgno)
+        Dim oEx As DeException = New DeException(DeException.ERR_NONE, oReq.pat, oReq.pgno)
         Dim oPat As DeLoadItem = oReq.pat
         Dim oPg As DeLoadItemPage = oPat(oReq.pgno)
         Dim oD As IxsaLix.Data.PDF.Document
@@ -302,9 +302,9 @@ Namespace Download.De
         oD = Nothing
 
         If Not bOk Then
-          oEx.num = 3
+          oEx.num = DeException.ERR_REQUESTFAILED
         ElseIf abStream Is Nothing Then
-          oEx.num = 2
+          oEx.num = DeException.ERR_REQUESTEDPAGENOTFOUND
         Else
           oPg.Data = abStream
         End If
@@ -312,17 +312,17 @@ Namespace Download.De
         Return oEx
 
       Catch
-        Return New DeException(3, oReq.pat, oReq.pgno)
+        Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat, oReq.pgno)
       End Try
     End Function
 
     Public Function readMenuResponse(ByVal oReq As DeHttpRequest) As DeException
       Try
-        If Not oReq.wasSuccessful Then Return New DeException(3, oReq.pat)
+        If Not oReq.wasSuccessful Then Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat)
 
         Dim sData As String
         Dim iBeg, iEnd, iUrlBeg, iUrlEnd, iTypBeg, iTypEnd, iHref As Integer
-        Dim oEx As DeException = New DeException(0, oReq.pat)
+        Dim oEx As DeException = New DeException(DeException.ERR_NONE, oReq.pat)
         Dim oPat As DeLoadItem = oReq.pat
         Dim sTyp As String
         Dim oT As New IsTools
@@ -337,13 +337,13 @@ Namespace Download.De
         iUrlBeg = 0
 
 
-        oEx.num = 0
+        oEx.num = DeException.ERR_NONE
 
 
         ' Only anchors between the start of funktionsNav and the next </ul> are read.
         iBeg = sData.IndexOf("<ul id=""funktionsNav"">")
         If iBeg < 0 Then
-          oEx.num = 1
+          oEx.num = DeException.ERR_REQUESTEDDOCNOTFOUND
           Return oEx
         End If
         iEnd = sData.IndexOf("</ul>", iBeg)
@@ -351,7 +351,7 @@ Namespace Download.De
         iHref = sData.IndexOf("<a href=""", iBeg)
 
         If iHref <= 0 Then
-          oEx.num = 1
+          oEx.num = DeException.ERR_REQUESTEDDOCNOTFOUND
           Return oEx
         End If
 
@@ -364,7 +364,7 @@ Namespace Download.De
           Dim sPgNo As String = oT.GetUrlParamValue(sUrl, "pdfpage")
 
           If Not IsNumeric(sPgNo) Then
-            oEx.num = 1
+            oEx.num = DeException.ERR_REQUESTEDDOCNOTFOUND
             Return oEx
           End If
 
@@ -415,18 +415,18 @@ Namespace Download.De
 
         Return oEx
       Catch
-        Return New DeException(3, oReq.pat)
+        Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat)
       End Try
     End Function
 
 
     Public Function readSearchResponse(ByVal oReq As DeHttpRequest) As DeException
       Try
-        If Not oReq.wasSuccessful Then Return New DeException(3, oReq.pat)
+        If Not oReq.wasSuccessful Then Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat)
 
         Dim sData As String
         Dim iBeg, iEnd, iSearchStart As Integer
-        Dim oEx As DeException = New DeException(0, oReq.pat)
+        Dim oEx As DeException = New DeException(DeException.ERR_NONE, oReq.pat)
         Dim oPat As DeLoadItem = oReq.pat
         Dim oT As New IsTools
 
@@ -441,7 +441,7 @@ Namespace Download.De
 
         ' A response shorter than 5000 characters is taken as a miss.
         If sData.Length < 5000 Then
-          oEx.num = 1
+          oEx.num = DeException.ERR_REQUESTEDDOCNOTFOUND
           Return oEx
         End If
 
@@ -452,7 +452,7 @@ Namespace Download.De
           iEnd = sData.IndexOf("'", iBeg)
           sBegUrl = makeCleanUrl(sData.Substring(iBeg, iEnd - iBeg))
         Else
-          oEx.num = 1
+          oEx.num = DeException.ERR_REQUESTEDDOCNOTFOUND
           Return oEx
         End If
 
@@ -489,7 +489,7 @@ Namespace Download.De
 
         Return oEx
       Catch
-        Return New DeException(3, oReq.pat)
+        Return New DeException(DeException.ERR_REQUESTFAILED, oReq.pat)
       End Try
     End Function
 

@@ -239,7 +239,7 @@ Namespace Download.De
           End If
 
         Case Else
-          oEx = New DeException(200)
+          oEx = New DeException(DeException.DE_UNDEFINEDPROCESS)
           oEx.param = oPat.depProcess.ToString
       End Select
 
