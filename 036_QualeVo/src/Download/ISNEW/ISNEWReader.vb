@@ -25,7 +25,7 @@ Public Class ISNEWReader
             opat.dscPos = xmlCtrl.ValNum("dsc")
             opat.figPos = xmlCtrl.ValNum("fig")
 
-            res.num = 0
+            res.num = Ops.OpsException.ERR_NONE
         End If
 
         Return res

@@ -106,9 +106,9 @@ Friend Class OpsLoadThread
             ' After 5 failed attempts the error is 100 if the answer text contains "SOAP ERROR",
             ' otherwise 3.
             If sRes.Contains("SOAP ERROR") Then
-                oex.num = 100
+                oex.num = OpsException.OPS_SOAPSENDERROR
             Else
-                oex.num = 3
+                oex.num = OpsException.ERR_REQUESTFAILED
             End If
             oOpsRes.oEx = oex
         End If

@@ -268,7 +268,7 @@ Friend Class OpsLoader
         ' Error 102: the page named by edocid_contained and pgno_contained is unmarked as loading
         ' in every queued item with that document id. The read-only list is always given back in
         ' Finally.
-        If oex.num = 102 Then
+        If oex.num = OpsException.OPS_WRONGDOCUMENT Then
             Dim list As IDictionary(Of String, ILoadListItem) = m_oOpsDwnld.loadData.getReadOnlyLoadList()
             Try
                 For Each oEntry As KeyValuePair(Of String, ILoadListItem) In list

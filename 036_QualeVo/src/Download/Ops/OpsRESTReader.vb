@@ -18,12 +18,12 @@ Namespace Download.Ops
             Dim doc As New XmlDocument()
             Dim exc As New OpsException
             exc.pat = opat
-            exc.num = 0
+            exc.num = OpsException.ERR_NONE
 
             Try
                 doc.LoadXml(sres)
             Catch
-                exc.num = 3
+                exc.num = OpsException.ERR_REQUESTFAILED
                 exc.param = sres
                 Return exc
             End Try
@@ -124,7 +124,7 @@ Namespace Download.Ops
             End If
 
             ' Reached when no result matched or no instance qualified.
-            exc.num = 1
+            exc.num = OpsException.ERR_REQUESTEDDOCNOTFOUND
             exc.param = opat.sCc & " " & opat.sDocNo & " " & opat.sKd
             exc.pat = opat
             Return exc

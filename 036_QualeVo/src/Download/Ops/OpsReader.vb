@@ -17,7 +17,7 @@ Friend Class OpsReader
             ElseIf sres.StartsWith("SOAP:") Then
                 Return New OpsSOAPReader().ReadDocumentInqueryResponse(sres.Substring(5), opat)
             Else
-                oex.num = 3
+                oex.num = OpsException.ERR_REQUESTFAILED
                 oex.param = sres
                 oex.pat = opat
                 Return oex

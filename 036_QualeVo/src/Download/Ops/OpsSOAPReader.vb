@@ -20,12 +20,12 @@ Friend Class OpsSOAPReader
         xdoc.XmlResolver = Nothing
         Dim oerr As New OpsException
         oerr.pat = opat
-        oerr.num = 0
+        oerr.num = OpsException.ERR_NONE
 
         Try
             xdoc.LoadXml(sres)
         Catch ex As System.Exception
-            oerr.num = 3 '-- xml
+            oerr.num = OpsException.ERR_REQUESTFAILED '-- xml
             oerr.param = sres
             Return oerr
         End Try
@@ -122,7 +122,7 @@ Friend Class OpsSOAPReader
             Next
 
         End If
-        oerr.num = 1
+        oerr.num = OpsException.ERR_REQUESTEDDOCNOTFOUND
         ' Reports the requested country, number and kind, separated by spaces.
         oerr.param = opat.sCc & " " & opat.sDocNo & " " & opat.sKd
         oerr.pat = opat
