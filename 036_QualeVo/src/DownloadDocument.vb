@@ -278,7 +278,7 @@ Friend Class DownloadDocument
         If oCache Is Nothing Then
             Return False
         Else
-            If oCache.GetPageStatus(cc, docno, kd, iPgNo) = 1 Then Return True
+            If oCache.GetPageStatus(cc, docno, kd, iPgNo) = IsDefs.IStatusCode.PG_AVAILABLE Then Return True
         End If
         Return False
     End Function

@@ -423,7 +423,7 @@ Friend Class DownloadManager
                 oRet = oDocEty
             End If
             ' Cache status 7 marks the document as fully loaded.
-            If iDocState = 7 Then
+            If iDocState = IsDefs.IStatusCode.DC_COMPLETE Then
                 oRet.setStat(IsDefs.eLdStat.DONE_SUCCESS_LOAD)
             End If
             setTimedPatBoost(oRet)

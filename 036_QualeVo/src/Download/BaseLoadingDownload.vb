@@ -451,7 +451,7 @@ Namespace Download
             Dim myCache As common.ImgDwnldCache = DorviRenGlob.getCache(oPat.relatedDoc.cacheId)
             If myCache Is Nothing Then Exit Sub
             ' Only a document status of exactly 7 counts as available.
-            If myCache.GetDocStatus(oPat.sCc, oPat.sDocNo, oPat.sKd, 0) = 7 Then
+            If myCache.GetDocStatus(oPat.sCc, oPat.sDocNo, oPat.sKd, 0) = IsDefs.IStatusCode.DC_COMPLETE Then
                 res = True
             End If
         End Sub
@@ -462,7 +462,7 @@ Namespace Download
             Dim myCache As common.ImgDwnldCache = DorviRenGlob.getCache(oPat.cacheId)
             If myCache Is Nothing Then Exit Sub
             ' Only a page status of exactly 1 counts as available.
-            If myCache.GetPageStatus(oPat.sCc, oPat.sDocNo, oPat.sKd, pgno) = 1 Then
+            If myCache.GetPageStatus(oPat.sCc, oPat.sDocNo, oPat.sKd, pgno) = IsDefs.IStatusCode.PG_AVAILABLE Then
                 res = True
             End If
         End Sub
