@@ -404,19 +404,19 @@ Friend Class IsCommunicator
     Select Case lStat
 
       Case IsLoadItemPage.ePageStatus.PS_SRV_AVAILABLE
-        Return 1
+        Return IsDefs.IStatusCode.PG_AVAILABLE
 
       Case IsLoadItemPage.ePageStatus.PS_SRV_QUERIED
-        Return 20
+        Return IsDefs.IStatusCode.PG_REQUESTED
 
       Case IsLoadItemPage.ePageStatus.PS_SRV_UNKNOWN
-        Return 0
+        Return IsDefs.IStatusCode.OS_UNKNOWN
 
       Case IsLoadItemPage.ePageStatus.PS_SRV_WORKING
-        Return 20
+        Return IsDefs.IStatusCode.PG_REQUESTED
 
       Case Else
-        Return 0
+        Return IsDefs.IStatusCode.OS_UNKNOWN
 
     End Select
 
