@@ -23,7 +23,7 @@ Namespace Download.De
 
         Public Overrides ReadOnly Property priority() As Integer
             Get
-                Return 1000
+                Return PRIO_DE
             End Get
         End Property
 

@@ -35,7 +35,7 @@ Namespace Download.Is
 
         Public Overrides ReadOnly Property priority() As Int32
             Get
-                Return 3000
+                Return PRIO_IS
             End Get
         End Property
 

@@ -26,7 +26,7 @@ Namespace Download.Ops
         End Property
         Public Overrides ReadOnly Property priority() As Integer
             Get
-                Return 4000
+                Return PRIO_OPS
             End Get
         End Property
         Protected Overrides Function createLoader() As BaseLoader
