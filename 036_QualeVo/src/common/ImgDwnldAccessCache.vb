@@ -2088,11 +2088,11 @@ Friend Class ImgDwnldAccessCache
       Dim mxp As Integer = 0
       Dim crt As Integer = 0
 
-      If pgno >= bibs And bibs > mxp Then mxp = bibs : crt = 1
-      If pgno >= dscs And dscs > mxp Then mxp = dscs : crt = 2
-      If pgno >= clms And clms > mxp Then mxp = clms : crt = 3
-      If pgno >= figs And figs > mxp Then mxp = figs : crt = 4
-      If pgno >= rep And rep > mxp Then mxp = rep : crt = 5
+      If pgno >= bibs And bibs > mxp Then mxp = bibs : crt = IsDefs.IImageTyp.PGT_BIB
+      If pgno >= dscs And dscs > mxp Then mxp = dscs : crt = IsDefs.IImageTyp.PGT_DSC
+      If pgno >= clms And clms > mxp Then mxp = clms : crt = IsDefs.IImageTyp.PGT_CLM
+      If pgno >= figs And figs > mxp Then mxp = figs : crt = IsDefs.IImageTyp.PGT_FIG
+      If pgno >= rep And rep > mxp Then mxp = rep : crt = IsDefs.IImageTyp.PGT_REP
 
       If mxp < 1 Then
         crt = 0
