@@ -144,11 +144,11 @@ Friend Class DownloadManager
             m_oLoadersIdx = Nothing
             ' Each loader's id is stored in its shared iGlobalId. Per-document sub data is
             ' looked up by these ids, as in getSubData(IsDownload.iGlobalId).
-            If oFlags.isSet(1) Then
+            If oFlags.isSet(ComInterface.eFlags.OM_PUBLIC) Then
                 Download.Ops.OpsDownload.iGlobalId = addLoader(New Download.Ops.OpsDownload(Me))
                 Download.De.DeDownload.iGlobalId = addLoader(New Download.De.DeDownload(Me))
             End If
-            If oFlags.isSet(2) Then
+            If oFlags.isSet(ComInterface.eFlags.OM_IMAGESERVER) Then
                 Download.Is.IsDownload.iGlobalId = addLoader(New Download.Is.IsDownload(Me))
                 Download.Is.Prepare.IsPrepDownload.iGlobalId = addLoader(New Download.Is.Prepare.IsPrepDownload(Me))
             End If
@@ -640,7 +640,7 @@ Friend Class DownloadManager
         Dim oDocEty As DownloadDocument
         ' With flag 4 and a page number, the page is queued as a separate single-document
         ' prepare request before the existing entry is boosted.
-        If oFlags.isSet(4) And iPgNo > 0 Then
+        If oFlags.isSet(ComInterface.eFlags.OM_AUTOLOAD) And iPgNo > 0 Then
             oDocEty = New DownloadDocument
             oDocEty.cc = sCc
             oDocEty.docno = sDocNo
