@@ -146,16 +146,12 @@ Namespace Download
         End Property
         Public ReadOnly Property Tries() As Integer
             Get
-                Dim I As Integer
-                I = m_lTries
-                Return I
+                Return m_lTries
             End Get
         End Property
         Public Property PgLoadStarted() As Boolean
             Get
-                Dim I As Boolean
-                I = m_bPgLoadStarted
-                Return I
+                Return m_bPgLoadStarted
             End Get
             Set(ByVal value As Boolean)
                 ' True records the document's current pgMax as the started count. False resets
@@ -175,9 +171,7 @@ Namespace Download
         End Property
         Public Property Saved() As Boolean
             Get
-                Dim I As Boolean
-                I = m_bSaved
-                Return I
+                Return m_bSaved
             End Get
             Set(ByVal value As Boolean)
                 m_bSaved = value
@@ -204,9 +198,7 @@ Namespace Download
         End Property
         Public Property Loading() As Boolean
             Get
-                Dim I As Boolean
-                I = m_bLoading
-                Return I
+                Return m_bLoading
             End Get
             Set(ByVal value As Boolean)
                 ' Tries rises only when Loading goes from false to true. Setting True again while
@@ -225,9 +217,7 @@ Namespace Download
         End Property
         Public Property abstPos() As Integer
             Get
-                Dim I As Integer
-                I = m_lAbstPos
-                Return I
+                Return m_lAbstPos
             End Get
             Set(ByVal Value As Integer)
                 m_lAbstPos = Value
@@ -235,9 +225,7 @@ Namespace Download
         End Property
         Public Property bibPos() As Integer
             Get
-                Dim I As Integer
-                I = m_lBibPos
-                Return I
+                Return m_lBibPos
             End Get
             Set(ByVal Value As Integer)
                 m_lBibPos = Value
@@ -245,9 +233,7 @@ Namespace Download
         End Property
         Public Property clmPos() As Integer
             Get
-                Dim I As Integer
-                I = m_lClmPos
-                Return I
+                Return m_lClmPos
             End Get
             Set(ByVal Value As Integer)
                 m_lClmPos = Value
@@ -255,9 +241,7 @@ Namespace Download
         End Property
         Public Property dscPos() As Integer
             Get
-                Dim I As Integer
-                I = m_lDscPos
-                Return I
+                Return m_lDscPos
             End Get
             Set(ByVal Value As Integer)
                 m_lDscPos = Value
@@ -265,9 +249,7 @@ Namespace Download
         End Property
         Public Property figPos() As Integer
             Get
-                Dim I As Integer
-                I = m_lFigPos
-                Return I
+                Return m_lFigPos
             End Get
             Set(ByVal Value As Integer)
                 m_lFigPos = Value
@@ -275,9 +257,7 @@ Namespace Download
         End Property
         Public Property repPos() As Integer
             Get
-                Dim I As Integer
-                I = m_lRepPos
-                Return I
+                Return m_lRepPos
             End Get
             Set(ByVal Value As Integer)
                 m_lRepPos = Value
@@ -326,50 +306,38 @@ Namespace Download
         ''' </summary>
         Public ReadOnly Property eCc() As String
             Get
-                Dim I As String
                 convertNumbers()
-                I = m_seCc
-                Return I
+                Return m_seCc
             End Get
         End Property
         Public ReadOnly Property eDocNo() As String
             Get
-                Dim I As String
                 convertNumbers()
-                I = m_seDocNo
-                Return I
+                Return m_seDocNo
             End Get
         End Property
         Public ReadOnly Property eKd() As String
             Get
-                Dim I As String
                 convertNumbers()
-                I = m_seKd
-                Return I
+                Return m_seKd
             End Get
         End Property
         Public ReadOnly Property eiCc() As String
             Get
-                Dim I As String
                 convertNumbers()
-                I = m_seiCc
-                Return I
+                Return m_seiCc
             End Get
         End Property
         Public ReadOnly Property eiDocNo() As String
             Get
-                Dim I As String
                 convertNumbers()
-                I = m_seiDocNo
-                Return I
+                Return m_seiDocNo
             End Get
         End Property
         Public ReadOnly Property eiKd() As String
             Get
-                Dim I As String
                 convertNumbers()
-                I = m_seiKd
-                Return I
+                Return m_seiKd
             End Get
         End Property
 
@@ -434,9 +402,7 @@ Namespace Download
         End Property
         Public Property pgCnt() As Integer
             Get
-                Dim I As Integer
-                I = m_lpgcnt
-                Return I
+                Return m_lpgcnt
             End Get
             Set(ByVal Value As Integer)
                 m_lpgcnt = Value
@@ -553,9 +519,7 @@ Namespace Download
 
         Public Property Done() As Boolean
             Get
-                Dim I As Boolean
-                I = m_bDone
-                Return I
+                Return m_bDone
             End Get
             Set(ByVal Value As Boolean)
                 m_bDone = Value
@@ -594,16 +558,12 @@ Namespace Download
         End Property
         Public ReadOnly Property Tries() As Integer
             Get
-                Dim I As Integer
-                I = m_lTries
-                Return I
+                Return m_lTries
             End Get
         End Property
         Public Property Saved() As Boolean
             Get
-                Dim I As Boolean
-                I = m_bSaved
-                Return I
+                Return m_bSaved
             End Get
             Set(ByVal value As Boolean)
                 m_bSaved = value
@@ -618,9 +578,7 @@ Namespace Download
         End Property
         Public Property Loading() As Boolean
             Get
-                Dim I As Boolean
-                I = m_bLoading
-                Return I
+                Return m_bLoading
             End Get
             Set(ByVal Value As Boolean)
                 If Value = True And m_bLoading = False Then
@@ -635,9 +593,7 @@ Namespace Download
         End Property
         Public Property pgNo() As Integer
             Get
-                Dim I As Integer
-                I = m_iPgNo
-                Return I
+                Return m_iPgNo
             End Get
             Set(ByVal Value As Integer)
                 m_iPgNo = Value

@@ -20,9 +20,7 @@ Namespace Download
 
         Public Property inqDone() As Boolean
             Get
-                Dim I As Boolean
-                I = m_bInqDone
-                Return I
+                Return m_bInqDone
             End Get
             Set(ByVal Value As Boolean)
                 m_bInqDone = Value

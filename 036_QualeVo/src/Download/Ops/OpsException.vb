@@ -36,9 +36,7 @@ Namespace Download.Ops
         End Sub
         Public Property errType() As String
             Get
-                Dim I As String
-                I = m_sOpsType
-                Return I
+                Return m_sOpsType
             End Get
             Set(ByVal Value As String)
                 ' Changing the type clears m_bWasReported, so the changed error is reported again.
