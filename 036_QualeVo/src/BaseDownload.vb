@@ -77,8 +77,7 @@ Friend MustInherit Class BaseDownload
         Get
             Dim oTools As New iNavTools
             oTools.ThrowException("loaderName has to be shadowed")
-            Dim retVal As String = ""
-            Return retVal
+            Return ""
         End Get
     End Property
     Public ReadOnly Property loadData() As Download.LoadData
