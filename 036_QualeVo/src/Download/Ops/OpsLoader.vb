@@ -340,7 +340,6 @@ Friend Class OpsLoader
 
     ' fül den document-inquiry request aus dem pat die daten ein
     Private Function InputPatentInfo(ByRef query As String, ByRef opat As OpsLoadItem, Optional ByRef iPgNo As Integer = 0) As String
-        Dim res As String
         Dim sOutStr As String = query
 
         sOutStr = Replace(sOutStr, REPLACE_DCC, opat.dCc)
@@ -359,8 +358,7 @@ Friend Class OpsLoader
         sOutStr = Replace(sOutStr, REPLACE_FORMAT, opat.eFormat)
 
         sOutStr = Replace(sOutStr, REPLACE_PGNO, CStr(iPgNo))
-        res = sOutStr
-        Return res
+        Return sOutStr
     End Function
 
     Private Sub m_oDocRtvThreadPool_RequestReturn(ByRef oRsp As _
