@@ -77,9 +77,7 @@ Friend Class DictWrap : Inherits Dictionary(Of String, ILoadListItem)
         End While
     End Sub
     Private Function mustSuspend() As Boolean
-        Dim bRet As Boolean
-        bRet = m_bSuspendWrite
-        Return bRet
+        Return m_bSuspendWrite
     End Function
     Public Shadows Function Remove(ByVal key As String) As Boolean
         Dim bRet As Boolean
