@@ -68,11 +68,9 @@ L0:
 
 
   Public Function SetTopMostWindow(ByRef mainWnd As Integer, ByRef topWnd As Integer) As Integer
-    Dim r As Integer
     ' FLAGS holds SWP_NOMOVE and SWP_NOSIZE, so the zero position and size are ignored and only
     ' the Z order changes, for example with HWND_TOPMOST as topWnd.
-    r = SetWindowPos(mainWnd, topWnd, 0, 0, 0, 0, FLAGS)
-    Return r
+    Return SetWindowPos(mainWnd, topWnd, 0, 0, 0, 0, FLAGS)
   End Function
 
   Public Function ContainsData(ByRef data() As Byte) As Boolean
