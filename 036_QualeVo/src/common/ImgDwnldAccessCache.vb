@@ -321,8 +321,7 @@ Friend Class ImgDwnldAccessCache
   'sonst nicht benutzt und sonst wegwarnen
   Public Property dfid() As Integer
     Get
-      Dim iDfid As Integer = m_DfId
-      Return iDfid
+      Return m_DfId
     End Get
     Set(ByVal Value As Integer)
       ' Setting dfid marks this instance as a data file, so InitializeCache skips the control-file
@@ -336,11 +335,9 @@ Friend Class ImgDwnldAccessCache
   Public ReadOnly Property relPath() As String
     Get
       Dim oFl As New FileTools()
-      Dim sp As String
       ' Stored in the path column of datainfo_5 and joined again with the control file folder in
       ' ReadDatafiles.
-      sp = "\" & oFl.GetFileName(m_DbFile)
-      Return sp
+      Return "\" & oFl.GetFileName(m_DbFile)
     End Get
   End Property
   ''' <summary>
