@@ -158,7 +158,6 @@ Public Class sipLeadTools
 
         Dim oInfo As CodecsImageInfo = New CodecsImageInfo()
         Dim oImg As RasterImage
-        Dim oRes As Byte()
 
         oInfo = GetImageInfo(bData)
 
@@ -178,8 +177,7 @@ Public Class sipLeadTools
         oImg = RotateUpright(oImg)
 
         ' Image abspeichern
-        oRes = saveImage(oImg, CType(29, RasterImageFormat), 1)
-        Return oRes
+        Return saveImage(oImg, CType(29, RasterImageFormat), 1)
 
     End Function
 
