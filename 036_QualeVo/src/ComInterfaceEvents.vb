@@ -78,14 +78,10 @@ Friend Class ComInterfaceEvents : Inherits common.BasicImageEvents
 
     Public Function isInRaise(ByVal sCc As String, ByVal sDocNo As String, ByVal sKd As String) As Boolean
 
-        Dim bRet As Boolean
-
         ' This key must equal what getUniqueKey returns for the same cc, docno and kd in
         ' addToRaise, or registered documents are never found.
-        bRet = m_oToRaise.Contains(DownloadDocument.buildUniqueKey(sCc, sDocNo,
+        Return m_oToRaise.Contains(DownloadDocument.buildUniqueKey(sCc, sDocNo,
                                                                    sKd, 0))
-
-        Return bRet
 
     End Function
 
