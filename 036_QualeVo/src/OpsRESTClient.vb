@@ -192,9 +192,8 @@ Public Class OpsRESTClient
             Dim lRspSize As Long = oRsp.ContentLength
             Dim s As Stream = oRsp.GetResponseStream()
             Dim r As New BinaryReader(s)
-            Dim bret As Byte() = r.ReadBytes(Convert.ToInt32(lRspSize))
 
-            Return bret
+            Return r.ReadBytes(Convert.ToInt32(lRspSize))
         Catch ex As Exception
             Return New Byte() {}
         End Try
