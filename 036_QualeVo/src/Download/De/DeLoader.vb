@@ -89,7 +89,7 @@ Namespace Download.De
     ''' </summary>
     Private Function getRequestFor(ByVal oPat As DeLoadItem) As DeHttpRequest
       Dim oRet As New DeHttpRequest
-      Dim oIsT As iNavTools
+      Dim oTools As iNavTools
 
       oRet.pat = oPat
 
@@ -98,8 +98,8 @@ Namespace Download.De
           oRet.reqTyp = DeHttpRequest.eDeReqTyp.RT_SEARCH
         Case DeLoadItem.eDepInqProcess.DP_MENUFIRST
         Case DeLoadItem.eDepInqProcess.DP_END
-          oIsT = New iNavTools()
-          oIsT.ThrowException("should never be here!")
+          oTools = New iNavTools()
+          oTools.ThrowException("should never be here!")
       End Select
 
       Return oRet
@@ -108,7 +108,7 @@ Namespace Download.De
     Private Function getRequestFor(ByVal oPat As DeLoadItem, ByVal iPgNo As Integer) As DeHttpRequest
       Dim oRet As New DeHttpRequest
       Dim oPg As DeLoadItemPage
-      Dim oIsT As iNavTools
+      Dim oTools As iNavTools
 
       oPg = oPat(iPgNo)
 
@@ -132,8 +132,8 @@ Namespace Download.De
         Case DeLoadItemPage.eDepRetProcess.DP_PDF
           oRet.reqTyp = DeHttpRequest.eDeReqTyp.RT_PDF
         Case DeLoadItemPage.eDepRetProcess.DP_END
-          oIsT = New iNavTools()
-          oIsT.ThrowException("should never be here!")
+          oTools = New iNavTools()
+          oTools.ThrowException("should never be here!")
       End Select
 
       Return oRet
