@@ -1288,19 +1288,19 @@ Friend Class ImgDwnldAccessCache
   End Function
 
   Private Function createTmpTable(ByVal sCrtSql As String) As String
-    Dim sTbb As String
+    Dim sTmpTable As String
     Dim sCrtComp As String
 
     ' Names run from tmp_docs0 to tmp_docs10000. A failed create, e.g. on a name already taken,
     ' draws a new name and tries again.
-    sTbb = "tmp_docs" & Convert.ToString(Convert.ToUInt32((Rnd() * 10000)))
-    sCrtComp = sCrtSql.Replace("#TABLE#", sTbb)
+    sTmpTable = "tmp_docs" & Convert.ToString(Convert.ToUInt32((Rnd() * 10000)))
+    sCrtComp = sCrtSql.Replace("#TABLE#", sTmpTable)
     While Not tryExecute(sCrtComp)
       ' Again sinle connection, do not risk multiple tries.
-      sTbb = "tmp_docs" & Convert.ToString(Convert.ToUInt32((Rnd() * 10000)))
-      sCrtComp = sCrtSql.Replace("#TABLE#", sTbb)
+      sTmpTable = "tmp_docs" & Convert.ToString(Convert.ToUInt32((Rnd() * 10000)))
+      sCrtComp = sCrtSql.Replace("#TABLE#", sTmpTable)
     End While
-    Return sTbb
+    Return sTmpTable
   End Function
   Private Function tryExecute(ByVal sSql As String) As Boolean
     Try
@@ -1316,16 +1316,16 @@ Friend Class ImgDwnldAccessCache
     ' insert temporary, write statistic
     '
     Dim sSel As String
-    Dim sTbc As String
+    Dim sTmpTable As String
     '
     ' Next line returns a "tmp_docs..." table
     '
-    sTbc = createTmpTable("create table #TABLE# ( cc char(2), docno char(20), kd char(2) )")
+    sTmpTable = createTmpTable("create table #TABLE# ( cc char(2), docno char(20), kd char(2) )")
     For Each doc As BasicPatentDocument In oDocs.Values
-      sSel = "insert into " & sTbc & " values('" & sqlStr(doc.cc) & "', '" & sqlStr(doc.docno) & "', '" & sqlStr(doc.kd) & "')"
+      sSel = "insert into " & sTmpTable & " values('" & sqlStr(doc.cc) & "', '" & sqlStr(doc.docno) & "', '" & sqlStr(doc.kd) & "')"
       m_oDb.Execute(sSel)
     Next
-    Return sTbc
+    Return sTmpTable
   End Function
   ''' <summary>
   ''' Matches the batch against sisdocrel_5 through a temporary table. Rows come ordered by dfid, so
