@@ -105,7 +105,7 @@ Public Class OpsSOAPClient
             If byState = 0 Then
 
                 ' If TIFF, end at ".tiff>"
-                sRspTxt = sRspTxt & Convert.ToChar(Convert.ToByte(b(i)))
+                sRspTxt = sRspTxt & Convert.ToChar(b(i))
                 If sRspTxt.EndsWith(".tiff>") Then
 
                     ' Find start of binary content
