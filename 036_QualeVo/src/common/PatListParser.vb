@@ -566,7 +566,7 @@ Namespace common
                 Else
                     ' Numbers of 4 digits or fewer get "2000" plus the number widened to 5 by
                     ' ExtendString.
-                    sDocNumber = String.Format("2000{0}", oTools.ExtendString(sDocNumber.ToString, 5, "0", False))
+                    sDocNumber = String.Format("2000{0}", oTools.ExtendString(sDocNumber, 5, "0", False))
                 End If
             End If
 
