@@ -172,11 +172,11 @@ Namespace common.SipClientCommunicator
         Return Nothing
       End If
 
-      Dim oResp As String
+      Dim sResp As String
       Dim oHTTPRqs As New CcHttpRequest(m_sUrl)
-      oResp = oHTTPRqs.sendPost(oRequest.xmlSource)
+      sResp = oHTTPRqs.sendPost(oRequest.xmlSource)
       If oHTTPRqs.successful = True Then
-        Return New Response(oResp)
+        Return New Response(sResp)
       Else
         Return Nothing
       End If
