@@ -87,28 +87,28 @@ Friend Class OpsSOAPReader
                             Dim nDocSec As XmlNode
                             Dim nPage As XmlNode
                             Dim sName As String
-                            Dim sPgNo As Integer
+                            Dim iPgNo As Integer
                             For Each nDocSec In nIns.SelectNodes("document-section")
                                 nPage = GetAttribute(nDocSec, "start-page")
                                 ' A missing or non-numeric start page is stored as -1.
-                                sPgNo = GetNodeValueinteger(nPage, -1)
+                                iPgNo = GetNodeValueinteger(nPage, -1)
                                 nPage = GetAttribute(nDocSec, "name")
                                 sName = GetNodeValueString(nPage, "")
                                 ' A repeated section name overwrites the earlier page, and unknown
                                 ' names change nothing.
                                 Select Case sName
                                     Case "ABSTRACT"
-                                        opat.abstPos = sPgNo
+                                        opat.abstPos = iPgNo
                                     Case "BIBLIOGRAPHY"
-                                        opat.bibPos = sPgNo
+                                        opat.bibPos = iPgNo
                                     Case "CLAIMS"
-                                        opat.clmPos = sPgNo
+                                        opat.clmPos = iPgNo
                                     Case "DESCRIPTION"
-                                        opat.dscPos = sPgNo
+                                        opat.dscPos = iPgNo
                                     Case "DRAWINGS"
-                                        opat.figPos = sPgNo
+                                        opat.figPos = iPgNo
                                     Case "SEARCH_REPORT"
-                                        opat.repPos = sPgNo
+                                        opat.repPos = iPgNo
                                     Case Else
                                         opat.repPos = opat.repPos
                                 End Select
