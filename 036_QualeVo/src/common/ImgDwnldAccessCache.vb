@@ -1351,17 +1351,17 @@ Friend Class ImgDwnldAccessCache
 
       '#########
       ' build cc/ddocno/kd para
-      Dim oSel As String
+      Dim sSel As String
       Dim rs As RecordSet
       Dim tmpTb As String
 
       tmpTb = createTempDoclst(oDocs)
 
       ' Query to retrieve linked database information
-      oSel = String.Format("SELECT sisdocrel_5.SisId, sisdocrel_5.dfid, sisdocrel_5.CC, sisdocrel_5.Docno, sisdocrel_5.Kd FROM sisdocrel_5 INNER JOIN {0} ON (sisdocrel_5.Kd = {0}.kd) AND (sisdocrel_5.Docno = {0}.docno) AND (sisdocrel_5.CC = {0}.cc) order by dfid", tmpTb)
+      sSel = String.Format("SELECT sisdocrel_5.SisId, sisdocrel_5.dfid, sisdocrel_5.CC, sisdocrel_5.Docno, sisdocrel_5.Kd FROM sisdocrel_5 INNER JOIN {0} ON (sisdocrel_5.Kd = {0}.kd) AND (sisdocrel_5.Docno = {0}.docno) AND (sisdocrel_5.CC = {0}.cc) order by dfid", tmpTb)
 
       ' ###open rs order by dfid
-      rs = m_oDb.GetRecordSet(oSel)
+      rs = m_oDb.GetRecordSet(sSel)
       If Not rs.HasRows Then
         ' oooops
         rs.Close()
@@ -1424,11 +1424,11 @@ Friend Class ImgDwnldAccessCache
         sWSinIds &= iCrtAll.ToString
       Next
 
-      oSel = "delete from docinfo_5 where sisid in (" & sWSinIds & ")"
-      m_oDb.Execute(oSel, iDelAll)
+      sSel = "delete from docinfo_5 where sisid in (" & sWSinIds & ")"
+      m_oDb.Execute(sSel, iDelAll)
 
-      oSel = "delete from sisdocrel_5 where sisid in (" & sWSinIds & ")"
-      m_oDb.Execute(oSel)
+      sSel = "delete from sisdocrel_5 where sisid in (" & sWSinIds & ")"
+      m_oDb.Execute(sSel)
       ' A lookup with dontcreate clears the one-entry memo of GetDfOf.
       Dim iMemoSis As Integer
       GetDfOf("", "", "", iMemoSis, True)
