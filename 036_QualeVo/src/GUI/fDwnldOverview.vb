@@ -224,9 +224,9 @@ Partial Friend Class fDwnldOverview
     End Sub
 
     Private Sub ToolStripButtonExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonExit.Click
-        Dim oDiscardExit As Boolean
+        Dim bDiscardExit As Boolean
         ' The returned flag is ignored here, unlike in FormClosing.
-        guiEvents.RaiseRequestExit(oDiscardExit)
+        guiEvents.RaiseRequestExit(bDiscardExit)
     End Sub
 
     Private Sub menStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menStop.Click
@@ -239,10 +239,10 @@ Partial Friend Class fDwnldOverview
     End Sub
 
     Private Sub fDwnldOverview_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        Dim oDiscardExit As Boolean
-        guiEvents.RaiseRequestExit(oDiscardExit)
-        ' A True left in oDiscardExit by the exit request keeps the window open.
-        e.Cancel = oDiscardExit
+        Dim bDiscardExit As Boolean
+        guiEvents.RaiseRequestExit(bDiscardExit)
+        ' A True left in bDiscardExit by the exit request keeps the window open.
+        e.Cancel = bDiscardExit
     End Sub
 
     Private Sub menRetryFailed_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menRetryFailed.Click
