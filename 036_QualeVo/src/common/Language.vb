@@ -24,20 +24,20 @@ Public Class Language
   End Sub
 
   Public Shared Function getTxt(ByVal lId As Integer) As String
-    Static lDebugFlag As Boolean = False
+    Static bInRetry As Boolean = False
     ' Without a language object, the numeric id is returned in place of the text.
     If LanguageObject Is Nothing Then Return lId.ToString()
     Try
       getTxt = LanguageObject.GetTxt(lId)
     Catch e As Exception
       ' After a failed lookup, the language object is dropped, fetched again once and the lookup
-      ' retried. lDebugFlag stops the retry from recursing, so a second failure returns the id as
+      ' retried. bInRetry stops the retry from recursing, so a second failure returns the id as
       ' text.
-      If lDebugFlag = False Then
-        lDebugFlag = True
+      If bInRetry = False Then
+        bInRetry = True
         initLg(gsLastLg, True)
         getTxt = Language.getTxt(lId)
-        lDebugFlag = False
+        bInRetry = False
       Else
         getTxt = lId.ToString()
       End If
