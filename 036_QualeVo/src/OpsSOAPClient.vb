@@ -60,8 +60,8 @@ Public Class OpsSOAPClient
             .Replace("</ops:", "</").Replace("xmlns:", "")
             Return True
         Catch ex As System.Exception
-            Dim vn As New iNavTools
-            vn.WriteLog("SOAP_Inquiry: " & ex.Message)
+            Dim oTools As New iNavTools
+            oTools.WriteLog("SOAP_Inquiry: " & ex.Message)
             outText = ""
             Return False
         End Try
