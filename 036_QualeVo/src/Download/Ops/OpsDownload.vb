@@ -10,9 +10,9 @@ Namespace Download.Ops
             ' Statuses used by the base class for unhandled, loading and done documents of this
             ' loader.
             MyBase.New(oDM, IsDefs.eLdStat.UNHANDLED, IsDefs.eLdStat.LOADING_OPS, IsDefs.eLdStat.DONE_OPS)
-            Dim f As New IsTools
+            Dim oTools As New IsTools
             ' Clears the log each time a download object is constructed.
-            f.ClearLog()
+            oTools.ClearLog()
         End Sub
 
         Public Overrides Sub Close()
