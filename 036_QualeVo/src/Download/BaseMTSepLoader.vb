@@ -204,7 +204,7 @@ Namespace Download
             Dim oFstAvailPage As LoadItemPage = Nothing
             Dim iPg As Integer
             Dim oPage As LoadItemPage
-            Dim nt As New iNavTools
+            Dim oTools As New iNavTools
             Dim oSelPat As LoadItemSep = Nothing
             Dim oSelPage As LoadItemPage = Nothing
             Dim lstPats As IDictionary(Of String, ILoadListItem) = m_oDwnld.loadData.getReadOnlyLoadList
@@ -219,7 +219,7 @@ Namespace Download
                     If oPat Is Nothing Then
                         If aOldPids Is Nothing Then aOldPids = New List(Of String)
                         aOldPids.Add(p.Key)
-                        nt.LogStack("GetNextRtvPat: oPat is nothing!")
+                        oTools.LogStack("GetNextRtvPat: oPat is nothing!")
                     Else
                         If oPat.inqDone = True And oPat.Loading = False Then
                             For iPg = 1 To oPat.pgCnt
