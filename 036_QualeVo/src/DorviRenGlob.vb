@@ -57,15 +57,15 @@ Module DorviRenGlob
                     ' Network options are read first. User options are read only when the network
                     ' options do not enable the new image server, so an enabling network setting
                     ' wins.
-                    Dim vt As SipServerComm.ServerOptions = New SipServerComm.ServerNetworkOptions(UserId)
-                    If vt.ValBool("UseNewImageServer") Then
-                        mUseNewImageServer = vt.ValBool("UseNewImageServer")
-                        mNewImageServerURL = vt.ValStr("PatDownloadURL")
+                    Dim oOptions As SipServerComm.ServerOptions = New SipServerComm.ServerNetworkOptions(UserId)
+                    If oOptions.ValBool("UseNewImageServer") Then
+                        mUseNewImageServer = oOptions.ValBool("UseNewImageServer")
+                        mNewImageServerURL = oOptions.ValStr("PatDownloadURL")
                     Else
-                        vt = New SipServerComm.ServerUserOptions(UserId)
-                        If vt.ValBool("UseNewImageServer") Then
-                            mUseNewImageServer = vt.ValBool("UseNewImageServer")
-                            mNewImageServerURL = vt.ValStr("PatDownloadURL")
+                        oOptions = New SipServerComm.ServerUserOptions(UserId)
+                        If oOptions.ValBool("UseNewImageServer") Then
+                            mUseNewImageServer = oOptions.ValBool("UseNewImageServer")
+                            mNewImageServerURL = oOptions.ValStr("PatDownloadURL")
                         Else
                             mUseNewImageServer = False
                         End If
