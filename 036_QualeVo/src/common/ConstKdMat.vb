@@ -34,14 +34,13 @@ Public Class ConstKdMat
     ''' </summary>
     Public ReadOnly Property oKdMat() As Dictionary(Of String, List(Of String))
         Get
-            Dim m_mutex As Mutex = m_oFillMutex
             ' This test runs without the mutex, so every read after the first fill returns
             ' straight away without waiting.
             If Not m_bFilled Then
                 ' A Mutex belongs to the thread that acquired it. WaitOne and ReleaseMutex must
                 ' run on the same thread with nothing in between that could switch threads,
                 ' because releasing from another thread throws.
-                m_mutex.WaitOne()
+                m_oFillMutex.WaitOne()
                 ' Tested again under the mutex. A caller that was blocked in WaitOne while another
                 ' caller filled the table finds the flag True here and does not rebuild it.
                 If Not m_bFilled Then
@@ -50,7 +49,7 @@ Public Class ConstKdMat
                     ' still being built.
                     m_bFilled = True
                 End If
-                m_mutex.ReleaseMutex()
+                m_oFillMutex.ReleaseMutex()
             End If
             ' This is the shared dictionary itself, not a copy. Adding, removing or changing
             ' entries through it changes the table for every instance and every later call.
