@@ -283,29 +283,29 @@ Friend Class DownloadManager
     End Sub
 
     Public Sub notifyIsWentOnline()
-        Dim oLodLst As IDictionary(Of String, ILoadListItem)
+        Dim oLoadLst As IDictionary(Of String, ILoadListItem)
         Dim oEnum As IEnumerator(Of KeyValuePair(Of String, ILoadListItem))
         Dim oItm As KeyValuePair(Of String, ILoadListItem)
-        Dim oItmLst As DownloadDocument
+        Dim oDocEty As DownloadDocument
         Dim oIsItm As IsLoadItem
-        oLodLst = loadData.getReadOnlyLoadList()
-        oEnum = oLodLst.GetEnumerator
+        oLoadLst = loadData.getReadOnlyLoadList()
+        oEnum = oLoadLst.GetEnumerator
         While oEnum.MoveNext
             oItm = oEnum.Current
-            oItmLst = oItm.Value
+            oDocEty = oItm.Value
             ' Items prepared while the image server was down go back to unknown and lose
             ' DONE_IS_PREP, so they are prepared again on the next loader pass.
-            If oItmLst.isSetStat(IsDefs.eLdStat.DONE_IS_PREP) Then
-                oIsItm = oItmLst.getSubData(Download.Is.IsDownload.iGlobalId)
+            If oDocEty.isSetStat(IsDefs.eLdStat.DONE_IS_PREP) Then
+                oIsItm = oDocEty.getSubData(Download.Is.IsDownload.iGlobalId)
                 If oIsItm IsNot Nothing Then
                     If oIsItm.imgSrvStat = IsLoadItem.eImgSrvStat.IS_SERVERDOWN Then
                         oIsItm.imgSrvStat = IsLoadItem.eImgSrvStat.IS_UNKNOWN
-                        oItmLst.unsetStat(IsDefs.eLdStat.DONE_IS_PREP)
+                        oDocEty.unsetStat(IsDefs.eLdStat.DONE_IS_PREP)
                     End If
                 End If
             End If
         End While
-        loadData.ungetReadOnlyLoadList(oLodLst)
+        loadData.ungetReadOnlyLoadList(oLoadLst)
     End Sub
     Public Overrides Function startDownload(ByRef iDwnldLst As IDictionary(Of String, Download.ILoadListItem), ByRef dwnldGui As GUI.GuiInterface) As Boolean
         gIsWorking = True
