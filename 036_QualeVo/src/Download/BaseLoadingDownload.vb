@@ -320,10 +320,10 @@ Namespace Download
             ' The field is cleared before Close, so the closing loader is no longer reachable
             ' through m_oLoader.
             If m_oLoader Is Nothing Then Exit Sub
-            Dim fb As BaseLoader = m_oLoader
+            Dim oLoader As BaseLoader = m_oLoader
             m_oLoader = Nothing
-            If fb Is Nothing = False Then fb.Close()
-            fb = Nothing
+            If oLoader Is Nothing = False Then oLoader.Close()
+            oLoader = Nothing
         End Sub
         Protected ReadOnly Property getLoader() As BaseLoader
             Get
