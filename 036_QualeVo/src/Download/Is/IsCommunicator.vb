@@ -218,10 +218,10 @@ Friend Class IsCommunicator
                            ByRef oEx As IsException)
 
     Static bShown As Boolean = False
-    ' Static, so l keeps the last error number across calls and a box shows only when the number
+    ' Static, so iLastNo keeps the last error number across calls and a box shows only when the number
     ' changes. A number of 0, also used when it is missing or not numeric, shows no box unless the
     ' last shown number was different.
-    Static l As Integer = 0
+    Static iLastNo As Integer = 0
 
     Dim iNo As Integer = 0
     Dim sTxt As String = ""
@@ -235,8 +235,8 @@ Friend Class IsCommunicator
       oEx.param = sTxt
     End If
 
-    If iNo <> l Then
-      l = iNo
+    If iNo <> iLastNo Then
+      iLastNo = iNo
         MBox(oEx.Message, MessageBox.SipmboxStyle.vbInformation, "", "", 0, 0)
     End If
 
