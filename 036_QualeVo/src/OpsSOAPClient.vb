@@ -197,7 +197,7 @@ Public Class OpsSOAPClient
     Private Function getRequestXML(ByVal act As Action, ByVal cc As String, ByVal docNo As String, ByVal kd As String, _
       ByVal eDocNo As String, ByVal eSystem As String, ByVal eFormat As String, ByVal pageNo As Integer) As String
         Dim sRet As String = ""
-        Dim sX As String = ""
+        Dim sBody As String = ""
 
         sRet = sRet & "<soapenv:Envelope"
         sRet = sRet & " xmlns:soapenv = 'http://schemas.xmlsoap.org/soap/envelope/'"
@@ -207,29 +207,29 @@ Public Class OpsSOAPClient
         sRet = sRet & "<soapenv:Body>"
         If act = Action.Inquiry Then
 
-            sX = OpsSOAPConstants.OPS_SOAP_DOCINQUERY
+            sBody = OpsSOAPConstants.OPS_SOAP_DOCINQUERY
 
         ElseIf act = Action.Retrieval Then
 
-            sX = OpsSOAPConstants.OPS_SOAP_DOCRETRIEVAL
+            sBody = OpsSOAPConstants.OPS_SOAP_DOCRETRIEVAL
 
         End If
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_DCC, cc)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_DDOCNO, docNo)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_DKD, kd)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_ECC, cc)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_EDOCNO, docNo)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_EKD, kd)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_DCC, cc)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_DDOCNO, docNo)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_DKD, kd)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_ECC, cc)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_EDOCNO, docNo)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_EKD, kd)
 
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_EICC, cc)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_EIDOCNO, docNo)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_EIKD, kd)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_EDOCID, eDocNo)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_ESYSTEM, eSystem)
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_FORMAT, eFormat)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_EICC, cc)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_EIDOCNO, docNo)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_EIKD, kd)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_EDOCID, eDocNo)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_ESYSTEM, eSystem)
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_FORMAT, eFormat)
 
-        sX = Replace(sX, OpsSOAPConstants.REPLACE_PGNO, pageNo.ToString)
-        sRet = sRet & sX
+        sBody = Replace(sBody, OpsSOAPConstants.REPLACE_PGNO, pageNo.ToString)
+        sRet = sRet & sBody
         sRet = sRet & "</soapenv:Body>"
         sRet = sRet & "</soapenv:Envelope>"
 
