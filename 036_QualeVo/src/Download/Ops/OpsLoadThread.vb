@@ -78,8 +78,8 @@ Friend Class OpsLoadThread
                     End If
                 End If
             Catch ex
-                Dim ms As New iNavTools
-                ms.WriteLog("Download failed: " & m_oOpsReq.CC & " " & m_oOpsReq.oPat.eiDocNo & " " & m_oOpsReq.KD)
+                Dim oTools As New iNavTools
+                oTools.WriteLog("Download failed: " & m_oOpsReq.CC & " " & m_oOpsReq.oPat.eiDocNo & " " & m_oOpsReq.KD)
                 tries = tries + 1
                 iStatus = -1000
             End Try
