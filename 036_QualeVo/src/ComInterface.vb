@@ -470,7 +470,7 @@ Public Class ComInterface
     '- @since imgUCTIDL-45: 20080721 0.12
     '- Tell the downlaod manager to download the page image if not available
     Public Function setPageInfo(ByVal sCc As String, ByVal sDocno As String, ByVal sKd As String, ByVal iPgNo As Integer, ByVal lRot As Integer, ByVal lZoom As Integer) As Boolean
-        Dim oImg As IsTools = New IsTools
+        Dim oTools As IsTools = New IsTools
         Dim bData() As Byte = Nothing
         Dim lTyp As Integer
         Dim newRot As Integer
