@@ -168,7 +168,7 @@ Friend Class DownloadDocument
 
     Public Property boost() As Integer Implements Download.ILoadListItem.boost
         Get
-            Dim iBoost As Integer = m_lBoost : Return iBoost
+            Return m_lBoost
         End Get
         Set(ByVal value As Integer)
             m_lBoost = value
