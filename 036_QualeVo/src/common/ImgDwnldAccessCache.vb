@@ -755,7 +755,7 @@ Friend Class ImgDwnldAccessCache
       ' One-entry memo per instance, keyed by the full select text. Only lookups that returned a
       ' file are kept. dontcreate calls clear the memo, so they always read the database.
       Static oldSelect As String
-      Static iOdlsisid As Integer
+      Static iOldSisid As Integer
       Static oldDf As ImgDwnldAccessCache
 
       If Not PrepareConnection(False) Then Return Nothing
@@ -771,11 +771,11 @@ Friend Class ImgDwnldAccessCache
       Dim selectStr As String = sel
       If dontcreate Then
         oldSelect = ""
-        iOdlsisid = 0
+        iOldSisid = 0
         oldDf = Nothing
       End If
       If oldSelect = selectStr Then
-        sisid = iOdlsisid
+        sisid = iOldSisid
         Return oldDf
       End If
 
@@ -882,7 +882,7 @@ Friend Class ImgDwnldAccessCache
 
       If oDf IsNot Nothing Then
         oldSelect = selectStr
-        iOdlsisid = sisid
+        iOldSisid = sisid
         oldDf = oDf
       End If
 
