@@ -20,19 +20,19 @@ Public Class NodeIconIndex
                 iconImgIdx = Me.AssignIconIndex
             Else
                 ' So much for the character of the image
-                If CType(mNode, PublicSegmentNode).IsStandard = True And CType(mNode, PublicSegmentNode).IsObservated = True And CType(mNode, PublicSegmentNode).HasSearch = True Then
+                If mNode.IsStandard = True And mNode.IsObservated = True And mNode.HasSearch = True Then
                     iconImgIdx = Me.StandardObservatedHasSearch
-                ElseIf CType(mNode, PublicSegmentNode).IsStandard = True And CType(mNode, PublicSegmentNode).HasSearch = True Then
+                ElseIf mNode.IsStandard = True And mNode.HasSearch = True Then
                     iconImgIdx = Me.StandardHasSearch
-                ElseIf CType(mNode, PublicSegmentNode).IsStandard = True And CType(mNode, PublicSegmentNode).IsObservated = True Then
+                ElseIf mNode.IsStandard = True And mNode.IsObservated = True Then
                     iconImgIdx = Me.StandardObservated
-                ElseIf CType(mNode, PublicSegmentNode).HasSearch = True And CType(mNode, PublicSegmentNode).IsObservated = True Then
+                ElseIf mNode.HasSearch = True And mNode.IsObservated = True Then
                     iconImgIdx = Me.ObservatedHasSearch
-                ElseIf CType(mNode, PublicSegmentNode).HasSearch = True Then
+                ElseIf mNode.HasSearch = True Then
                     iconImgIdx = Me.HasSearch
-                ElseIf CType(mNode, PublicSegmentNode).IsObservated = True Then
+                ElseIf mNode.IsObservated = True Then
                     iconImgIdx = Me.Observated
-                ElseIf CType(mNode, PublicSegmentNode).IsStandard = True Then
+                ElseIf mNode.IsStandard = True Then
                     iconImgIdx = Me.Standard
                 Else
                     iconImgIdx = Me.Normal
