@@ -121,7 +121,7 @@ Public Class FormSegmentSearchModelView
       For Each tmpSrch As Search In meSrchLst
          ' If several entries share the id, the last one wins. If none matches, ActualSearch
          ' stays Nothing. The field is set directly, so no change notification is raised.
-         If CType(tmpSrch.SearchId, Long) = meSelectedId Then
+         If tmpSrch.SearchId = meSelectedId Then
             meActualSearch = tmpSrch
          End If
       Next
