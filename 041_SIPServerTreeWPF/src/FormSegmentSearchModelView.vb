@@ -118,11 +118,11 @@ Public Class FormSegmentSearchModelView
       Next
 
 
-      For Each tmpSrch As Search In meSrchLst
+      For Each srch As Search In meSrchLst
          ' If several entries share the id, the last one wins. If none matches, ActualSearch
          ' stays Nothing. The field is set directly, so no change notification is raised.
-         If tmpSrch.SearchId = meSelectedId Then
-            meActualSearch = tmpSrch
+         If srch.SearchId = meSelectedId Then
+            meActualSearch = srch
          End If
       Next
 
@@ -138,19 +138,19 @@ Public Class FormSegmentSearchModelView
    ''' <param name="sObj">SearchObj to add</param>
    Private Sub AddSearch(ByVal sObj As IxsaLix.Types.Search.Object)
 
-      Dim meSrchItem As New Search
+      Dim srchItem As New Search
 
       ' An id of 0 gets no modification time. Otherwise both branches copy the same fields.
       If sObj.id = 0 Then
-         meSrchItem.SearchId = sObj.id
-         meSrchItem.SearchName = sObj.name
-         meSrchItem.LModTme = Nothing
+         srchItem.SearchId = sObj.id
+         srchItem.SearchName = sObj.name
+         srchItem.LModTme = Nothing
       Else
-         meSrchItem.SearchId = sObj.id
-         meSrchItem.SearchName = sObj.name
-         meSrchItem.LModTme = sObj.lModTme
+         srchItem.SearchId = sObj.id
+         srchItem.SearchName = sObj.name
+         srchItem.LModTme = sObj.lModTme
       End If
-      meSrchLst.Add(meSrchItem)
+      meSrchLst.Add(srchItem)
 
    End Sub
 
