@@ -1189,9 +1189,7 @@ Public Class SegmentTree
     End Sub
 
     Public Function GetCheckedSegments() As List(Of Segment)
-        Dim checkedSegList As New List(Of Segment)
-        checkedSegList = GetListOfCheckedSegments()
-        Return checkedSegList
+        Return GetListOfCheckedSegments()
     End Function
 
     Private Function GetListOfCheckedSegments() As List(Of Segment)
