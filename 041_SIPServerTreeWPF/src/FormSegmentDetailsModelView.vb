@@ -322,10 +322,9 @@ Public Class FormSegmentDetailsModelView
             ' Hashtable, so the Long id must be converted or the lookup finds nothing. Ids outside
             ' the Int32 range throw here and are reported.
             Dim actFilterKey As Integer = Convert.ToInt32(actFilterId)
-            Dim filter As String = CType(filterLst.Item(actFilterKey), String)
             ' Sets the field, not the property, so loading neither records "filter" nor rewrites
             ' the segment's FilterId. A missing key leaves the filter as Nothing.
-            meActualFilter = filter
+            meActualFilter = CType(filterLst.Item(actFilterKey), String)
             OnPropertyChanged("ActualFilter")
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
@@ -480,17 +479,14 @@ Public Class FormSegmentDetailsModelView
         srchList = searchItf.OpenSearchList6(status)
         ' A missing list becomes an empty table, so callers can enumerate it without a check.
         If srchList Is Nothing Then
-            Dim emptySrchList As Hashtable = New Hashtable
-            Return emptySrchList
+            Return New Hashtable
         End If
         Return srchList
     End Function
 
 
     Private Function GetSelSrchId() As Long
-        Dim srchId As Long = 0
-        srchId = Me.ActualSearch.SearchId
-        Return srchId
+        Return Me.ActualSearch.SearchId
     End Function
 
 
@@ -717,9 +713,7 @@ Public Class FormSegmentDetailsModelView
 
     Private Sub FilterAction()
         Try
-            Dim url As String
-            url = "https://www.obsportal.example/index.aspx?lang=" + Glob.LocalOptions.Language.ToLower + "&ab=an&action=ObsOver&user=" + Glob.User.Name
-            System.Diagnostics.Process.Start(url)
+            System.Diagnostics.Process.Start("https://www.obsportal.example/index.aspx?lang=" + Glob.LocalOptions.Language.ToLower + "&ab=an&action=ObsOver&user=" + Glob.User.Name)
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
@@ -752,8 +746,7 @@ Public Class FormSegmentDetailsModelView
 
         ' The option key is built from the upper-case language code, e.g. "en" reads
         ' G_Lnk_Help_SgtObs_EN.
-        Dim url As String = Glob.Options.ValStr("G_Lnk_Help_SgtObs" & "_" & LngSelect.LocalisationDb.SelectedLng.ToUpper)
-        NavigateURL(url)
+        NavigateURL(Glob.Options.ValStr("G_Lnk_Help_SgtObs" & "_" & LngSelect.LocalisationDb.SelectedLng.ToUpper))
     End Sub
 
     Private Sub NavigateURL(ByVal inUrl As String)
