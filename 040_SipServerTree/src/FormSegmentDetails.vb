@@ -63,8 +63,7 @@ Public Class FormSegmentDetails
             ' The table is read with an Integer key. An id outside Int32 throws and is swallowed,
             ' and an unknown id leaves no filter selected.
             Dim id As Integer = Convert.ToInt32(actFilterId)
-            Dim value As String = CStr(filterLst(id))
-            cmboBxFilter.SelectedItem = value
+            cmboBxFilter.SelectedItem = CStr(filterLst(id))
         Catch ex As Exception
 
         End Try
@@ -497,8 +496,7 @@ Public Class FormSegmentDetails
 #Region "Get All Users And Filter"
     Public Function GetAllUsrAndFilter(usrId As Long, usrPw As String, sgtId As Long, ByRef userTypes As IxsaLix.Types.User(), _
                                         ByRef filterLst As Hashtable, ByRef actFilterId As Long) As Boolean
-        Dim simpleInterFace As New SipServerComm.SimpleInterface
-        Dim sgtOs As New SipServerComm.ServerSegmentDetail(simpleInterFace)
+        Dim sgtOs As New SipServerComm.ServerSegmentDetail(New SipServerComm.SimpleInterface)
         Try
             userTypes = sgtOs.GetAllUsrAndFilter(usrId, usrPw, sgtId, filterLst, actFilterId)
             Return True
@@ -564,8 +562,7 @@ Public Class FormSegmentDetails
 
     Private Sub btnHelp_Click(sender As Object, e As EventArgs) Handles btnHelp.Click
         ' Example: with the selected language "en" this reads the option "G_Lnk_Help_SgtObs_EN".
-        Dim lnkId As String = GLOB.Options.ValStr("G_Lnk_Help_SgtObs_" & LngSelect.LocalisationDb.SelectedLng.ToUpper)
-        NavigateURL(lnkId)
+        NavigateURL(GLOB.Options.ValStr("G_Lnk_Help_SgtObs_" & LngSelect.LocalisationDb.SelectedLng.ToUpper))
     End Sub
 
     Private Sub NavigateURL(ByVal inUrl As String)
