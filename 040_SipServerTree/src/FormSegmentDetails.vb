@@ -254,12 +254,12 @@ Public Class FormSegmentDetails
 
     Private Function GetSearchList() As Hashtable
         Dim search As New InGlobSearch.Itf
-        Dim searchName As String
+        Dim status As String
         Dim errMsg As String
         Dim searchList As Hashtable = Nothing
-        searchName = ""
+        status = ""
         search.Init("", CType(GLOB.User, IxsaLix.Types.KeyNameType).Id)
-        searchList = search.OpenSearchList6(searchName)
+        searchList = search.OpenSearchList6(status)
         If searchList Is Nothing Then
             ' Returning an empty table keeps the loop in UpdateDropDownSearch working when no list
             ' comes back.
@@ -428,17 +428,17 @@ Public Class FormSegmentDetails
 
 
     Private Function GetActFilterId() As Long
-        Dim tmpId As Long = 0
+        Dim actFilterId As Long = 0
         For idx As Integer = 0 To filterLst.Count - 1
             ' Matching is by display text, so with duplicate filter names the first key in
             ' Hashtable order wins. Example: with keys {-1:"none", 7:"A"}, "A" returns 7 and
             ' "none" returns 0. No match, or an empty table, returns 0.
             If filterLst(filterLst.Keys()(idx)) = cmboBxFilter.SelectedItem Then
-                tmpId = filterLst.Keys()(idx)
-                If tmpId = -1 Then tmpId = 0
-                Return tmpId
+                actFilterId = filterLst.Keys()(idx)
+                If actFilterId = -1 Then actFilterId = 0
+                Return actFilterId
             Else
-                If idx = filterLst.Count - 1 Then Return tmpId
+                If idx = filterLst.Count - 1 Then Return actFilterId
             End If
         Next
     End Function
