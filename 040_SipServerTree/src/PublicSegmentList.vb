@@ -184,9 +184,9 @@ Public Class PublicSegmentList
 
     End Function
     Public Function MoveServerSegmentAsync(ByVal sgtId As Long, ByVal parId As Long) As Boolean
-        Dim thrDel As New Threading.Thread(AddressOf THREAD_MoveServerSegment)
-        thrDel.Name = "MoveServerSegment"
-        thrDel.Start(New Object() {sgtId, parId})
+        Dim thrMove As New Threading.Thread(AddressOf THREAD_MoveServerSegment)
+        thrMove.Name = "MoveServerSegment"
+        thrMove.Start(New Object() {sgtId, parId})
 
     End Function
     Public Function THREAD_MoveServerSegment(ByVal par() As Object) As Boolean
