@@ -150,15 +150,15 @@ Public Class FormServerTreeView
     End Sub
 
     Private Sub btnHelp_Click(sender As System.Object, e As System.EventArgs) Handles btnHelp.Click
-        Dim urlStr As String = ""
+        Dim optKey As String = ""
         If meIsAssign Then
             ' Builds the options key from the mode and the upper-cased language code, e.g. "de"
             ' gives "G_Lnk_Help_SegmentAssign_DE" in assign mode.
-            urlStr = "G_Lnk_Help_SegmentAssign_" & LngSelect.LocalisationDb.SelectedLng.ToUpper
+            optKey = "G_Lnk_Help_SegmentAssign_" & LngSelect.LocalisationDb.SelectedLng.ToUpper
         Else
-            urlStr = "G_Lnk_Help_SegmentSelect_" & LngSelect.LocalisationDb.SelectedLng.ToUpper
+            optKey = "G_Lnk_Help_SegmentSelect_" & LngSelect.LocalisationDb.SelectedLng.ToUpper
         End If
-        NavigateURL(Glob.Options.ValStr(urlStr))
+        NavigateURL(Glob.Options.ValStr(optKey))
     End Sub
 
     Private Sub NavigateURL(inUrl As String)
