@@ -373,12 +373,12 @@ Public Class Itf
                 Dim nm As String = sgt.Name
                 Dim fltId As Long
                 Dim isOb As Boolean = sgt.IsObservated
-                Dim val As String = sgt.Comment
+                Dim cmt As String = sgt.Comment
                 Dim desc As String = sgt.Description
                 fltId = sgt.FilterId
                 ' Rewrites each matching segment, carrying over its id, name, observed flag,
                 ' comment, description and filter id. All other arguments are fixed values.
-                GlobSegmentTree.SetSegmentDetails(id, False, False, False, False, True, False, nm, isOb, val, desc, fltId, 0, 0, "")
+                GlobSegmentTree.SetSegmentDetails(id, False, False, False, False, True, False, nm, isOb, cmt, desc, fltId, 0, 0, "")
                 bRefresh = True
             End If
         Next
