@@ -539,9 +539,9 @@ Public Class FormSegmentSelectionViewModel
         Dim args(1) As Object
         args(0) = e
         args(1) = targetSegment
-        Dim threadSegmentList As New Thread(AddressOf THREAD_AssignMemidsDragDrop)
-        threadSegmentList.Name = "SelectSegment"
-        threadSegmentList.Start(args)
+        Dim threadAssign As New Thread(AddressOf THREAD_AssignMemidsDragDrop)
+        threadAssign.Name = "SelectSegment"
+        threadAssign.Start(args)
     End Sub
     ''' <summary>
     ''' Runs on a worker thread. Nothing happens unless both arguments have the expected types and
