@@ -100,9 +100,7 @@ Partial Public Class FormSegmentSelection
                   vm.AssignMemidsDragDrop(e, dC)
                ElseIf e.Data.GetDataPresent("publicSegment") = True Then
                   ' The value is the segment Id stored when the drag started.
-                  Dim ms As Long = CLng(e.Data.GetData("publicSegment"))
-
-                  dC.MoveSegment(ms)
+                  dC.MoveSegment(CLng(e.Data.GetData("publicSegment")))
                End If
                ' The drop ends the drag over this panel, so the green highlight set in DragOver is
                ' reset here.
