@@ -154,7 +154,7 @@ Partial Public Class FormSegmentSelection
 
                ' The search starts at the element actually hit and walks up to the nearest
                ' StackPanel, which becomes the drag source.
-               Dim treeViewItem As StackPanel = FindAnchestor(Of StackPanel)(DirectCast(e.OriginalSource, DependencyObject))
+               Dim dragPanel As StackPanel = FindAnchestor(Of StackPanel)(DirectCast(e.OriginalSource, DependencyObject))
 
                If Me.m_moveSgt IsNot Nothing Then
                   ' Initialize the drag & drop operation
@@ -164,7 +164,7 @@ Partial Public Class FormSegmentSelection
                   data.SetData("publicSegmentName", Me.m_moveSgt.Name)
 
                   ' DoDragDrop blocks until the drop completes or is cancelled.
-                  DragDrop.DoDragDrop(treeViewItem, data, DragDropEffects.Move)
+                  DragDrop.DoDragDrop(dragPanel, data, DragDropEffects.Move)
                End If
             End If
          End If
