@@ -506,15 +506,15 @@ Public Class FormSegmentDetailsModelView
     Private Sub ShowSearchList()
 
         Dim segmentSearchListView As FormSegmentSearch = New FormSegmentSearch
-        Dim segementSearchListModelVie As FormSegmentSearchModelView = New FormSegmentSearchModelView(meSrchList, GetSelSrchId())
-        segementSearchListModelVie.CloseAction = AddressOf segmentSearchListView.Close
-        segmentSearchListView.DataContext = segementSearchListModelVie
+        Dim segmentSearchListModelView As FormSegmentSearchModelView = New FormSegmentSearchModelView(meSrchList, GetSelSrchId())
+        segmentSearchListModelView.CloseAction = AddressOf segmentSearchListView.Close
+        segmentSearchListView.DataContext = segmentSearchListModelView
         segmentSearchListView.ShowDialog()
         ' Only applied when the sub-dialog was closed with OK. The ActualSearch setter also
         ' reloads the search list.
-        If segementSearchListModelVie.meIsOK = True Then
-            meLocSgt.SearchId = segementSearchListModelVie.ActualSearch.SearchId
-            ActualSearch = segementSearchListModelVie.ActualSearch
+        If segmentSearchListModelView.meIsOK = True Then
+            meLocSgt.SearchId = segmentSearchListModelView.ActualSearch.SearchId
+            ActualSearch = segmentSearchListModelView.ActualSearch
             AddChange("srch")
         End If
     End Sub
