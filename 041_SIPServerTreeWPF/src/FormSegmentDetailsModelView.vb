@@ -549,7 +549,7 @@ Public Class FormSegmentDetailsModelView
         Dim bTitle, bText As Boolean
         Dim bSrch As Boolean
         Dim bfilter As Boolean
-        Dim bOk As Boolean
+        Dim bChg As Boolean
 
         bTitle = meChngList.Contains("tit")
         bText = meChngList.Contains("dsc") Or meChngList.Contains("cmt")
@@ -557,9 +557,9 @@ Public Class FormSegmentDetailsModelView
         bfilter = meChngList.Contains("filter")
 
         ' Segment details are sent only if the title, text, search or filter changed.
-        bOk = bTitle Or bText Or bSrch Or bfilter
+        bChg = bTitle Or bText Or bSrch Or bfilter
 
-        If bOk Then
+        If bChg Then
             If GlobSegmentTree.SetSegmentDetails(meLocSgt.Id, False, bTitle, bText, True, bSrch, False, meLocSgt.Name, False, meLocSgt.Comment, meLocSgt.Description, GetActFilterId(), GetSelSrchId, 0, "") Then
                 ' After a details save the flag is reset. The observation loop below may set
                 ' it again.
