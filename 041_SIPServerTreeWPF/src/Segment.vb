@@ -826,23 +826,23 @@ Public Class Segment
     ''' IsTopLevel is not carried into the copy.
     ''' </summary>
     Public Function CloneServerSegment() As SipServerSegment
-        Dim SeP As New SipServerSegment
-        SeP.Id = Id
-        SeP.ParId = ParId
-        SeP.Pms = Pms
-        SeP.Name = Name
-        SeP.Description = Description
-        SeP.FamilyCount = FamilyCount
-        SeP.LastModUserId = LastModUserId
-        SeP.LastModTime = LastModTime
-        SeP.Comment = Comment
-        SeP.SearchId = SearchId
-        SeP.FilterId = FilterId
-        SeP.IsGarbageCollector = IsGarbageCollector
-        SeP.IsObservated = IsObservated
-        SeP.IsMyFolder = IsMyFolder
-        SeP.IsMemBased = IsMemBased
-        Return SeP
+        Dim svrSgt As New SipServerSegment
+        svrSgt.Id = Id
+        svrSgt.ParId = ParId
+        svrSgt.Pms = Pms
+        svrSgt.Name = Name
+        svrSgt.Description = Description
+        svrSgt.FamilyCount = FamilyCount
+        svrSgt.LastModUserId = LastModUserId
+        svrSgt.LastModTime = LastModTime
+        svrSgt.Comment = Comment
+        svrSgt.SearchId = SearchId
+        svrSgt.FilterId = FilterId
+        svrSgt.IsGarbageCollector = IsGarbageCollector
+        svrSgt.IsObservated = IsObservated
+        svrSgt.IsMyFolder = IsMyFolder
+        svrSgt.IsMemBased = IsMemBased
+        Return svrSgt
     End Function
 
     Private Sub PasteStructAction()
