@@ -181,7 +181,7 @@ Public Class FormSegmentDetails
         txtDescription.Text = meSgt.Description
         txtComment.Text = meSgt.Comment
         ' Title, description and comment are editable only with Pms of 4 or more.
-        Dim enabled As Boolean = (meSgt.Pms >= 4)
+        Dim enabled As Boolean = (meSgt.Pms >= SipServerComm.SegmentPermission.Write)
         txtTitle.Enabled = enabled
         txtDescription.Enabled = enabled
         txtComment.Enabled = enabled
