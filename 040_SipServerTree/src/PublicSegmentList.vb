@@ -661,7 +661,7 @@ Public Class PublicSegmentList
         GetTopSgtId(pubTopSgt, usrTopSgt, lclTopSgt)
 
         If isAssign Then
-            minPms = 1
+            minPms = SegmentPermission.Read
         End If
 
         For Each sgt As SipServerSegment In Me.Values
@@ -669,8 +669,8 @@ Public Class PublicSegmentList
             ' When assigning, a segment with Pms exactly 1 is kept only if some descendant has Pms
             ' 2 or more; it stays as a path to folders that can take records.
             If (sgt.Pms >= minPms And sgt.Id <> pubTopSgt) Or sgt.IsMyFolder Then
-                If sgt.Pms = 1 And isAssign Then
-                    If Not SegmentHasChild(sgt, 2) Then
+                If sgt.Pms = SegmentPermission.Read And isAssign Then
+                    If Not SegmentHasChild(sgt, SegmentPermission.Assign) Then
                         Continue For
                     End If
                 End If
@@ -747,7 +747,7 @@ Public Class PublicSegmentList
 
         For Each sgt As SipServerSegment In Me.Values
             If onlyWithPms Then
-                If sgt.Pms > 1 Then
+                If sgt.Pms > SegmentPermission.Read Then
                     retVal.Add(sgt.Id)
                 End If
             Else
