@@ -139,7 +139,7 @@ Public Class PublicSegmentNode
         res.UpdateIconIndexes(isAssign)
         ' Entries are greyed only in assign mode and only when Pms is below 2. `And` does not
         ' short-circuit, so both sides are always evaluated.
-        If res.Pms < 2 And isAssign Then
+        If res.Pms < SegmentPermission.Assign And isAssign Then
             res.SetSegmentColor(Color.Gray)
         End If
 
