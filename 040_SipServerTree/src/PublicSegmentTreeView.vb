@@ -325,7 +325,7 @@ Public Class PublicSegmentTreeView
 
                     ' In assignment mode, segments with Pms below 2 are greyed because they cannot
                     ' take members.
-                    If parNode.Pms < 2 And meIsAssign Then customColor = Color.Gray
+                    If parNode.Pms < SegmentPermission.Assign And meIsAssign Then customColor = Color.Gray
                 End If
                 ' In selection mode the tree is drawn by default and checkboxes show the state, so
                 ' checking never recolours text.
@@ -395,7 +395,7 @@ Public Class PublicSegmentTreeView
                             ByVal isAssign As Boolean)
         ' Nodes with Pms below 2 accept no assignment. Nothing happens for them and no progress is
         ' shown.
-        If node Is Nothing OrElse node.Pms < 2 Then Exit Sub
+        If node Is Nothing OrElse node.Pms < SegmentPermission.Assign Then Exit Sub
         If ids.Length > 0 And Not node Is Nothing Then
 
             Dim isSuccess As Boolean = False
@@ -857,7 +857,7 @@ Public Class PublicSegmentTreeView
             If GetNodeUnder(e.X, e.Y, nodeUnder) Then
                 ' Members can only be dropped on non-local segments with Pms above 1, the same
                 ' rule DragOver uses.
-                If nodeUnder.Pms > 1 And Not nodeUnder.IsLocal Then
+                If nodeUnder.Pms > SegmentPermission.Read And Not nodeUnder.IsLocal Then
                     NodeDragDrop(nodeUnder, e.Data)
                     SetDragIcon(0, actDragOverSgtId, False)
                     actDragOverSgtId = 0
@@ -866,15 +866,15 @@ Public Class PublicSegmentTreeView
 
         ElseIf e.Data.GetDataPresent("publicSegment") Then
             If GetNodeUnder(e.X, e.Y, nodeUnder) Then
-                If nodeUnder.Pms >= 4 Then
+                If nodeUnder.Pms >= SegmentPermission.Write Then
                     'SET NODE UNDER
                     Dim dragId As Long = e.Data.GetData("publicSegment")
                     Dim dragNde As PublicSegmentNode = GetNode(dragId)
 
                     ' Both segments need Pms of at least 4, must differ and must not be local. The
                     ' dragged one must have a parent, so a root cannot be moved.
-                    If nodeUnder.Pms >= 4 And _
-                        dragNde.Pms >= 4 And _
+                    If nodeUnder.Pms >= SegmentPermission.Write And _
+                        dragNde.Pms >= SegmentPermission.Write And _
                         Not nodeUnder.SegmentId = dragNde.SegmentId And _
                         Not dragNde.IsLocal And _
                         Not nodeUnder.IsLocal And _
@@ -915,7 +915,7 @@ Public Class PublicSegmentTreeView
         If e.Data.GetDataPresent("memIdList") Then
             If GetNodeUnder(e.X, e.Y, nodeUnder) Then
                 If nodeUnder Is Me.Nodes(0) Then Exit Sub
-                If nodeUnder.Pms > 1 And Not nodeUnder.IsLocal Then
+                If nodeUnder.Pms > SegmentPermission.Read And Not nodeUnder.IsLocal Then
                     ' The icon changes only when the target changes, not on every DragOver event.
                     If Not actDragOverSgtId = nodeUnder.SegmentId Then
                         SetDragIcon(nodeUnder.SegmentId, actDragOverSgtId, IsCtrlPressed())
@@ -932,8 +932,8 @@ Public Class PublicSegmentTreeView
                 Dim dragId As Long = e.Data.GetData("publicSegment")
                 Dim dragNde As PublicSegmentNode = GetNode(dragId)
 
-                If nodeUnder.Pms >= 4 And _
-                    dragNde.Pms >= 4 And _
+                If nodeUnder.Pms >= SegmentPermission.Write And _
+                    dragNde.Pms >= SegmentPermission.Write And _
                     Not nodeUnder.SegmentId = dragNde.SegmentId And _
                     Not dragNde.IsLocal And _
                     Not nodeUnder.IsLocal Then
