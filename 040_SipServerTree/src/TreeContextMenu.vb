@@ -67,7 +67,7 @@ Public Class TreeContextMenu
 
     ' The rules below only ever disable items, so an item switched off by any one of them stays
     ' off.
-    If meSegmentList(meSgtId).Pms < 4 Then
+    If meSegmentList(meSgtId).Pms < SegmentPermission.Write Then
       If meSgtId <> 50 Then
         GetItem(ItemAction.add).Enabled = False
       End If
