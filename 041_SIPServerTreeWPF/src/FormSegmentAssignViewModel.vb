@@ -427,7 +427,7 @@ Public Class FormSegmentAssignViewModel
         If sgt Is Nothing Then Return
         ' Assignment goes ahead only when Pms exceeds 1. Otherwise the user sees the
         ' Glob(2849) error. If ids is Nothing, assignment is skipped without a message.
-        If sgt.Pms > 1 Then
+        If sgt.Pms > SegmentPermission.Read Then
             If ids IsNot Nothing Then
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, True, isFromThread)
             End If
@@ -443,7 +443,7 @@ Public Class FormSegmentAssignViewModel
     Public Sub DeAssignFamIds(ByVal sgtId As Int64, ByVal ids As Int64(), ByVal isFromThread As Boolean)
         Dim sgt As Segment = GlobSegmentTree.GetSegment(sgtId)
         If sgt Is Nothing Then Return
-        If sgt.Pms > 1 Then
+        If sgt.Pms > SegmentPermission.Read Then
             If ids IsNot Nothing Then
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, False, isFromThread)
             End If
@@ -458,7 +458,7 @@ Public Class FormSegmentAssignViewModel
     Public Sub DeAssignMemIds(ByVal sgtId As Int64, ByVal ids As Int64(), ByVal isFromThread As Boolean)
         Dim sgt As Segment = GlobSegmentTree.GetSegment(sgtId)
         If sgt Is Nothing Then Return
-        If sgt.Pms > 1 Then
+        If sgt.Pms > SegmentPermission.Read Then
             If ids IsNot Nothing Then
                 GlobSegmentTree.AssignOrDeassignToSgt(sgt, ids, False, isFromThread)
             End If
@@ -488,7 +488,7 @@ Public Class FormSegmentAssignViewModel
         Dim targetSegment As Segment = TryCast(obj(1), Segment)
         If targetSegment Is Nothing Then Exit Sub
 
-        If targetSegment.Pms > 1 Then
+        If targetSegment.Pms > SegmentPermission.Read Then
             ' Only the "memIdList" format is accepted, and its data must be an Int64 array.
             ' Anything else is dropped without a message.
             If e.Data.GetDataPresent("memIdList") Then
