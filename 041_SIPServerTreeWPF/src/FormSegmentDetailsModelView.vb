@@ -399,7 +399,7 @@ Public Class FormSegmentDetailsModelView
         meNoChng = True
         ' A permission level of 4 or more is needed to edit. meNoChng keeps this from counting as
         ' a change.
-        AllowedToChange = meLocSgt.Pms >= 4
+        AllowedToChange = meLocSgt.Pms >= SipServerComm.SegmentPermission.Write
         meNoChng = False
     End Sub
 
