@@ -512,7 +512,7 @@ Public Class FormSegmentSelectionViewModel
             ' reported below.
             Dim sgt As Segment = CType(obj(0), Segment)
             If SearchAreaControlsVisibility = Visibility.Visible Then Exit Sub
-            If sgt.Pms < 1 Then Exit Sub
+            If sgt.Pms < SegmentPermission.Read Then Exit Sub
             If Not sgt.IsMyFolder Then
                 If GlobSegmentTree.SegmentList.Contains(sgt) Then Exit Sub
                 RaiseEvent SegmentSelect(Me, sgt.ServerSegment)
@@ -555,7 +555,7 @@ Public Class FormSegmentSelectionViewModel
         If targetSegment Is Nothing Then Return
         ' Dropping needs permission above 1, one step stricter than selecting. A segment with Pms
         ' 1 can be selected, but a drop on it shows the not-allowed message.
-        If targetSegment.Pms > 1 Then
+        If targetSegment.Pms > SegmentPermission.Read Then
             If e.Data.GetDataPresent("memIdList") Then
                 Dim draggedMemIds As Long() = CType(e.Data.GetData("memIdList"), Long())
                 If draggedMemIds IsNot Nothing Then
