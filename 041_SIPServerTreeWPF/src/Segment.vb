@@ -272,8 +272,8 @@ Public Class Segment
             ' Below Pms 2 the assign text is greyed out. A folder coloured with the shared
             ' Brushes.Blue instance keeps a light blue tint instead. This is a reference
             ' comparison, so a separately created blue brush falls through to LightSlateGray.
-            If Pms < 2 And m_AssignForeColor Is Brushes.Blue Then Return Brushes.LightSkyBlue
-            If Pms < 2 Then Return Brushes.LightSlateGray
+            If Pms < SegmentPermission.Assign And m_AssignForeColor Is Brushes.Blue Then Return Brushes.LightSkyBlue
+            If Pms < SegmentPermission.Assign Then Return Brushes.LightSlateGray
             Return m_AssignForeColor
         End Get
         Set(value As SolidColorBrush)
@@ -287,7 +287,7 @@ Public Class Segment
         Get
             ' The select tree greys text out only when Pms is 0 or less. This threshold is lower
             ' than the assign tree's.
-            If Pms < 1 Then Return Brushes.LightSlateGray
+            If Pms < SegmentPermission.Read Then Return Brushes.LightSlateGray
             Return m_SelectForeColor
         End Get
         Set(value As Brush)
@@ -302,7 +302,7 @@ Public Class Segment
             ' When Pms is below 2 the node stays visible only while some descendant at any depth
             ' is visible. A leaf with no children is collapsed at that level, whatever value was
             ' last set.
-            If Pms < 2 And Not IsOneSubSegmentsVisible() Then Return Visibility.Collapsed
+            If Pms < SegmentPermission.Assign And Not IsOneSubSegmentsVisible() Then Return Visibility.Collapsed
             Return m_AssignVisibility
         End Get
         Set(value As Visibility)
@@ -410,7 +410,7 @@ Public Class Segment
             If GlobSegmentTree.SegmentList.Contains(Me) Then Result = False
             ' Add, delete, copy, paste, rename and structure actions all need Pms above 2. Moving
             ' needs 4 or more, see MoveSegment.
-            If Pms <= 2 Then Result = False
+            If Pms <= SegmentPermission.Assign Then Result = False
             Return Result
         End Get
     End Property
@@ -419,7 +419,7 @@ Public Class Segment
         Get
             Dim Result = True
             If IsGarbageCollector Then Result = False
-            If Pms <= 2 Then Result = False
+            If Pms <= SegmentPermission.Assign Then Result = False
             Return Result
         End Get
     End Property
@@ -447,7 +447,7 @@ Public Class Segment
             Dim Result = True
             If IsGarbageCollector Then Result = False
             If GlobSegmentTree.SegmentList.Contains(Me) Then Result = False
-            If Pms <= 2 Then Result = False
+            If Pms <= SegmentPermission.Assign Then Result = False
             Return Result
         End Get
     End Property
@@ -465,7 +465,7 @@ Public Class Segment
                 ' this check.
                 If Not GlobSegmentTree.SegmentToCopy.IsMemBased And IsMemBased Then Result = False
             End If
-            If Pms <= 2 Then Result = False
+            If Pms <= SegmentPermission.Assign Then Result = False
             Return Result
         End Get
     End Property
@@ -475,7 +475,7 @@ Public Class Segment
             Dim Result = True
             If IsGarbageCollector Then Result = False
             If GlobSegmentTree.SegmentList.Contains(Me) Then Result = False
-            If Pms <= 2 Then Result = False
+            If Pms <= SegmentPermission.Assign Then Result = False
             Return Result
         End Get
     End Property
@@ -485,7 +485,7 @@ Public Class Segment
             Dim Result = True
             If IsGarbageCollector Then Result = False
             If GlobSegmentTree.SegmentList.Contains(Me) Then Result = False
-            If Pms <= 2 Then Result = False
+            If Pms <= SegmentPermission.Assign Then Result = False
             Return Result
         End Get
     End Property
@@ -495,7 +495,7 @@ Public Class Segment
             Dim Result = True
             If IsGarbageCollector Then Result = False
             If GlobSegmentTree.SegmentStructToCopy Is Nothing Or GlobSegmentTree.SegmentStructToCopy Is Me Then Result = False
-            If Pms <= 2 Then Result = False
+            If Pms <= SegmentPermission.Assign Then Result = False
             Return Result
         End Get
     End Property
@@ -745,7 +745,7 @@ Public Class Segment
         SelectBorderBrush = Brushes.Black
         ' The enabled flags only grey out the menu. Permission is checked again here, and an error
         ' dialog is shown when it is too low.
-        If Pms > 2 Then
+        If Pms > SegmentPermission.Assign Then
             Dim Result = Styling.WPFDialog.Show(GlobModule.Glob(686) & Name & GlobModule.Glob(687) & vbCrLf & vbCrLf & GlobModule.Glob(2857), "", Forms.MessageBoxButtons.YesNo, Forms.MessageBoxIcon.Exclamation)
             ' The server delete runs only on an explicit Yes. No leaves the folder untouched.
             If Result = Forms.DialogResult.Yes Then
@@ -760,7 +760,7 @@ Public Class Segment
 
     Private Sub AddSegment()
         SelectBorderBrush = Brushes.Black
-        If Pms > 2 Then
+        If Pms > SegmentPermission.Assign Then
             Dim DlgAddSegment As New FormAddSegment
             Dim DlgMV As New FormAddSegmentModelView(IsMemBased, Me)
             DlgMV.CloseAction = New Action(AddressOf DlgAddSegment.Close)
@@ -781,7 +781,7 @@ Public Class Segment
 
     Public Sub MoveSegment(sgtId As Long)
         ' Moving needs Pms of at least 4. Below that, the call does nothing and shows no message.
-        If Pms >= 4 Then
+        If Pms >= SegmentPermission.Write Then
             GlobSegmentTree.MoveSegment(Me, sgtId)
         End If
     End Sub
@@ -1009,7 +1009,7 @@ Public Class Segment
     Private Sub RenameFolder()
         If IsGarbageCollector Then Exit Sub
         If GlobSegmentTree.SegmentList.Contains(Me) Then Exit Sub
-        If Pms > 2 Then
+        If Pms > SegmentPermission.Assign Then
             SelectEditVisibility = Visibility.Visible
             SelectTextVisibility = Visibility.Collapsed
         End If
@@ -1022,7 +1022,7 @@ Public Class Segment
     Public Sub RenameFolder(isFromAssign As Boolean)
         If IsGarbageCollector Then Exit Sub
         If GlobSegmentTree.SegmentList.Contains(Me) Then Exit Sub
-        If Pms > 2 Then
+        If Pms > SegmentPermission.Assign Then
             If isFromAssign Then
                 Me.AssignEditVisibility = Visibility.Visible
                 Me.AssignTextVisibility = Visibility.Collapsed
@@ -1038,7 +1038,7 @@ Public Class Segment
     ''' gate the rename menu.
     ''' </summary>
     Public Sub SetNewName(ByVal newNme As String)
-        If Pms <= 2 Then
+        If Pms <= SegmentPermission.Assign Then
             Exit Sub
         End If
         If IsGarbageCollector Then Exit Sub
