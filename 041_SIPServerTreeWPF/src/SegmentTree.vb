@@ -694,7 +694,7 @@ Public Class SegmentTree
     Private Sub AssignMemIds(sgt As Segment, ids As Long(), isAssign As Boolean)
 
         ' Permission levels below 2 are read-only: an error dialog is shown and nothing is sent.
-        If (sgt.Pms < 2) Then    'Member -> read only
+        If (sgt.Pms < SegmentPermission.Assign) Then    'Member -> read only
             Dialogs.SipDialog.Show(Glob(2849), "Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Return
         End If
@@ -857,7 +857,7 @@ Public Class SegmentTree
 
         ' Both segments need permission 4 or more, and a segment cannot move onto itself;
         ' otherwise nothing happens and no message is shown.
-        If (sgt.Pms >= 4 And sgtToMove.Pms >= 4 And sgt.Id <> sgtToMove.Id) Then
+        If (sgt.Pms >= SegmentPermission.Write And sgtToMove.Pms >= SegmentPermission.Write And sgt.Id <> sgtToMove.Id) Then
 
             If Styling.WPFDialog.Show(String.Format(Glob(2475), sgtToMove.Name, sgt.Name), "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
                 MoveServerSegmentAsync(sgtToMove.ServerSegment, sgt.Id)
@@ -1110,7 +1110,7 @@ Public Class SegmentTree
         GetTopSgtId(publicTopNodeId, userDefNodeId, localTopNodeId)
 
         ' Assignment needs at least permission 1; listing takes any level.
-        If isAssign Then minPms = 1
+        If isAssign Then minPms = SegmentPermission.Read
 
         Dim allSeg As List(Of Segment) = GetListOfAllSegments()
 
@@ -1122,8 +1122,8 @@ Public Class SegmentTree
 
                 ' Permission 1 is kept for assignment only if some descendant has permission 2 or
                 ' more.
-                If sgt.Pms = 1 And isAssign Then
-                    If Not SegmentHasChild(allSeg, sgt, 2) Then Continue For
+                If sgt.Pms = SegmentPermission.Read And isAssign Then
+                    If Not SegmentHasChild(allSeg, sgt, SegmentPermission.Assign) Then Continue For
                 End If
                 'first Filter out all >= minPms
                 retDic.Add(sgt.Id, sgt.CloneServerSegment())
