@@ -190,14 +190,14 @@ Public Class PublicSegmentTreeView
         Dim delNode As PublicSegmentNode = Nothing
         ' The match is removed only after the loop, so the collection is not changed while it is
         ' being enumerated. Only the first node with the id is removed.
-        For Each ndeTmp As PublicSegmentNode In parNde.Nodes
-            If ndeTmp.SegmentId = sgtId Then
-                delNode = ndeTmp
+        For Each childNde As PublicSegmentNode In parNde.Nodes
+            If childNde.SegmentId = sgtId Then
+                delNode = childNde
                 hasFound = True
                 Exit For
             End If
 
-            hasFound = DeleteChildNode(ndeTmp, sgtId)
+            hasFound = DeleteChildNode(childNde, sgtId)
             If hasFound Then Return hasFound
         Next
 
@@ -442,11 +442,11 @@ Public Class PublicSegmentTreeView
 
 #Region " CHECK SEGMENTS "
     Public Function GetCheckedSegments() As PublicSegmentNode()
-        Dim tmpSgtLst As New List(Of PublicSegmentNode)()
+        Dim checkedSgtLst As New List(Of PublicSegmentNode)()
         For Each nde As PublicSegmentNode In Me.Nodes
-            If Not nde.IsLocal Then AddCheckedSegment(nde, tmpSgtLst)
+            If Not nde.IsLocal Then AddCheckedSegment(nde, checkedSgtLst)
         Next
-        Return tmpSgtLst.ToArray()
+        Return checkedSgtLst.ToArray()
     End Function
     Private Sub AddCheckedSegment(ByVal parNode As PublicSegmentNode, _
                                   ByRef sgtLst As List(Of PublicSegmentNode))
@@ -1098,11 +1098,11 @@ Public Class PublicSegmentTreeView
     Private Sub ME_ItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles Me.ItemDrag
         Dim data As New DataObject
         If TypeOf e.Item Is PublicSegmentNode Then
-            Dim tmpNde As PublicSegmentNode = e.Item
+            Dim dragNde As PublicSegmentNode = e.Item
             ' DragDrop and DragOver read the "publicSegment" format, and only the id is used
             ' there.
-            data.SetData("publicSegment", tmpNde.SegmentId)
-            data.SetData("publicSegmentName", tmpNde.SegmentText)
+            data.SetData("publicSegment", dragNde.SegmentId)
+            data.SetData("publicSegmentName", dragNde.SegmentText)
             MyBase.DoDragDrop(data, DragDropEffects.All)
         End If
 
