@@ -132,7 +132,7 @@ Public Class ManageStopWordDialog
             stw.StopWord = dlg.Word
             ' The new word takes the project flag of the list it is added to.
             stw.IsProject = Me.m_list.IsProject
-            CType(m_list, SubWordList).AddStopWord(stw)
+            m_list.AddStopWord(stw)
             Me.dgvStopWords.ShowList()
 
         End If
