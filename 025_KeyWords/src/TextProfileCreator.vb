@@ -26,9 +26,7 @@ Public Class TextProfileCreator
             wc.ProcessText(texts.text, texts.Score)
         Next
 
-        Dim tp As Textprofile = wc.GetTextProfile(True, False)
-
-        Return tp
+        Return wc.GetTextProfile(True, False)
     End Function
 
 
