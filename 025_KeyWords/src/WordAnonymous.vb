@@ -163,8 +163,8 @@ Public Class WordSorterAlph
 
     ' Methods
     Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
-        Dim str As Integer = x.Word.CompareTo(y.Word)
-        If (str = 0) Then
+        Dim cmp As Integer = x.Word.CompareTo(y.Word)
+        If (cmp = 0) Then
             If (x.WordCount = y.WordCount) Then
                 Return y.Score.CompareTo(x.Score)
             End If
@@ -174,7 +174,7 @@ Public Class WordSorterAlph
                 Return 1
             End If
         End If
-        Return str
+        Return cmp
     End Function
 End Class
 
@@ -214,8 +214,8 @@ Public Class WordSorterAlphDesc
 
     ' Methods
     Public Function Compare(ByVal x As Word, ByVal y As Word) As Integer Implements IComparer(Of Word).Compare
-        Dim str As Integer = y.Word.CompareTo(x.Word)
-        If (str = 0) Then
+        Dim cmp As Integer = y.Word.CompareTo(x.Word)
+        If (cmp = 0) Then
             If (x.WordCount = y.WordCount) Then
                 Return x.Score.CompareTo(y.Score)
             End If
@@ -225,7 +225,7 @@ Public Class WordSorterAlphDesc
                 Return 1
             End If
         End If
-        Return str
+        Return cmp
     End Function
 End Class
 
