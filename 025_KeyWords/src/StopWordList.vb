@@ -149,8 +149,8 @@ Public Class StopWordList
 
     Public Sub ShowList()
 
-        Dim delSWList As List(Of Stopword) = New List(Of Stopword)
-        m_list.CopyStopwords(delSWList, "")
+        Dim swList As List(Of Stopword) = New List(Of Stopword)
+        m_list.CopyStopwords(swList, "")
 
         ' Every known language starts at 0 so its box stays listed even with no stop words. Stop
         ' words with no language are counted nowhere.
@@ -158,7 +158,7 @@ Public Class StopWordList
         For Each kvp As KeyValuePair(Of String, Boolean) In m_lngFilter
             newLngDict.Add(kvp.Key, 0)
         Next
-        For Each sw As Stopword In delSWList
+        For Each sw As Stopword In swList
             If sw.Lng Is Nothing Then Continue For
             If Not newLngDict.ContainsKey(sw.Lng) Then
                 newLngDict.Add(sw.Lng, 1)
@@ -171,16 +171,16 @@ Public Class StopWordList
 
         ' With show-all off, only stop words whose language is enabled are kept.
         If Not m_showAllLng Then
-            Dim delSWToShow As List(Of Stopword) = New List(Of Stopword)
-            For Each sw As Stopword In delSWList
+            Dim swToShow As List(Of Stopword) = New List(Of Stopword)
+            For Each sw As Stopword In swList
                 If sw.Lng IsNot Nothing AndAlso m_lngFilter.ContainsKey(sw.Lng) AndAlso m_lngFilter(sw.Lng) Then
-                    delSWToShow.Add(sw)
+                    swToShow.Add(sw)
                 End If
             Next
-            delSWList = delSWToShow
+            swList = swToShow
         End If
 
-        InitList(delSWList.ToArray())
+        InitList(swList.ToArray())
     End Sub
 
     ''' <summary>
@@ -188,14 +188,14 @@ Public Class StopWordList
     ''' rebuilt.
     ''' </summary>
     Public Sub RefeshLngCbCount()
-        Dim delSWList As List(Of Stopword) = New List(Of Stopword)
-        m_list.CopyStopwords(delSWList, "")
+        Dim swList As List(Of Stopword) = New List(Of Stopword)
+        m_list.CopyStopwords(swList, "")
 
         Dim newLngDict As Dictionary(Of String, Integer) = New Dictionary(Of String, Integer)()
         For Each kvp As KeyValuePair(Of String, Boolean) In m_lngFilter
             newLngDict.Add(kvp.Key, 0)
         Next
-        For Each sw As Stopword In delSWList
+        For Each sw As Stopword In swList
             If sw.Lng Is Nothing Then Continue For
             If Not newLngDict.ContainsKey(sw.Lng) Then
                 newLngDict.Add(sw.Lng, 1)
