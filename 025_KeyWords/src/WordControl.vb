@@ -534,27 +534,27 @@ Public Class WordControl
                 ' clicks.
                 If dx > 10 Or dx < -10 Or dy > 10 Or dy < -10 Then
                     Dim dragstr As String = ""
-                    Dim fAllow_Synonyms As New List(Of Synonym)
+                    Dim dragSynonyms As New List(Of Synonym)
                     ' All dragged synonyms share one group created only for this drag.
                     Dim synGrp As New SynonymGroup(Nothing, "", Nothing)
                     For Each kvp As KeyValuePair(Of Word, Boolean) In m_selectedItems
                         If kvp.Value Then
                             ' The word itself is wrapped in wildcards, e.g. "tax" becomes "*tax*";
                             ' versions are added as they are.
-                            fAllow_Synonyms.Add(New Synonym(synGrp, "*" & kvp.Key.Word & "*", False))
+                            dragSynonyms.Add(New Synonym(synGrp, "*" & kvp.Key.Word & "*", False))
                             For Each wver As WordVersion In kvp.Key.GetVersions
                                 dragstr &= wver.Version & ","
-                                fAllow_Synonyms.Add(New Synonym(synGrp, wver.Version, False))
+                                dragSynonyms.Add(New Synonym(synGrp, wver.Version, False))
                             Next
                         End If
                     Next
 
-                    If fAllow_Synonyms.Count > 0 Then
+                    If dragSynonyms.Count > 0 Then
                         Dim d As New DataObject()
                         ' Drop targets in the program read the "Synonyms" format. Others get
                         ' comma-joined versions such as "tax,taxes,", set only when there is at
                         ' least one version.
-                        d.SetData("Synonyms", fAllow_Synonyms)
+                        d.SetData("Synonyms", dragSynonyms)
                         If Not String.IsNullOrEmpty(dragstr) Then
                             d.SetText(dragstr)
                         End If
@@ -781,8 +781,8 @@ Public Class WordControl
     ''' <summary>
     ''' Example: "tax" with both gives "*tax*".
     ''' </summary>
-    Private Function GetTruncated(expr As String, trung As Truncation) As String
-        Select Case trung
+    Private Function GetTruncated(expr As String, trunc As Truncation) As String
+        Select Case trunc
             Case Truncation.left
                 Return "*" + expr
             Case Truncation.right
