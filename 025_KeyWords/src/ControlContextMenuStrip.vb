@@ -56,10 +56,8 @@ Public Class AddToHLItem
     DropDownItems.Add(New AddToGroupItem(m_wordControl, Nothing))
 
     Dim groups() As SynonymGroup = Schema.Default.GetAllSynonymGroups()
-    Dim group As SynonymGroup
     For i As Integer = 0 To groups.Length - 1
-      group = groups(i)
-      DropDownItems.Add(New AddToGroupItem(m_wordControl, group))
+      DropDownItems.Add(New AddToGroupItem(m_wordControl, groups(i)))
     Next
   End Sub
 End Class
