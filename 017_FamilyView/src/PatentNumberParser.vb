@@ -10,10 +10,10 @@ Public Class PatentNumberParser
         ' because it is passed ByRef.
         MakeList(inLst, inText)
 
-        Dim tmp As String
+        Dim token As String
         Dim sContent As typePatNo
-        For Each tmp In inLst
-            sContent = SplitPatNo(tmp)
+        For Each token In inLst
+            sContent = SplitPatNo(token)
             patnoLst.Add(sContent)
         Next
 
