@@ -11,10 +11,8 @@ Public Class PatentNumberParser
         MakeList(inLst, inText)
 
         Dim token As String
-        Dim sContent As typePatNo
         For Each token In inLst
-            sContent = SplitPatNo(token)
-            patnoLst.Add(sContent)
+            patnoLst.Add(SplitPatNo(token))
         Next
 
         Return patnoLst
