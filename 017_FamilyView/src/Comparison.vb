@@ -356,18 +356,18 @@ Public Class Comparison
             Dim repraesentativeDoc_y As Long = y.RepraesentDocId
 
             '**** reihenfolge kla´ren
-            Dim tmp As Integer
-            For Each tmp In Glob.DocIdsLst
-                If tmp = repraesentativeDoc_x Then
+            Dim docId As Integer
+            For Each docId In Glob.DocIdsLst
+                If docId = repraesentativeDoc_x Then
                     ' IndexOf returns the first position, so a repeated id always maps to its
                     ' first occurrence.
-                    index_x = Glob.DocIdsLst.ToList().IndexOf(tmp)
+                    index_x = Glob.DocIdsLst.ToList().IndexOf(docId)
                 End If
             Next
 
-            For Each tmp In Glob.DocIdsLst
-                If tmp = repraesentativeDoc_y Then
-                    index_y = Glob.DocIdsLst.ToList().IndexOf(tmp)
+            For Each docId In Glob.DocIdsLst
+                If docId = repraesentativeDoc_y Then
+                    index_y = Glob.DocIdsLst.ToList().IndexOf(docId)
                 End If
             Next
 
