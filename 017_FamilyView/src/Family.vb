@@ -258,13 +258,13 @@ Public Class Family
     ''' </summary>
     Public ReadOnly Property AllDocs() As List(Of Document)
         Get
-            Dim dummy As New List(Of Document)
+            Dim docs As New List(Of Document)
             For Each m As Member In Members
                 For Each d As Document In m.Documents
-                    dummy.Add(d)
+                    docs.Add(d)
                 Next
             Next
-            Return dummy
+            Return docs
         End Get
     End Property
 
