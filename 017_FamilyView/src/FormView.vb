@@ -24,10 +24,10 @@ Public Class FormView
 
     End Sub
 
-    Private Sub GetDocidsFromSearch(ByVal lst As List(Of Long), ByVal lng As List(Of Long)) Handles m_frmfilter.sendDocIds
+    Private Sub GetDocidsFromSearch(ByVal lst As List(Of Long), ByVal representatives As List(Of Long)) Handles m_frmfilter.sendDocIds
         ' Only the references are stored, so these are the very lists the filter form passed.
         m_docid_lst = lst
-        m_representative = lng
+        m_representative = representatives
     End Sub
 
     Private Sub FormView_load(sender As Object, e As System.EventArgs) Handles Me.Load
@@ -54,11 +54,11 @@ Public Class FormView
     End Sub
 
     Private Sub btnFamMem_click(sender As Object, e As System.EventArgs) Handles btnFamMem.Click
-        Dim kindOfDOum As New LoadKindOfDocuments(FamilyViewCtrl1)
+        Dim kindOfDocs As New LoadKindOfDocuments(FamilyViewCtrl1)
         ' The filter form is built on first use only and reused afterwards, so its settings carry
         ' over between clicks.
         If m_frmfilter Is Nothing Then
-            kindOfDOum.InitComponents(m_frmfilter)
+            kindOfDocs.InitComponents(m_frmfilter)
         End If
         ' While the dialog runs, the filter form raises sendDocIds, which fills m_docid_lst and
         ' m_representative before FilterAnalysis reads them.
@@ -283,7 +283,7 @@ Public Class FormView
             If iTyp >= 0 Then
                 For Each fam As Family In FamilyViewCtrl1.Families
 
-                    Dim boolficSearchFindAFam As Boolean = False
+                    Dim docSelectedInFam As Boolean = False
                     ' A family already picked by an earlier entry is skipped, so later entries
                     ' never add documents to it.
                     If lstFamsel.Contains(fam.FamId) Then
@@ -309,11 +309,11 @@ Public Class FormView
                                         Not doc.Kd.ToUpper = "D1" And
                                         Not doc.Kd.ToUpper = "D2" Then
                                             doc.IsSelected = True
-                                            boolficSearchFindAFam = True
+                                            docSelectedInFam = True
                                         End If
                                     Else
                                         doc.IsSelected = True
-                                        boolficSearchFindAFam = True
+                                        docSelectedInFam = True
                                     End If
                                 End If
                             Next
@@ -330,11 +330,11 @@ Public Class FormView
                                             Not doc.Kd.ToUpper = "D1" And
                                             Not doc.Kd.ToUpper = "D2" Then
                                                 doc.IsSelected = True
-                                                boolficSearchFindAFam = True
+                                                docSelectedInFam = True
                                             End If
                                         Else
                                             doc.IsSelected = True
-                                            boolficSearchFindAFam = True
+                                            docSelectedInFam = True
                                         End If
                                     End If
                                 Next
@@ -343,7 +343,7 @@ Public Class FormView
                         End If
 
                     Next
-                    If boolficSearchFindAFam Then
+                    If docSelectedInFam Then
                         lstFamsel.Add(fam.FamId)
                     End If
 
