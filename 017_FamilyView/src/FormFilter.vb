@@ -96,13 +96,13 @@ Public Class FormFilter
 
         Dim KeyValuePair_DicInitRowsTop As KeyValuePair(Of Long, DataGridViewRow)
         Dim KeyValuePair_DicInitRowsSet As KeyValuePair(Of Long, DataGridViewRow)
-        Dim encArray As New List(Of TextBox)
+        Dim searchBoxes As New List(Of TextBox)
         Dim cellIdx As Integer = 0
         Dim rowIdx As Integer = 0
 
-        encArray.Add(txtSrchCC)
-        encArray.Add(txtSrchKd)
-        encArray.Add(txtSearchTxt)
+        searchBoxes.Add(txtSrchCC)
+        searchBoxes.Add(txtSrchKd)
+        searchBoxes.Add(txtSearchTxt)
 
         ' Every row is shown first so that clearing or shortening a filter brings rows back. The
         ' steps below only hide rows.
@@ -122,12 +122,12 @@ Public Class FormFilter
                 Next
 
                 'Set string search results invisible
-                For Each txtEnc As TextBox In encArray
+                For Each searchBox As TextBox In searchBoxes
                     ' Box n is tested against column n: CC against 0, KD against 1, free text
-                    ' against 2, so encArray must keep this order. The test is a case-insensitive
+                    ' against 2, so searchBoxes must keep this order. The test is a case-insensitive
                     ' substring, an empty box passes every row, and failing any box hides the row.
                     ' For example, "ep" keeps both "EP" and "SEP".
-                    If InStr(lstAllDcmnts.RowsOrg(rowIdx).Cells(cellIdx).Value, txtEnc.Text, CompareMethod.Text) > 0 Or txtEnc.Text = "" Then
+                    If InStr(lstAllDcmnts.RowsOrg(rowIdx).Cells(cellIdx).Value, searchBox.Text, CompareMethod.Text) > 0 Or searchBox.Text = "" Then
                     Else
                         lstAllDcmnts.RowsOrg(rowIdx).Visible = False
                     End If
