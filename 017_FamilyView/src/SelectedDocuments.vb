@@ -40,8 +40,8 @@ Public Class SelectedDocuments
 
             ' The id is added once for each document carrying it. dateDocIds is not cleared, so
             ' results append to what the caller passed in.
-            For Each newfmly As Member In fmly.Members
-                For Each newdoc As Document In newfmly.Documents
+            For Each newmmbr As Member In fmly.Members
+                For Each newdoc As Document In newmmbr.Documents
                     If newdoc.DocId = docid Then
                         dateDocIds.Add(newdoc.DocId)
                     End If
@@ -84,8 +84,8 @@ Public Class SelectedDocuments
                     Next
                 Next
 
-                For Each newfmly As Member In fmly.Members
-                    For Each newdoc As Document In newfmly.Documents
+                For Each newmmbr As Member In fmly.Members
+                    For Each newdoc As Document In newmmbr.Documents
 
                         If newdoc.DocId = docid Then
 
@@ -113,8 +113,8 @@ Public Class SelectedDocuments
                 Next
             Next
 
-            For Each newfmly As Member In fmly.Members
-                For Each newdoc As Document In newfmly.Documents
+            For Each newmmbr As Member In fmly.Members
+                For Each newdoc As Document In newmmbr.Documents
                     If newdoc.DocId = docid Then
                         dateDocIds.Add(newdoc.DocId)
                     End If
@@ -170,8 +170,8 @@ Public Class SelectedDocuments
 
                 Next
 
-                For Each newfmly As Member In fmly.Members
-                    For Each newdoc As Document In newfmly.Documents
+                For Each newmmbr As Member In fmly.Members
+                    For Each newdoc As Document In newmmbr.Documents
                         If newdoc.DocId = docid Then
                             mainDocIds.Add(newdoc.DocId)
 
