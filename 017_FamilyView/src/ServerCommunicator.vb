@@ -278,7 +278,7 @@ Public Class ServerCommunicator
     ''' </summary>
     ''' <returns>returns the string or an empty string if an error occurred</returns>
     Public Function GetPublicSegmentDetails() As String
-        Return CStr(GetPublicSegmentPatents(PUBLIC_SEGMENTS_GET_ALL))
+        Return GetPublicSegmentPatents(PUBLIC_SEGMENTS_GET_ALL)
     End Function
 
     ''' <summary>
@@ -456,7 +456,7 @@ Public Class ServerCommunicator
         x.AddTable("par")
         x.AddField("cnt")
         x.AddNew()
-        Return CStr(x.Source)
+        Return x.Source
 
     End Function
 
