@@ -315,8 +315,6 @@ Public Class ServerCommunicator
     Public Function UploadMember(memLst As System.Collections.ArrayList, ByRef outResult As String) As Boolean
         ' Each ArrayList element is converted to Integer in the loop, so an element that cannot
         ' become an Integer throws. An empty list sends a memlist table with no rows.
-        Dim bRes As Boolean = False
-
         Dim x As New IxsaLix.Data.XML.Manager
         x.AddTable("memlist")
         x.AddField("mid")
@@ -327,9 +325,7 @@ Public Class ServerCommunicator
             x.ValNum("mid") = mid
         Next
 
-        bRes = ExecuteProcess(ServerObject.Type.UPLOAD_MEM_BY_LIST, AddInfoValues(x.Source), outResult)
-
-        Return bRes
+        Return ExecuteProcess(ServerObject.Type.UPLOAD_MEM_BY_LIST, AddInfoValues(x.Source), outResult)
     End Function
 
     ''' <summary>
@@ -507,9 +503,7 @@ Public Class ServerCommunicator
     ''' Initiates a document ordering.
     ''' </summary>
     Public Function OrderFamPre(ByVal srchStr As String, ByRef resStr As String) As Boolean
-        Dim bRes As Boolean = False
-        bRes = Glob.Server.ExecuteProcess(ServerObject.Type.ORDER_FAMPRE, srchStr, resStr)
-        Return bRes
+        Return Glob.Server.ExecuteProcess(ServerObject.Type.ORDER_FAMPRE, srchStr, resStr)
     End Function
 
 End Class
