@@ -72,7 +72,7 @@ Public Class ServerCommunicator
     Public Function ExecuteSearch(ByVal inXML As String, ByRef outResult As String, Optional ByVal isSubSearch As Boolean = False) As Boolean
         ' Process 0 is the advanced search. The request gets the info, select and par tables
         ' appended.
-        Return ExecuteProcess(0, AddInfoValues(inXML, isSubSearch), outResult)
+        Return ExecuteProcess(ServerObject.Type.SBODbSearch, AddInfoValues(inXML, isSubSearch), outResult)
     End Function
 
     ''' <summary>
