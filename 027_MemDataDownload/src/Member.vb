@@ -34,7 +34,7 @@ Public Class Member
   Private Sub Init()
     'init all possible dwnld values to None
     Dim base As Integer = 1
-    Do While base < 32768
+    Do While base < DownloadParameterType.MaxValue
       Parameters.Add(base, New DownloadParameter(base))
       base *= 2
     Loop
@@ -47,7 +47,7 @@ Public Class Member
   ''' </summary>
   Public Sub SetStatus(ByVal opt As DownloadParameterType, ByVal stat As DownloadParameterStatus, ByVal onlyIfNone As Boolean)
     Dim base As Integer = 1
-    Do While base < 32768
+    Do While base < DownloadParameterType.MaxValue
       If (opt And base) = base Then
         'something to set
         If onlyIfNone And (base <> DownloadParameterType.Comment And base <> DownloadParameterType.Family) Then
@@ -67,7 +67,7 @@ Public Class Member
   Public Function ParameterHasStatus(ByVal opt As DownloadParameterType, ByVal stat As DownloadParameterStatus) As Boolean
     Dim base As Integer = 1
     Dim ret As Boolean = False
-    Do While base < 32768
+    Do While base < DownloadParameterType.MaxValue
       If (opt And base) = base Then
         If Parameters(base).Status = stat Then
           ret = True
