@@ -24,7 +24,7 @@ Public Class XMLCreator
     Dim docCmtLst As New DownloadIdList
     For Each m As Member In mem
       Dim base As Integer = 1
-      Do While base < 32768
+      Do While base < DownloadParameterType.MaxValue
         ' Every bit from 1 to 16384 must be a key in Parameters, which Member.Init guarantees.
         ' Otherwise IsToLoad would throw.
         If m.IsToLoad(base) Then
