@@ -31,19 +31,19 @@ Public Class XMLCreator
           Dim l As DownloadIdList = Nothing
           ' Only bits 1 to 4096 map to a list. AddFldVal (8192) and FullTextLG (16384) leave l as
           ' Nothing and are not requested here.
-          If base = 1 Then l = imgLst
-          If base = 2 Then l = titleLst
-          If base = 4 Then l = abstLst
-          If base = 8 Then l = clmLst
-          If base = 16 Then l = dscLst
-          If base = 32 Then l = assLst
-          If base = 64 Then l = invLst
-          If base = 128 Then l = ipcLst
-          If base = 256 Then l = memLst
-          If base = 512 Then l = bibLst
-          If base = 1024 Then l = cmtLst
-          If base = 2048 Then l = sgtRefLst
-          If base = 4096 Then l = docCmtLst
+          If base = DownloadParameterType.Image Then l = imgLst
+          If base = DownloadParameterType.Title Then l = titleLst
+          If base = DownloadParameterType.Abstract Then l = abstLst
+          If base = DownloadParameterType.Claims Then l = clmLst
+          If base = DownloadParameterType.Description Then l = dscLst
+          If base = DownloadParameterType.Applicant Then l = assLst
+          If base = DownloadParameterType.Inventor Then l = invLst
+          If base = DownloadParameterType.IPC Then l = ipcLst
+          If base = DownloadParameterType.Family Then l = memLst
+          If base = DownloadParameterType.Biblio Then l = bibLst
+          If base = DownloadParameterType.Comment Then l = cmtLst
+          If base = DownloadParameterType.Segment Then l = sgtRefLst
+          If base = DownloadParameterType.DocCmtStat Then l = docCmtLst
 
           If l IsNot Nothing Then
             l.Add(m.Id)
