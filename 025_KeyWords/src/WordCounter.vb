@@ -140,10 +140,10 @@ Public Class WordCounter
 
             ' The length test runs on the raw token, before lower-casing and trimming, and again
             ' on the trimmed word.
-            If IsNullOrWhitespace(word) Then Continue For
+            If IsNullOrTooShort(word) Then Continue For
             Tolower(word)
             TrimWord(word)
-            If IsNullOrWhitespace(word) Then Continue For
+            If IsNullOrTooShort(word) Then Continue For
 
             If swCache.IsStopword(word) Then Continue For
 
@@ -169,7 +169,7 @@ Public Class WordCounter
     ''' <summary>
     ''' Returns True for null, empty or any string of at most three characters, e.g. "the".
     ''' </summary>
-    Protected Function IsNullOrWhitespace(str As String) As Boolean
+    Protected Function IsNullOrTooShort(str As String) As Boolean
         If String.IsNullOrEmpty(str) Then Return True
         If str = "" Then Return True
 
