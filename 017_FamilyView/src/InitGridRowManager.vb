@@ -63,28 +63,28 @@ Public Class InitGridRowManager
 	End Sub
 
 	Private Sub InsertInMiddle(ByRef col As Hashtable, val As Object, pos As Long)
-		Dim tmp As New Hashtable()
+		Dim shifted As New Hashtable()
 
 
 		Dim entry As DictionaryEntry
 		For Each rowentry As Object In col
 			entry = DirectCast(rowentry, DictionaryEntry)
 			If CInt(entry.Key) > pos - 1 Then
-				tmp.Add(entry.Key, entry.Value)
+				shifted.Add(entry.Key, entry.Value)
 			End If
 		Next
 
 		' Shifted entries are all removed before re-adding, since key pos+1 is still taken
 		' until then.
 		Dim entrydel As DictionaryEntry
-		For Each rowentry As Object In tmp
+		For Each rowentry As Object In shifted
 			entrydel = DirectCast(rowentry, DictionaryEntry)
 			col.Remove(entrydel.Key)
 		Next
 
 		col.Add(pos, val)
 		Dim entryadd As DictionaryEntry
-		For Each rowentry As Object In tmp
+		For Each rowentry As Object In shifted
 			entryadd = DirectCast(rowentry, DictionaryEntry)
 			col.Add(CLng((entryadd.Key)) + 1, entryadd.Value)
 		Next
