@@ -81,7 +81,7 @@ Public Class PatentNumberParser
     ''' </summary>
     Private Shared Sub MakeList(ByRef inLst As ArrayList, ByVal inStr As String)
         'konvertiert eine menschenlesbare Patentnummernliste in eine Patentnummernliste
-        Dim tmpChar As Char() = inStr.ToCharArray()
+        Dim inChars As Char() = inStr.ToCharArray()
 
         Dim PatNo As String = ""
         Dim lastWasSep As Boolean
@@ -89,8 +89,8 @@ Public Class PatentNumberParser
         inLst = New ArrayList()
 
         Dim l As Int64
-        For l = 0 To tmpChar.Length - 1
-            If IsSep(tmpChar(l).ToString()) Then
+        For l = 0 To inChars.Length - 1
+            If IsSep(inChars(l).ToString()) Then
                 If lastWasSep = False Then
                     If PatNo.Length <> 0 Then
                         inLst.Add(PatNo)
@@ -100,9 +100,9 @@ Public Class PatentNumberParser
                 lastWasSep = True
             Else
                 If lastWasSep = True Then
-                    PatNo = tmpChar(l).ToString()
+                    PatNo = inChars(l).ToString()
                 Else
-                    PatNo = PatNo & tmpChar(l).ToString()
+                    PatNo = PatNo & inChars(l).ToString()
                 End If
                 lastWasSep = False
             End If
