@@ -23,7 +23,7 @@ Public Class XMLParser
         Dim ChildNodes As XmlElement
         Dim Child As XmlNode
         Dim MyFamiliesLst As New List(Of Family)
-        Dim tmpFamLst As New List(Of Long)
+        Dim knownFamIds As New List(Of Long)
 
         ' With no resolver, LoadXml does not fetch external DTDs or entities named in the input.
         xmlDoc.XmlResolver = Nothing
@@ -38,9 +38,9 @@ Public Class XMLParser
             ' stops the whole read.
             famId = Child.Attributes("frfid").InnerText
             memId = Child.Attributes("frmid").InnerText
-            ' tmpFamLst records family ids already created, so a repeated frfid adds a member to
+            ' knownFamIds records family ids already created, so a repeated frfid adds a member to
             ' the existing family instead of creating a second family.
-            If tmpFamLst.Contains(famId) Then
+            If knownFamIds.Contains(famId) Then
                 'update Members
                 For Each fam As Family In MyFamiliesLst
                     If fam.FamId = famId Then
@@ -54,7 +54,7 @@ Public Class XMLParser
                 tempFam.Members.Add(New Member(memId))
                 tempFam.MemIds.Add(memId)
 
-                tmpFamLst.Add(famId)
+                knownFamIds.Add(famId)
                 MyFamiliesLst.Add(tempFam)
             End If
         Next
