@@ -9,8 +9,8 @@ Public Class Textprofile
     End Sub
 
 
-    Public Sub AddWords(ByVal tmp As TempTextprofile)
-        For Each wrd As Word In tmp.GetWords()
+    Public Sub AddWords(ByVal tempProfile As TempTextprofile)
+        For Each wrd As Word In tempProfile.GetWords()
             m_list.Add(wrd)
         Next
     End Sub
