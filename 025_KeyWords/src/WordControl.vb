@@ -678,18 +678,18 @@ Public Class WordControl
     End Sub
 
     Public Sub RemoveWord(ByVal synGrp As SynonymGroup)
-        Dim synonym As WordSynonymGroup = Nothing
+        Dim groupWord As WordSynonymGroup = Nothing
         For Each w In m_words
-            synonym = TryCast(w, WordSynonymGroup)
-            If synonym IsNot Nothing Then
-                If synGrp.Equals(synonym.SynonymGroup) Then
+            groupWord = TryCast(w, WordSynonymGroup)
+            If groupWord IsNot Nothing Then
+                If synGrp.Equals(groupWord.SynonymGroup) Then
                     Exit For
                 End If
             End If
-            synonym = Nothing
+            groupWord = Nothing
         Next
-        If synonym IsNot Nothing Then
-            RemoveWord(synonym)
+        If groupWord IsNot Nothing Then
+            RemoveWord(groupWord)
             If Not m_update Then
                 SetSizeScroll()
                 Invalidate()
