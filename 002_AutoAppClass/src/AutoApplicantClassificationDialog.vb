@@ -393,9 +393,9 @@ Public Class AutoApplicantClassificationDialog
 
       If draggedNode.Level = 2 Then
         If targetNode.Level = 1 Then
-          Dim tAssUni As ClassAssignerTermOrg = CType(targetNode.Tag, ClassAssignerTermOrg)
-          Dim dAssTerm As ClassAssignerUni = CType(draggedNode.Tag, ClassAssignerUni)
-          Me.RelationManager.SetRelation(dAssTerm, tAssUni)
+          Dim targetOrg As ClassAssignerTermOrg = CType(targetNode.Tag, ClassAssignerTermOrg)
+          Dim draggedUni As ClassAssignerUni = CType(draggedNode.Tag, ClassAssignerUni)
+          Me.RelationManager.SetRelation(draggedUni, targetOrg)
           ' If the moved name is the last one under its term, the empty term node goes too. This
           ' check must come before Remove, because Parent is Nothing afterwards.
           If draggedNode.Parent.Nodes.Count = 1 Then draggedNode.Parent.Remove()
@@ -403,9 +403,9 @@ Public Class AutoApplicantClassificationDialog
           targetNode.Nodes.Add(draggedNode)
         End If
         If targetNode.Level = 2 Then
-          Dim tAssUni As ClassAssignerTermOrg = CType(targetNode.Parent.Tag, ClassAssignerTermOrg)
-          Dim dAssTerm As ClassAssignerUni = CType(draggedNode.Tag, ClassAssignerUni)
-          Me.RelationManager.SetRelation(dAssTerm, tAssUni)
+          Dim targetOrg As ClassAssignerTermOrg = CType(targetNode.Parent.Tag, ClassAssignerTermOrg)
+          Dim draggedUni As ClassAssignerUni = CType(draggedNode.Tag, ClassAssignerUni)
+          Me.RelationManager.SetRelation(draggedUni, targetOrg)
           If draggedNode.Parent.Nodes.Count = 1 Then draggedNode.Parent.Remove()
           draggedNode.Remove()
           targetNode.Parent.Nodes.Add(draggedNode)
