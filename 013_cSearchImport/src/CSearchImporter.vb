@@ -83,8 +83,8 @@ Public Class CSearchImporter
         dbCn.CloseCn()
 
         'Steg 2. spare resultat
-        For Each Id As KeyValuePair(Of Integer, BELTETO.TextHighlighting.Schema) In m_schemaDict
-            Dim Schema As BELTETO.TextHighlighting.Schema = Id.Value
+        For Each schemaEntry As KeyValuePair(Of Integer, BELTETO.TextHighlighting.Schema) In m_schemaDict
+            Dim Schema As BELTETO.TextHighlighting.Schema = schemaEntry.Value
             ' Relative path in the current directory; schemas with equal names write the same
             ' file.
             Dim fileName As String = Schema.Name & ".INAVHL"
