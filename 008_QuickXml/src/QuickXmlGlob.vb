@@ -30,8 +30,7 @@ Module QuickXmlGlob
             'Geht nicht
             Throw New FormatException("Invalid date/time string: " & strDteTme, ex)
         End Try
-        Dim dte As New DateTime(yr, mo, dy, hr, min, sec)
-        Return dte
+        Return New DateTime(yr, mo, dy, hr, min, sec)
     End Function
     ''' <summary>
     ''' Initializes the global Variable pwDbPw
