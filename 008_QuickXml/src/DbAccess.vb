@@ -255,7 +255,6 @@ ErrorExit:
     ''' </summary>
     Private Function FormatValue(ByVal atNme As String, ByVal val As Object, ByRef outDoSetValue As Boolean)
         Dim columns As DataColumnCollection = Nothing
-        Dim dteTim As DateTime
         Dim stTxt As String
         Dim result As Object = Nothing
         Try
@@ -283,8 +282,7 @@ ErrorExit:
                 ElseIf columns(atNme).DataType Is GetType(DateTime) Or columns(atNme).DataType Is GetType(Date) Then
                     stTxt = val.ToString.Trim
                     If Len(stTxt) > 0 Then
-                        dteTim = StrToDateTime(stTxt)
-                        result = dteTim
+                        result = StrToDateTime(stTxt)
                     Else
                         Dim defaultDate As New DateTime(1899, 1, 1)
                         result = defaultDate
