@@ -96,8 +96,7 @@ Public Class xmlSearch
         Return lastNde
     End Function
     Public Function AddOrder(ByVal attName As String) As XmlNode
-        Dim retNode As XmlNode = AddSelect(attName)
-        Return retNode
+        Return AddSelect(attName)
     End Function
     Public Sub AddVal(ByVal val As String, ByVal pos As Long, Optional ByVal cmp As compareType = compareType.xsDefault)
         If IsVal(lastNde) Then
