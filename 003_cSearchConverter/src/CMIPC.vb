@@ -13,7 +13,6 @@ Public Class CMIPC : Inherits ConditionMaker
 		Dim db As New IxsaLix.Data.Database.Connector
 		Dim rs As IxsaLix.Data.Database.RecordSet
 		Dim qs As String
-		Dim ipclst As String = ""
 		Dim sb As New Text.StringBuilder("")
 		Dim idx As Long = 0
 		
@@ -44,8 +43,7 @@ Public Class CMIPC : Inherits ConditionMaker
 				prs.xmlSrch.AddCol("ipca", 0, xmlSearch.compareType.xsIn)
 			End If
 			
-			ipclst = sb.ToString()
-			prs.xmlSrch.AddMoreAttribute("ipclsta", ipclst)
+			prs.xmlSrch.AddMoreAttribute("ipclsta", sb.ToString())
 			
 			If rs.ValNum("chkSmart") <> 0 Then
 				prs.xmlSrch.AddMoreAttribute("smartsel", "True")
