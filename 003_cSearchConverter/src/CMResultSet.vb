@@ -9,10 +9,10 @@ Public Class CMResultSet : Inherits ConditionMaker
 		Dim db As New IxsaLix.Data.Database.Connector
 		Dim rs As IxsaLix.Data.Database.RecordSet
 		Dim qs As String
-		Dim invLst As String = ""
-		Dim invLstName As String = ""
+		Dim resIdLst As String = ""
+		Dim resNameLst As String = ""
 		
-		Dim ax As String = ""
+		Dim allFamMemLst As String = ""
 		If db.Connect(dbPath) = False Then Return
 		
 		' Like CMIPC, only the rows with seq equal to pos belong to this field.
@@ -26,20 +26,20 @@ Public Class CMResultSet : Inherits ConditionMaker
 			prs.xmlSrch.AddBrk(pos, "resSet")
 			' The row made current by the first ReadNext is added here, before the loop reads the
 			' rest. Both lists keep the same row order, for example "12,15" with "1,0".
-			invLst = invLst & "," & rs.ValStr("resId")
-			ax = ax & "," & rs.ValStr("allfammem")
+			resIdLst = resIdLst & "," & rs.ValStr("resId")
+			allFamMemLst = allFamMemLst & "," & rs.ValStr("allfammem")
 			While rs.ReadNext
-				invLst = invLst & "," & rs.ValStr("resId")
-				ax = ax & "," & rs.ValStr("allfammem")
+				resIdLst = resIdLst & "," & rs.ValStr("resId")
+				allFamMemLst = allFamMemLst & "," & rs.ValStr("allfammem")
 			End While
-			If invLst.Length > 0 Then invLst = invLst.Substring(1)
-			If ax.Length > 0 Then ax = ax.Substring(1)
+			If resIdLst.Length > 0 Then resIdLst = resIdLst.Substring(1)
+			If allFamMemLst.Length > 0 Then allFamMemLst = allFamMemLst.Substring(1)
 			
 			prs.xmlSrch.AddCol("resultset", 0, xmlSearch.compareType.xsIn)
-			prs.xmlSrch.AddMoreAttribute("rstsetlst", invLst)
-			prs.xmlSrch.AddMoreAttribute("rstsetfamlst", ax)
-			' invLstName is never filled, so resnamelist is written as an empty string.
-			prs.xmlSrch.AddMoreAttribute("resnamelist", invLstName)
+			prs.xmlSrch.AddMoreAttribute("rstsetlst", resIdLst)
+			prs.xmlSrch.AddMoreAttribute("rstsetfamlst", allFamMemLst)
+			' resNameLst is never filled, so resnamelist is written as an empty string.
+			prs.xmlSrch.AddMoreAttribute("resnamelist", resNameLst)
 			prs.xmlSrch.CloseCol()
 			prs.xmlSrch.CloseBrk()
 			
