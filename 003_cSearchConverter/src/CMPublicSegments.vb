@@ -9,13 +9,13 @@ Public Class CMPublicSegments : Inherits ConditionMaker
 		Dim db As New IxsaLix.Data.Database.Connector
 		Dim rs As IxsaLix.Data.Database.RecordSet
 		Dim qs As String
-		Dim invLst As String
-		Dim invLstName As String
-		Dim inv As String
+		Dim sgtIdLst As String
+		Dim sgtNameLst As String
+		Dim sgtId As String
 		
-		invLst = ""
-		invLstName = ""
-		inv = ""
+		sgtIdLst = ""
+		sgtNameLst = ""
+		sgtId = ""
 		If db.Connect(dbPath) = False Then Return
 		
 		qs = "select * from SrchFld11 where idx = " & srchId.ToString
@@ -28,15 +28,15 @@ Public Class CMPublicSegments : Inherits ConditionMaker
 			' For example, ids 5 and 7 with terms A and B give "5,7" and "5#A##7#B##".
 			rs.Reset()
 			While rs.ReadNext
-				inv = rs.ValStr("sgtid")
-				invLst = invLst & If(invLst = "", "", ",") & inv
-				invLstName = invLstName & inv & "#" & rs.ValStr("sgtterm") & "##"
+				sgtId = rs.ValStr("sgtid")
+				sgtIdLst = sgtIdLst & If(sgtIdLst = "", "", ",") & sgtId
+				sgtNameLst = sgtNameLst & sgtId & "#" & rs.ValStr("sgtterm") & "##"
 			End While
 			' The bracket is written even when there are no rows, and both lists are then empty.
 			prs.xmlSrch.AddBrk(pos, "sgt")
 			prs.xmlSrch.AddCol("insgt", 0, xmlSearch.compareType.xsIn)
-			prs.xmlSrch.AddMoreAttribute("sgtlst", invLst)
-			prs.xmlSrch.AddMoreAttribute("sgtnamelist", invLstName)
+			prs.xmlSrch.AddMoreAttribute("sgtlst", sgtIdLst)
+			prs.xmlSrch.AddMoreAttribute("sgtnamelist", sgtNameLst)
 			prs.xmlSrch.CloseCol()
 			prs.xmlSrch.CloseBrk()
 			
