@@ -7,7 +7,7 @@ Public Class CMApplicant
 
     End Sub
     Public Overrides Sub CreateXML(ByRef prs As cSearchConverter.Common.Parse, ByVal pos As Long)
-        Dim users As String = ""
+        Dim assIds As String = ""
         Dim names As String = ""
         Dim con As Connector = New Connector
         Dim fct As System.Xml.XmlNode
@@ -15,7 +15,7 @@ Public Class CMApplicant
         If con.Connect(dbPath) Then
             Dim recSet As RecordSet = con.GetRecordSet("select * from SrchFld4 where idx = " & srchId.ToString)
             If Not recSet Is Nothing Then
-                users = ""
+                assIds = ""
                 names = ""
                 recSet.ReadNext()
                 SetOperator(recSet)
@@ -24,7 +24,7 @@ Public Class CMApplicant
                 att = fct.OwnerDocument.CreateAttribute("type")
                 fct.Attributes.Append(att)
 
-                users = GetSrchDbAppList(names)
+                assIds = GetSrchDbAppList(names)
 
                 If recSet.ValBool("org") Then
                     'Organisation
@@ -38,12 +38,12 @@ Public Class CMApplicant
                         'Search subordinate applicants
                         att.Value = "2"
                         att = fct.OwnerDocument.CreateAttribute("termList")
-                        att.Value = users
+                        att.Value = assIds
                         fct.Attributes.Append(att)
-                        users = GetAppList(users)
+                        assIds = GetAppList(assIds)
                     End If
                     prs.xmlSrch.AddCol("asslst", 0, xmlSearch.compareType.xsIn)
-                    prs.xmlSrch.AddMoreAttribute("asslst", users)
+                    prs.xmlSrch.AddMoreAttribute("asslst", assIds)
                     prs.xmlSrch.AddMoreAttribute("assnamelst", names)
                     prs.xmlSrch.CloseCol()
 
