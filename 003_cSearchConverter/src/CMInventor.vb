@@ -7,7 +7,7 @@ Public Class CMInventor
     End Sub
     Public Overrides Sub CreateXML(ByRef prs As cSearchConverter.Common.Parse, ByVal pos As Long)
         Dim con As Connector = New Connector
-        Dim users As New System.Text.StringBuilder
+        Dim invIds As New System.Text.StringBuilder
         Dim names As New System.Text.StringBuilder
         If con.Connect(dbPath) Then
             Dim recSet As RecordSet = con.GetRecordSet("select * from SrchFld3_1 s1, SrchFld3 s2 where s1.idx = s2.idx and s1.idx = " & srchId.ToString)
@@ -16,17 +16,17 @@ Public Class CMInventor
                 SetOperator(recSet)
                 recSet.Reset()
                 While recSet.ReadNext
-                    users.Append("," & recSet.ValStr("invidx"))
+                    invIds.Append("," & recSet.ValStr("invidx"))
                     names.Append(recSet.ValStr("invidx") & "#" & IxsaLix.Data.XML.EntityConverter.Convert(recSet.ValStr("invtxt")).Replace("#", "&$35;") & "##")
                 End While
-                Dim uStr As String = users.ToString
+                Dim invIdStr As String = invIds.ToString
                 Dim nStr As String = names.ToString
-                If uStr.Length > 0 Then
-                    uStr = uStr.Substring(1)
+                If invIdStr.Length > 0 Then
+                    invIdStr = invIdStr.Substring(1)
                 End If
                 prs.xmlSrch.AddBrk(pos, "inv")
                 prs.xmlSrch.AddCol("invlst", 0, xmlSearch.compareType.xsIn)
-                prs.xmlSrch.AddMoreAttribute("invlst", uStr)
+                prs.xmlSrch.AddMoreAttribute("invlst", invIdStr)
                 prs.xmlSrch.AddMoreAttribute("invnamelst", nStr)
                 prs.xmlSrch.CloseCol()
                 prs.xmlSrch.CloseBrk()
