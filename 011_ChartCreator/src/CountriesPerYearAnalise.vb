@@ -44,7 +44,7 @@ Public Class CountriesPerYearAnalise
         xDoc.LoadXml(XML)
 
         Dim xElm As XmlElement = CType(xDoc.SelectSingleNode("RN"), XmlElement)
-        Dim appEntry As CountriesPerYearsYear.CountriesPerYearCountry
+        Dim ccEntry As CountriesPerYearsYear.CountriesPerYearCountry
 
         For Each xParent In xElm
             ' Each "years" element fills the next list entry in document order. More "years"
@@ -52,11 +52,11 @@ Public Class CountriesPerYearAnalise
             If xParent.Name = "years" Then
                 For Each xChild In xParent
 
-                    appEntry = New CountriesPerYearsYear.CountriesPerYearCountry
+                    ccEntry = New CountriesPerYearsYear.CountriesPerYearCountry
 
-                    appEntry.ccId = CType(xChild.FirstChild.InnerText, Short)
-                    appEntry.cnt = CInt(xChild.LastChild.InnerText)
-                    lst(cnt).ccLst.Add(appEntry)
+                    ccEntry.ccId = CType(xChild.FirstChild.InnerText, Short)
+                    ccEntry.cnt = CInt(xChild.LastChild.InnerText)
+                    lst(cnt).ccLst.Add(ccEntry)
                 Next
                 cnt += 1
             End If
@@ -120,13 +120,13 @@ Public Class CountriesPerYearAnalise
 
     Private Sub enableUsed(ByVal ccSelLst As List(Of String))
         For Each Elem As String In ccSelLst
-            For Each inELem As CountriesPerYearsYear In lst
-                For Each ccNme As CountriesPerYearsYear.CountriesPerYearCountry In inELem.ccLst
+            For Each yearEntry As CountriesPerYearsYear In lst
+                For Each ccEntry As CountriesPerYearsYear.CountriesPerYearCountry In yearEntry.ccLst
 
                     ' Exit For leaves only the innermost loop, so the first matching country in
                     ' each year is marked.
-                    If ccNme.ccNme = Elem Then
-                        ccNme.use = True
+                    If ccEntry.ccNme = Elem Then
+                        ccEntry.use = True
                         Exit For
                     End If
                 Next
