@@ -47,13 +47,13 @@ Public Class EvaluationAnalise
                 For Each xChild In xParent
                     ' Each child holds count (0), year (1) and name (2). Children with the same
                     ' name merge into one entry.
-                    Dim app As String = xChild.ChildNodes.Item(2).InnerText
+                    Dim evNme As String = xChild.ChildNodes.Item(2).InnerText
                     exists = False
 
                     ' The lookup runs over lst, which Start renews on each call, so only names
                     ' from the current result are matched.
                     For Each elm In lst
-                        If app = elm.nme Then
+                        If evNme = elm.nme Then
                             Eval = elm
                             exists = True
                             Exit For
@@ -97,11 +97,11 @@ Public Class EvaluationAnalise
         For Each xParent In xElm
             If xParent.Name = "topEv" Then
                 For Each xChild In xParent
-                    Dim app As String = xChild.ChildNodes.Item(2).InnerText
+                    Dim evNme As String = xChild.ChildNodes.Item(2).InnerText
                     exists = False
 
                     For Each elm In lst
-                        If app = elm.nme Then
+                        If evNme = elm.nme Then
                             Eval = elm
                             exists = True
                             Exit For
