@@ -166,11 +166,11 @@ Public Class ChartCreator
         ModifyArea()
 
         'get max count from all
-        For Each appEty As SegmentEntry In lst
+        For Each sgtEty As SegmentEntry In lst
             ' Segment points are running totals, so each segment's peak is the sum of all its
             ' years.
             localMaxVal = 0
-            For Each yearEty As SegmentEntry.SegmentEntryYearCnt In appEty.years
+            For Each yearEty As SegmentEntry.SegmentEntryYearCnt In sgtEty.years
                 localMaxVal += yearEty.cnt
             Next
             If localMaxVal > maxVal Then
@@ -201,9 +201,9 @@ Public Class ChartCreator
         CreateTitle(GetLng(2665)) 'Segmente (gefiltert)
         ModifyArea()
 
-        For Each appEty As SegmentEntryWithRs In lst
-            If appEty.cnt > maxVal Then
-                maxVal = appEty.cnt
+        For Each sgtEty As SegmentEntryWithRs In lst
+            If sgtEty.cnt > maxVal Then
+                maxVal = sgtEty.cnt
             End If
         Next
 
@@ -261,9 +261,9 @@ Public Class ChartCreator
         InsertSegmAnlValuesSimplePie(lst)
         CreateTitle(GetLng(2665)) 'Segmente (gefiltert)
         ModifyArea()
-        For Each appEty As SegmentEntryWithRs In lst
-            If appEty.cnt > maxVal Then
-                maxVal = appEty.cnt
+        For Each sgtEty As SegmentEntryWithRs In lst
+            If sgtEty.cnt > maxVal Then
+                maxVal = sgtEty.cnt
             End If
         Next
         ChangeInterval(maxVal)
@@ -283,9 +283,9 @@ Public Class ChartCreator
         InsertEvAnlValuesPie(lst)
         CreateTitle(GetLng(2789)) 'Wertung
         ModifyArea()
-        For Each appEty As EvEntry In lst
-            If appEty.cnt > maxVal Then
-                maxVal = appEty.cnt
+        For Each evEty As EvEntry In lst
+            If evEty.cnt > maxVal Then
+                maxVal = evEty.cnt
             End If
         Next
         ChangeInterval(maxVal)
@@ -313,11 +313,11 @@ Public Class ChartCreator
         InsertEvAnlValuesYears(lst)
         CreateTitle(GetLng(2788) & " (" & dteTypeStr & ")")
         ModifyArea()
-        For Each appEty As EvEntry In lst
+        For Each evEty As EvEntry In lst
             ' The Y range must cover the final running total of each evaluation, because the
             ' points are cumulated.
-            If appEty.GetAllYearsCummulated > maxVal Then
-                maxVal = appEty.GetAllYearsCummulated
+            If evEty.GetAllYearsCummulated > maxVal Then
+                maxVal = evEty.GetAllYearsCummulated
             End If
         Next
         ChangeInterval(maxVal)
