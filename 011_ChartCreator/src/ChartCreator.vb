@@ -894,8 +894,8 @@ Public Class ChartCreator
         For Each evEty As EvEntry In lst
             ' A linear scan over allYearsLst removes duplicates, so a year repeated within or
             ' across entries gives a single label.
-            For Each evEty2 As EvEntry.EvEntryYears In evEty.years
-                Dim vl As System.Int64 = evEty2.year
+            For Each yearEty As EvEntry.EvEntryYears In evEty.years
+                Dim vl As System.Int64 = yearEty.year
                 yearExists = False
                 For Each nl As System.Int64 In allYearsLst
                     If nl = vl Then
@@ -922,10 +922,10 @@ Public Class ChartCreator
             chrtFrm.Chart.ChartAreas(0).AxisX.CustomLabels.Add(startPos, stopPos, nl.ToString)
             x = 1
             yearExists = False
-            For Each evEty3 As EvEntry In lst
+            For Each evEty As EvEntry In lst
                 yearExists = False
-                For Each evEty4 As EvEntry.EvEntryYears In evEty3.years
-                    If nl = evEty4.year Then
+                For Each yearEty As EvEntry.EvEntryYears In evEty.years
+                    If nl = yearEty.year Then
                         yearExists = True
                     End If
                 Next
@@ -936,7 +936,7 @@ Public Class ChartCreator
                     Dim lEty As New EvEntry.EvEntryYears
                     lEty.cnt = 0
                     lEty.year = nl
-                    evEty3.years.Add(lEty)
+                    evEty.years.Add(lEty)
 
                 End If
             Next
@@ -952,10 +952,10 @@ Public Class ChartCreator
         ' This sort runs after padding and before the series are created. The series order, and so
         ' the colours, follows EvEntryComparer rather than the caller's order.
         lst.Sort(New EvEntryComparer)
-        For Each evEty5 As EvEntry In lst
+        For Each evEty As EvEntry In lst
             chrtReg = New Series
-            chrtReg.Name = evEty5.nme
-            chrtReg.AxisLabel = evEty5.nme
+            chrtReg.Name = evEty.nme
+            chrtReg.AxisLabel = evEty.nme
             chrtFrm.Chart.Series.Add(chrtReg)
         Next
 
@@ -968,8 +968,8 @@ Public Class ChartCreator
         For Each evEty As EvEntry In lst
             hCount = 0
             cumultaedCount = 0
-            For Each evEty2 As EvEntry.EvEntryYears In evEty.years
-                cumultaedCount += evEty2.cnt
+            For Each yearEty As EvEntry.EvEntryYears In evEty.years
+                cumultaedCount += yearEty.cnt
                 hCount += 1
                 chrtFrm.Chart.Series(x).Points.AddXY(hCount, cumultaedCount)
 
