@@ -558,13 +558,13 @@ Public Class ChartCreator
     Private Sub SetColors(Optional isDataPoint As Boolean = False)
         Dim colorList As New List(Of Color)
         Dim loopCounter As Integer = 0
-        colorList.Add(Color.FromArgb(CInt(&HFF0080FF)))
+        colorList.Add(Color.FromArgb(&HFF0080FF))
         colorList.Add(Color.OrangeRed)
         colorList.Add(Color.Yellow)
-        colorList.Add(Color.FromArgb(CInt(&HFF18D134)))
+        colorList.Add(Color.FromArgb(&HFF18D134))
         colorList.Add(Color.Orange)
-        colorList.Add(Color.FromArgb(CInt(&HFF55CDF4)))
-        colorList.Add(Color.FromArgb(CInt(&HFF8365B4)))
+        colorList.Add(Color.FromArgb(&HFF55CDF4))
+        colorList.Add(Color.FromArgb(&HFF8365B4))
         colorList.Add(Color.GreenYellow)
         colorList.Add(Color.LimeGreen)
 
