@@ -243,17 +243,17 @@ Public Class ChartForm
             Return
         End If
         Dim aChartResult As HitTestResult
-        Dim temp As DataPoint
+        Dim hitPoint As DataPoint
         Dim serieHit As Series
         Dim sgtId, segmIdX As Integer
-        Dim segmId As SegmentEntryWithRs
+        Dim sgtEntry As SegmentEntryWithRs
 
         'Get actual Hit-Object
         aChartResult = Me.Chart.HitTest(e.X, e.Y)
         'If Object is a datapoint do this:
         If aChartResult.ChartElementType = ChartElementType.DataPoint Then
             serieHit = aChartResult.Series
-            temp = Nothing
+            hitPoint = Nothing
 
             '------------------------------------------------------------------------
             'All Charttypes
@@ -264,7 +264,7 @@ Public Class ChartForm
                 'Which dataseries belongs to the selected serie?
                 If serieHit.Name = Me.Chart.Series(x).Name Then
                     'Set datapoint, on which the cursor is hovering last time
-                    temp = Me.Chart.Series(x).Points(aChartResult.PointIndex)
+                    hitPoint = Me.Chart.Series(x).Points(aChartResult.PointIndex)
                 End If
             Next
             '------------------------------------------------------------------------
@@ -274,15 +274,15 @@ Public Class ChartForm
 
             If Me.m_Type = ChartType.MemPerCcPerYear Then
                 'Year is the key of AxisLabel
-                RaiseEvent ccPerYear(temp.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(temp.XValue - 1).Text, Me.m_SvrTabId)
+                RaiseEvent ccPerYear(hitPoint.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(hitPoint.XValue - 1).Text, Me.m_SvrTabId)
                 '------------------------------------------------------------------------
                 'Chart Mem per segment
                 '------------------------------------------------------------------------
             ElseIf m_Type = ChartType.MemPerSeg Then
                 'segment name is xlable [xValue - 1 = index of xlabel]
-                For Each segmId In GlobModule.Glob.SimpleSegmIdLst
-                    If segmId.sgtNme = Me.Chart.ChartAreas(0).AxisX.CustomLabels(temp.XValue - 1).Text Then
-                        segmIdX = segmId.sgtId
+                For Each sgtEntry In GlobModule.Glob.SimpleSegmIdLst
+                    If sgtEntry.sgtNme = Me.Chart.ChartAreas(0).AxisX.CustomLabels(hitPoint.XValue - 1).Text Then
+                        segmIdX = sgtEntry.sgtId
                     End If
                 Next
                 RaiseEvent segment(segmIdX)
@@ -291,44 +291,44 @@ Public Class ChartForm
                 '------------------------------------------------------------------------
             ElseIf Me.m_Type = ChartType.MemPerSegPerYear Then
                 'Year is the key of AxisLabel
-                RaiseEvent segmentPerYear(temp.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(temp.XValue - 1).Text)
+                RaiseEvent segmentPerYear(hitPoint.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(hitPoint.XValue - 1).Text)
                 '------------------------------------------------------------------------
                 'Chart Memberships per Year
                 '------------------------------------------------------------------------
             ElseIf Me.m_Type = ChartType.MemPerYear Then
-                RaiseEvent memPerYear(Me.Chart.ChartAreas(0).AxisX.CustomLabels(temp.XValue - 1).Text, Me.m_SvrTabId)
+                RaiseEvent memPerYear(Me.Chart.ChartAreas(0).AxisX.CustomLabels(hitPoint.XValue - 1).Text, Me.m_SvrTabId)
                 '------------------------------------------------------------------------
                 'Chart Appointments per Year
                 '------------------------------------------------------------------------
             ElseIf Me.m_Type = ChartType.AppPerYear Then
-                RaiseEvent appPerYear(temp.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(temp.XValue - 1).Text, Me.m_SvrTabId)
+                RaiseEvent appPerYear(hitPoint.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(hitPoint.XValue - 1).Text, Me.m_SvrTabId)
                 '------------------------------------------------------------------------------------
                 'Chart Evaluation Member per Year
                 '------------------------------------------------------------------------------------
             ElseIf Me.m_Type = ChartType.EvalPerYear Then
                 'atId as string -> multiple eval allowed
-                RaiseEvent evalPerYearSearch(temp.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(temp.XValue - 1).Text, Me.m_SvrTabId)
+                RaiseEvent evalPerYearSearch(hitPoint.AxisLabel, Me.Chart.ChartAreas(0).AxisX.CustomLabels(hitPoint.XValue - 1).Text, Me.m_SvrTabId)
                 '------------------------------------------------------------------------
                 'Chart Rechtsstand pie
                 '------------------------------------------------------------------------
             ElseIf Me.m_Type = ChartType.RsPie Then
                 'atId as string -> multiple at allowed
 
-                RaiseEvent rsSearch(temp.AxisLabel, Me.m_SvrTabId)
+                RaiseEvent rsSearch(hitPoint.AxisLabel, Me.m_SvrTabId)
                 '------------------------------------------------------------------------
                 'Chart Evaluation => chart pie with one pie for all evaluations with entries
                 '------------------------------------------------------------------------
             ElseIf Me.m_Type = ChartType.EvalPie Then
                 'atId as string -> multiple at allowed
-                RaiseEvent evalSearch(temp.AxisLabel, m_SvrTabId)
+                RaiseEvent evalSearch(hitPoint.AxisLabel, m_SvrTabId)
                 '------------------------------------------------------------------------
                 'Chart Mem per segment for one year 
                 '------------------------------------------------------------------------
             ElseIf Me.m_Type = ChartType.MemPerSegPie Then
                 'segment name is xlable [xValue - 1 = index of xlabel]
-                For Each segmId In GlobModule.Glob.SimpleSegmIdLst
-                    If segmId.sgtNme = Me.Chart.ChartAreas(0).AxisX.CustomLabels(temp.XValue - 1).Text Then
-                        sgtId = segmId.sgtId
+                For Each sgtEntry In GlobModule.Glob.SimpleSegmIdLst
+                    If sgtEntry.sgtNme = Me.Chart.ChartAreas(0).AxisX.CustomLabels(hitPoint.XValue - 1).Text Then
+                        sgtId = sgtEntry.sgtId
                     End If
                 Next
                 RaiseEvent segment(sgtId)
