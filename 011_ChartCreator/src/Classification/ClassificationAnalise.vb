@@ -264,11 +264,11 @@ Namespace Classification
             ' the OK handler reads Cells(0). Code and text must stay at 2 and 3 for the
             ' AutoSizeMode settings after filling. The Create*Lst methods add cells in this same
             ' order.
-            Dim cmdOK As New DataGridViewCheckBoxColumn
-            cmdOK.SortMode = DataGridViewColumnSortMode.Automatic
-            cmdOK.HeaderText = LocalisationDb.GetLng(2778)
-            cmdOK.Width = 75
-            cmdOK.Name = "clmUse"
+            Dim clmUse As New DataGridViewCheckBoxColumn
+            clmUse.SortMode = DataGridViewColumnSortMode.Automatic
+            clmUse.HeaderText = LocalisationDb.GetLng(2778)
+            clmUse.Width = 75
+            clmUse.Name = "clmUse"
 
             Dim clmRank As New DataGridViewTextBoxColumn
             clmRank.HeaderCell = New SipSortArrowColumnHeaderCell
@@ -303,7 +303,7 @@ Namespace Classification
             clmCount.HeaderText = LocalisationDb.GetLng(1050)
             clmCount.Name = "clmCount"
 
-            _topClassFrm.lstClass.Columns.Add(cmdOK)
+            _topClassFrm.lstClass.Columns.Add(clmUse)
             _topClassFrm.lstClass.Columns.Add(clmRank)
             _topClassFrm.lstClass.Columns.Add(clmCode)
             _topClassFrm.lstClass.Columns.Add(clmTxt)
@@ -358,10 +358,10 @@ Namespace Classification
                 For Each cls As ClassPerYearEty In _classPerYearLst.Values
 
                     Dim row As New SipViewRow
-                    Dim cmdCell As New DataGridViewCheckBoxCell
+                    Dim chkCell As New DataGridViewCheckBoxCell
 
-                    cmdCell.Value = False
-                    row.Cells.Add(cmdCell)
+                    chkCell.Value = False
+                    row.Cells.Add(chkCell)
 
                     Dim clmRank As New DataGridViewTextBoxCell
                     ' The rank is only the position in the incoming collection and is not worked
@@ -432,10 +432,10 @@ Namespace Classification
                 For Each cls As IxsaLix.Types.Analyse.ClassEty In _classLst
 
                     Dim row As New SipViewRow
-                    Dim cmdCell As New DataGridViewCheckBoxCell
+                    Dim chkCell As New DataGridViewCheckBoxCell
 
-                    cmdCell.Value = False
-                    row.Cells.Add(cmdCell)
+                    chkCell.Value = False
+                    row.Cells.Add(chkCell)
 
                     Dim clmRank As New DataGridViewTextBoxCell
                     clmRank.Value = ident + 1
@@ -510,10 +510,10 @@ Namespace Classification
                 For Each cls As ClassPerYearEty In _classPerYearLst.Values
 
                     Dim row As New SipViewRow
-                    Dim cmdCell As New DataGridViewCheckBoxCell
+                    Dim chkCell As New DataGridViewCheckBoxCell
 
-                    cmdCell.Value = False
-                    row.Cells.Add(cmdCell)
+                    chkCell.Value = False
+                    row.Cells.Add(chkCell)
 
                     Dim clmRank As New DataGridViewTextBoxCell
                     clmRank.Value = ident + 1
@@ -603,10 +603,10 @@ Namespace Classification
                 For Each cls As IxsaLix.Types.Analyse.ClassEty In _classLst
 
                     Dim row As New SipViewRow
-                    Dim cmdCell As New DataGridViewCheckBoxCell
+                    Dim chkCell As New DataGridViewCheckBoxCell
 
-                    cmdCell.Value = False
-                    row.Cells.Add(cmdCell)
+                    chkCell.Value = False
+                    row.Cells.Add(chkCell)
 
                     Dim clmRank As New DataGridViewTextBoxCell
                     clmRank.Value = ident + 1
