@@ -22,9 +22,9 @@ Public Class ExcelExportStarter
     Public Sub TH_Export(ByVal par() As Object)
 
         Try
-            Dim ex As New FormExcelExport(CType(par(0), Integer()), CType(par(1), Long()), CType(par(2), IxsaLix.Types.User))
+            Dim frmExport As New FormExcelExport(CType(par(0), Integer()), CType(par(1), Long()), CType(par(2), IxsaLix.Types.User))
             isRunning = True
-            ex.ShowDialog()
+            frmExport.ShowDialog()
             isRunning = False
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
