@@ -219,11 +219,7 @@ Public Class ExcelExport_v2
 #Region "LinkDocument"
 
     Private Function GetDocNoLink(docId As String) As String
-        Dim docNoLink As String
-
-        docNoLink = "http://www.patentviewer.example/13_Data/PatentViewer.aspx?typ=1&ff=&d=" & docId
-
-        Return docNoLink
+        Return "http://www.patentviewer.example/13_Data/PatentViewer.aspx?typ=1&ff=&d=" & docId
     End Function
 
     Private Function GetDocId(docNo As String, patentList As Dictionary(Of Long, SipPatentMember)) As String
@@ -252,11 +248,7 @@ Public Class ExcelExport_v2
 
 #Region "ExcelLink"
     Private Function GetExcelLink(ByVal link As String, linkTxt As String) As String
-        Dim excelLink As String
-
-        excelLink = """" & link & """" & ";" & """" & linkTxt & """"
-
-        Return excelLink
+        Return """" & link & """" & ";" & """" & linkTxt & """"
     End Function
 
 #End Region
