@@ -587,7 +587,6 @@ Public Class ResultListData
     ''' longer path, so "A\B" is dropped when "A\B\C" is listed.
     ''' </summary>
     Private Function GetSortetSgtNmes(ByVal d As Document) As String
-        Dim retVal As String = ""
         Dim sv As SegmentValue = d.Values(DownloadParameter.SEGMENT)
         Dim sortsegNames As New List(Of String)
         Dim segNameToRemove As New List(Of String)
@@ -611,8 +610,7 @@ Public Class ResultListData
         End Try
         sortsegNames.Sort(New SgtComparer)
         ' The list can only have shrunk, so passing the original count keeps all remaining paths.
-        retVal = GetSortedArrLst(sortsegNames, sv.SgtList.Count)
-        Return retVal
+        Return GetSortedArrLst(sortsegNames, sv.SgtList.Count)
     End Function
 
     Public Function GetFullTextFromIdx(ByVal idx As Long, ByVal t As DownloadParameter) As String
