@@ -329,7 +329,7 @@ Public Class FormExcelExport
         ' status-comment choice, 15 IPC, 16 Sgt, 17 family id, 18 family, 19 family legal status,
         ' 20 no link, 21 CPC, 22 priority, 23 opposition date, 24 PDF link. New flags must be
         ' appended at the end, never inserted.
-        Dim optStr As String = String.Concat(New String(24) {CStr(CDbl(Convert.ToInt32(chkBxImg.Checked).ToString)), Convert.ToInt32(chkBxTitle.Checked).ToString,
+        Dim optStr As String = String.Concat(New String(24) {Convert.ToInt32(chkBxImg.Checked).ToString, Convert.ToInt32(chkBxTitle.Checked).ToString,
             Convert.ToInt32(chkBxAbst.Checked).ToString, Convert.ToInt32(chkBxFiled.Checked).ToString, Convert.ToInt32(chkBxRank.Checked).ToString,
             Convert.ToInt32(chkBxLds.Checked).ToString, Convert.ToInt32(chkBxStat.Checked).ToString, Convert.ToInt32(chkBxApp.Checked).ToString,
             Convert.ToInt32(chkBxInv.Checked).ToString, Convert.ToInt32(chkBxLegalStat.Checked).ToString, Convert.ToInt32(chkBxPub.Checked).ToString,
