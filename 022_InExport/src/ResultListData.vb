@@ -187,42 +187,42 @@ Public Class ResultListData
         ' Columns are located later by key through GetColIdx, not by position; additional field
         ' columns sit between PDF-Link and the comment columns.
         Tables.Add
-        Tables(0).Columns.Add(New ResultListDataColumn(100, "DocNo"))
-        Tables(0).Columns.Add(New ResultListDataColumn(200, "Images"))
-        Tables(0).Columns.Add(New ResultListDataColumn(300, "Title"))
-        Tables(0).Columns.Add(New ResultListDataColumn(400, "Abstract"))
-        Tables(0).Columns.Add(New ResultListDataColumn(500, "Filed"))
-        Tables(0).Columns.Add(New ResultListDataColumn(600, "Published"))
-        Tables(0).Columns.Add(New ResultListDataColumn(700, "Applicant"))
-        Tables(0).Columns.Add(New ResultListDataColumn(800, "Inventor"))
-        Tables(0).Columns.Add(New ResultListDataColumn(900, "Legal Status"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1000, "IPC"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2800, "CPC"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1100, "Segment"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2900, "Priority Doc."))
-        Tables(0).Columns.Add(New ResultListDataColumn(3000, "Citation"))
-        Tables(0).Columns.Add(New ResultListDataColumn(3100, "PDF-Link"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.DocNo, "DocNo"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Image, "Images"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Title, "Title"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Abstract, "Abstract"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Filed, "Filed"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Published, "Published"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Applicant, "Applicant"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Inventor, "Inventor"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.LegalStatus, "Legal Status"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.IPC, "IPC"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.CPC, "CPC"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Segment, "Segment"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Priority, "Priority Doc."))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Citation, "Citation"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.PDFLink, "PDF-Link"))
         For Each f As AdditionalField In mAddFldList.Values
             Tables(0).Columns.Add(New ResultListDataColumn(f.Id, f.Name))
         Next
-        Tables(0).Columns.Add(New ResultListDataColumn(1200, "corp. Abstract"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1300, "corp. Abstract Author"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1400, "corp. Abstract Date"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1500, "last Document Comment"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1501, "last Document Comment Status"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1600, "Document Comment Author"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1700, "Document Comment Date"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1800, "last Family Comment"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1801, "last Family Comment Status"))
-        Tables(0).Columns.Add(New ResultListDataColumn(1900, "Family Comment Author"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2000, "Family Comment Date"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2300, "highest value Comment"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2400, "highest value Comment Status"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2500, "value Comment Author"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2600, "value Comment Date"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2100, "FamId"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2200, "Patent Family"))
-        Tables(0).Columns.Add(New ResultListDataColumn(2700, "LegalStatLink"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.CorpAbstract, "corp. Abstract"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.CorpAbstractAuthor, "corp. Abstract Author"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.CorpAbstractDate, "corp. Abstract Date"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.LastDocCmt, "last Document Comment"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.LastDocCmtStat, "last Document Comment Status"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.DocCmtAuthor, "Document Comment Author"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.DocCmtDate, "Document Comment Date"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.LastFamCmt, "last Family Comment"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.LastFamCmtStat, "last Family Comment Status"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.FamCmtAuthor, "Family Comment Author"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.FamCmtDate, "Family Comment Date"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.HighValCmt, "highest value Comment"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.HighValCmtStat, "highest value Comment Status"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.ValCmtAuthor, "value Comment Author"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.ValCmtDate, "value Comment Date"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.FamId, "FamId"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.Fam, "Patent Family"))
+        Tables(0).Columns.Add(New ResultListDataColumn(DataColumnType.LegalStatLink, "LegalStatLink"))
         Dim downloadTime As Integer = 0
         For Each docId As Long In docIds
             downloadTime = 0
@@ -268,7 +268,7 @@ Public Class ResultListData
             If Not mInvCnt.ContainsKey(d.DocId) Then mInvCnt.Add(d.DocId, 0)
             If Not mIpcCnt.ContainsKey(d.DocId) Then mIpcCnt.Add(d.DocId, 0)
             Dim row As DataRow = Tables(0).NewRow
-            row.Item(GetColIdx(100)) = GetDocNo(d)
+            row.Item(GetColIdx(DataColumnType.DocNo)) = GetDocNo(d)
             If ShowColumn.showCol.ImgCol Then
                 If d.Values.ContainsKey(DownloadParameter.IMAGE) Then
                     Dim iv As ImageValue = d.Values(DownloadParameter.IMAGE)
@@ -309,7 +309,7 @@ Public Class ResultListData
                     Else
                         title = ft.Text
                     End If
-                    row.Item(GetColIdx(300)) = title
+                    row.Item(GetColIdx(DataColumnType.Title)) = title
                     ' Dictionary.Add throws if the same DocId is processed twice in one instance,
                     ' so each id is expected once.
                     mFullTextList(d.DocId).Add(DownloadParameter.TITLE, title)
@@ -337,7 +337,7 @@ Public Class ResultListData
                     Else
                         abst = ft.Text
                     End If
-                    row.Item(GetColIdx(400)) = abst
+                    row.Item(GetColIdx(DataColumnType.Abstract)) = abst
                     mFullTextList(d.DocId).Add(DownloadParameter.ABSTRACT, abst)
                 End If
             End If
@@ -348,16 +348,16 @@ Public Class ResultListData
                     ' Localised uses the current culture's short date; otherwise a fixed
                     ' year.month.day with dots.
                     If m_useLocalisedDateFormat Then
-                        row.Item(GetColIdx(500)) = bv.Filed.ToShortDateString
-                        row.Item(GetColIdx(600)) = bv.Published.ToShortDateString
+                        row.Item(GetColIdx(DataColumnType.Filed)) = bv.Filed.ToShortDateString
+                        row.Item(GetColIdx(DataColumnType.Published)) = bv.Published.ToShortDateString
                     Else
-                        row.Item(GetColIdx(500)) = bv.Filed.ToString("yyyy.MM.dd")
-                        row.Item(GetColIdx(600)) = bv.Published.ToString("yyyy.MM.dd")
+                        row.Item(GetColIdx(DataColumnType.Filed)) = bv.Filed.ToString("yyyy.MM.dd")
+                        row.Item(GetColIdx(DataColumnType.Published)) = bv.Published.ToString("yyyy.MM.dd")
                     End If
                     ' With all three priority parts empty the cell holds two spaces.
-                    row(GetColIdx(2900)) = bv.PrioCC & " " & bv.PrioAppNo & " " & bv.PrioKD
+                    row(GetColIdx(DataColumnType.Priority)) = bv.PrioCC & " " & bv.PrioAppNo & " " & bv.PrioKD
                     Dim legalStat As LSType = bv.LegalState
-                    row.Item(GetColIdx(900)) = legalStat.ToString
+                    row.Item(GetColIdx(DataColumnType.LegalStatus)) = legalStat.ToString
                 End If
             End If
             If ShowColumn.showCol.AppCol Then
@@ -367,10 +367,10 @@ Public Class ResultListData
                         ' Counts are per DocId and never reset, so they add up over every row
                         ' built for that id.
                         mAppCnt(d.DocId) += 1
-                        If row.Item(GetColIdx(700)).ToString = "" Then
-                            row.Item(GetColIdx(700)) = a
+                        If row.Item(GetColIdx(DataColumnType.Applicant)).ToString = "" Then
+                            row.Item(GetColIdx(DataColumnType.Applicant)) = a
                         Else
-                            row.Item(GetColIdx(700)) = row.Item(GetColIdx(700)).ToString & "," & Environment.NewLine & a
+                            row.Item(GetColIdx(DataColumnType.Applicant)) = row.Item(GetColIdx(DataColumnType.Applicant)).ToString & "," & Environment.NewLine & a
                         End If
                     Next
                 End If
@@ -380,10 +380,10 @@ Public Class ResultListData
                     Dim ai As AppInvValue = d.Values(DownloadParameter.INVENTOR)
                     For Each a As String In ai.List.Values
                         mInvCnt(d.DocId) += 1
-                        If row.Item(GetColIdx(800)).ToString = "" Then
-                            row.Item(GetColIdx(800)) = a
+                        If row.Item(GetColIdx(DataColumnType.Inventor)).ToString = "" Then
+                            row.Item(GetColIdx(DataColumnType.Inventor)) = a
                         Else
-                            row.Item(GetColIdx(800)) = row.Item(GetColIdx(800)).ToString & "," & Environment.NewLine & a
+                            row.Item(GetColIdx(DataColumnType.Inventor)) = row.Item(GetColIdx(DataColumnType.Inventor)).ToString & "," & Environment.NewLine & a
                         End If
                     Next
                 End If
@@ -405,16 +405,16 @@ Public Class ResultListData
                             ' CPC items go to the CPC column, every other type to IPC; mIpcCnt
                             ' counts both.
                             If item.Type <> IPCItemType.CPC Then
-                                If row.Item(GetColIdx(1000)).ToString = "" Then
-                                    row.Item(GetColIdx(1000)) = ipctext
+                                If row.Item(GetColIdx(DataColumnType.IPC)).ToString = "" Then
+                                    row.Item(GetColIdx(DataColumnType.IPC)) = ipctext
                                 Else
-                                    row.Item(GetColIdx(1000)) = row.Item(GetColIdx(1000)).ToString & Environment.NewLine & ipctext
+                                    row.Item(GetColIdx(DataColumnType.IPC)) = row.Item(GetColIdx(DataColumnType.IPC)).ToString & Environment.NewLine & ipctext
                                 End If
                             Else
-                                If row.Item(GetColIdx(2800)).ToString = "" Then
-                                    row.Item(GetColIdx(2800)) = ipctext
+                                If row.Item(GetColIdx(DataColumnType.CPC)).ToString = "" Then
+                                    row.Item(GetColIdx(DataColumnType.CPC)) = ipctext
                                 Else
-                                    row.Item(GetColIdx(2800)) = row.Item(GetColIdx(2800)).ToString & Environment.NewLine & ipctext
+                                    row.Item(GetColIdx(DataColumnType.CPC)) = row.Item(GetColIdx(DataColumnType.CPC)).ToString & Environment.NewLine & ipctext
                                 End If
                             End If
                         End If
@@ -423,7 +423,7 @@ Public Class ResultListData
             End If
             If ShowColumn.showCol.SgtCol Then
                 If d.Values.ContainsKey(DownloadParameter.SEGMENT) Then
-                    row.Item(GetColIdx(1100)) = GetSortetSgtNmes(d)
+                    row.Item(GetColIdx(DataColumnType.Segment)) = GetSortetSgtNmes(d)
                 End If
             End If
             If d.Values.ContainsKey(DownloadParameter.FAMILY) Then
@@ -441,9 +441,9 @@ Public Class ResultListData
                 If d.Values.ContainsKey(DownloadParameter.COMMENT) Then
                     Dim cv As CommentValue = d.Values(DownloadParameter.COMMENT)
                     If cv.Comment <> "" Then
-                        row.Item(GetColIdx(1200)) = cv.Comment
-                        row.Item(GetColIdx(1300)) = cv.UsrName
-                        row.Item(GetColIdx(1400)) = cv.LMod.ToString("yyyy.MM.dd")
+                        row.Item(GetColIdx(DataColumnType.CorpAbstract)) = cv.Comment
+                        row.Item(GetColIdx(DataColumnType.CorpAbstractAuthor)) = cv.UsrName
+                        row.Item(GetColIdx(DataColumnType.CorpAbstractDate)) = cv.LMod.ToString("yyyy.MM.dd")
                     End If
                 End If
             End If
@@ -481,7 +481,7 @@ Public Class ResultListData
                     ' Only the member matching this document supplies FamId and the newest comment
                     ' of the document itself.
                     If sm.DocId = d.DocId Then
-                        row.Item(GetColIdx(2100)) = sm.FamId
+                        row.Item(GetColIdx(DataColumnType.FamId)) = sm.FamId
                         For Each dc As DocumentComment In sm.DocCmtCmtList.Values
                             If docCmt.CrDate < dc.CrDate Then
                                 docCmt = dc
@@ -498,36 +498,36 @@ Public Class ResultListData
                     astrPatFamLst.Add(strPatFam)
                 Next
                 If docCmt.DocId > -1 Then
-                    row.Item(GetColIdx(1500)) = docCmt.Comment
-                    row.Item(GetColIdx(1501)) = docCmtStat
-                    row.Item(GetColIdx(1600)) = CType(docCmt.CrUsr, Types.KeyNameType).Name
-                    row.Item(GetColIdx(1700)) = docCmt.CrDate.ToString("yyyy.MM.dd")
+                    row.Item(GetColIdx(DataColumnType.LastDocCmt)) = docCmt.Comment
+                    row.Item(GetColIdx(DataColumnType.LastDocCmtStat)) = docCmtStat
+                    row.Item(GetColIdx(DataColumnType.DocCmtAuthor)) = CType(docCmt.CrUsr, Types.KeyNameType).Name
+                    row.Item(GetColIdx(DataColumnType.DocCmtDate)) = docCmt.CrDate.ToString("yyyy.MM.dd")
                 End If
                 If doccmtvalmax.DocId > -1 Then
-                    row.Item(GetColIdx(1800)) = doccmtvalmax.Comment
-                    row.Item(GetColIdx(1801)) = docCmtStatMax
-                    row.Item(GetColIdx(1900)) = CType(doccmtvalmax.CrUsr, Types.KeyNameType).Name
-                    row.Item(GetColIdx(2000)) = doccmtvalmax.CrDate.ToString("yyyy.MM.dd")
+                    row.Item(GetColIdx(DataColumnType.LastFamCmt)) = doccmtvalmax.Comment
+                    row.Item(GetColIdx(DataColumnType.LastFamCmtStat)) = docCmtStatMax
+                    row.Item(GetColIdx(DataColumnType.FamCmtAuthor)) = CType(doccmtvalmax.CrUsr, Types.KeyNameType).Name
+                    row.Item(GetColIdx(DataColumnType.FamCmtDate)) = doccmtvalmax.CrDate.ToString("yyyy.MM.dd")
                 End If
                 If doccmtmax.DocId > -1 Then
-                    row.Item(GetColIdx(2300)) = doccmtmax.Comment
-                    row.Item(GetColIdx(2400)) = docCmtStatValMax
-                    row.Item(GetColIdx(2500)) = CType(doccmtmax.CrUsr, Types.KeyNameType).Name
-                    row.Item(GetColIdx(2600)) = doccmtmax.CrDate.ToString("yyyy.MM.dd")
+                    row.Item(GetColIdx(DataColumnType.HighValCmt)) = doccmtmax.Comment
+                    row.Item(GetColIdx(DataColumnType.HighValCmtStat)) = docCmtStatValMax
+                    row.Item(GetColIdx(DataColumnType.ValCmtAuthor)) = CType(doccmtmax.CrUsr, Types.KeyNameType).Name
+                    row.Item(GetColIdx(DataColumnType.ValCmtDate)) = doccmtmax.CrDate.ToString("yyyy.MM.dd")
                 End If
             End If
             ' The server-side template has its {LG} and {memid} placeholders replaced; memid is 0
             ' when the document is not among its family members.
             Dim linkstr As String = srvSet.ValStr("G_Lnk_LegStatInfo").Replace("{LG}", LocalisationDb.SelectedLng).Replace("{memid}", CStr(GetMemId(d)))
-            row.Item(GetColIdx(2700)) = linkstr
+            row.Item(GetColIdx(DataColumnType.LegalStatLink)) = linkstr
             Dim imgLnk As String = "http://imageserver.example/PDF.aspx?cc=" & d.CC & "&docno=" & d.DocNo & "&kd=" & d.KD
-            row.Item(GetColIdx(3100)) = imgLnk
+            row.Item(GetColIdx(DataColumnType.PDFLink)) = imgLnk
             ' The first member stored for a DocId is kept.
             If Not mPatentList.ContainsKey(d.DocId) Then mPatentList.Add(d.DocId, GetPatent(d))
             If Not astrPatFamLst Is Nothing Then
                 ' Sorted as plain strings, then cut to MaxPatFamCnt entries.
                 astrPatFamLst.Sort()
-                row.Item(GetColIdx(2200)) = GetSortedArrLst(astrPatFamLst, maxPatCnt)
+                row.Item(GetColIdx(DataColumnType.Fam)) = GetSortedArrLst(astrPatFamLst, maxPatCnt)
             End If
             Tables(0).Rows.Add(row)
             mRowCount += 1
@@ -633,7 +633,7 @@ Public Class ResultListData
     ''' Maps a row index to its patent member through the DocNo column text.
     ''' </summary>
     Public Function GetPatFromIdx(ByVal idx As Integer) As SipPatentMember
-        Dim patId As String = CStr(Tables(0).Rows(idx).Item(GetColIdx(100)))
+        Dim patId As String = CStr(Tables(0).Rows(idx).Item(GetColIdx(DataColumnType.DocNo)))
         Return GetPatFromDocNo(patId)
     End Function
 
