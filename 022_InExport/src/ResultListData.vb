@@ -454,26 +454,26 @@ Public Class ResultListData
                 Dim fv As FamilyValue = d.Values(DownloadParameter.FAMILY)
                 Dim docCmt As New DocumentComment(-1, -1, -1, -1, "", New Date, New Types.User(-99, ""), New Date, New Types.User(-99, ""))
                 Dim docCmtStat As String = ""
-                Dim doccmtvalmax As New DocumentComment(-1, -1, -1, -1, "", New Date, New Types.User(-99, ""), New Date, New Types.User(-99, ""))
-                Dim docCmtStatMax As String = ""
-                Dim doccmtmax As New DocumentComment(-1, -1, -1, -1, "", New Date, New Types.User(-99, ""), New Date, New Types.User(-99, ""))
+                Dim lastFamCmt As New DocumentComment(-1, -1, -1, -1, "", New Date, New Types.User(-99, ""), New Date, New Types.User(-99, ""))
+                Dim lastFamCmtStat As String = ""
+                Dim highValCmt As New DocumentComment(-1, -1, -1, -1, "", New Date, New Types.User(-99, ""), New Date, New Types.User(-99, ""))
 
-                Dim docCmtStatValMax As String = ""
+                Dim highValCmtStat As String = ""
                 Dim docCmtValueMax As Long = 0
 
 
-                ' Comments are scanned over every family member: doccmtvalmax ends as the newest
-                ' in the family, doccmtmax as the one whose status has the highest Value.
+                ' Comments are scanned over every family member: lastFamCmt ends as the newest
+                ' in the family, highValCmt as the one whose status has the highest Value.
                 For Each sm As SipPatentMember In fv.List.Values
                     For Each dc As DocumentComment In sm.DocCmtCmtList.Values
-                        If doccmtvalmax.CrDate < dc.CrDate Then
-                            doccmtvalmax = dc
-                            docCmtStatMax = sm.DocCmtStatList(dc.StatId).Text
+                        If lastFamCmt.CrDate < dc.CrDate Then
+                            lastFamCmt = dc
+                            lastFamCmtStat = sm.DocCmtStatList(dc.StatId).Text
                         End If
                         If docCmtValueMax < sm.DocCmtStatList(dc.StatId).Value Or
-                            (docCmtValueMax = sm.DocCmtStatList(dc.StatId).Value And (doccmtvalmax.CrDate < dc.CrDate)) Then
-                            doccmtmax = dc
-                            docCmtStatValMax = sm.DocCmtStatList(dc.StatId).Text
+                            (docCmtValueMax = sm.DocCmtStatList(dc.StatId).Value And (lastFamCmt.CrDate < dc.CrDate)) Then
+                            highValCmt = dc
+                            highValCmtStat = sm.DocCmtStatList(dc.StatId).Text
                             docCmtValueMax = sm.DocCmtStatList(dc.StatId).Value
                         End If
 
@@ -503,17 +503,17 @@ Public Class ResultListData
                     row.Item(GetColIdx(DataColumnType.DocCmtAuthor)) = CType(docCmt.CrUsr, Types.KeyNameType).Name
                     row.Item(GetColIdx(DataColumnType.DocCmtDate)) = docCmt.CrDate.ToString("yyyy.MM.dd")
                 End If
-                If doccmtvalmax.DocId > -1 Then
-                    row.Item(GetColIdx(DataColumnType.LastFamCmt)) = doccmtvalmax.Comment
-                    row.Item(GetColIdx(DataColumnType.LastFamCmtStat)) = docCmtStatMax
-                    row.Item(GetColIdx(DataColumnType.FamCmtAuthor)) = CType(doccmtvalmax.CrUsr, Types.KeyNameType).Name
-                    row.Item(GetColIdx(DataColumnType.FamCmtDate)) = doccmtvalmax.CrDate.ToString("yyyy.MM.dd")
+                If lastFamCmt.DocId > -1 Then
+                    row.Item(GetColIdx(DataColumnType.LastFamCmt)) = lastFamCmt.Comment
+                    row.Item(GetColIdx(DataColumnType.LastFamCmtStat)) = lastFamCmtStat
+                    row.Item(GetColIdx(DataColumnType.FamCmtAuthor)) = CType(lastFamCmt.CrUsr, Types.KeyNameType).Name
+                    row.Item(GetColIdx(DataColumnType.FamCmtDate)) = lastFamCmt.CrDate.ToString("yyyy.MM.dd")
                 End If
-                If doccmtmax.DocId > -1 Then
-                    row.Item(GetColIdx(DataColumnType.HighValCmt)) = doccmtmax.Comment
-                    row.Item(GetColIdx(DataColumnType.HighValCmtStat)) = docCmtStatValMax
-                    row.Item(GetColIdx(DataColumnType.ValCmtAuthor)) = CType(doccmtmax.CrUsr, Types.KeyNameType).Name
-                    row.Item(GetColIdx(DataColumnType.ValCmtDate)) = doccmtmax.CrDate.ToString("yyyy.MM.dd")
+                If highValCmt.DocId > -1 Then
+                    row.Item(GetColIdx(DataColumnType.HighValCmt)) = highValCmt.Comment
+                    row.Item(GetColIdx(DataColumnType.HighValCmtStat)) = highValCmtStat
+                    row.Item(GetColIdx(DataColumnType.ValCmtAuthor)) = CType(highValCmt.CrUsr, Types.KeyNameType).Name
+                    row.Item(GetColIdx(DataColumnType.ValCmtDate)) = highValCmt.CrDate.ToString("yyyy.MM.dd")
                 End If
             End If
             ' The server-side template has its {LG} and {memid} placeholders replaced; memid is 0
