@@ -170,7 +170,7 @@ Public Class CreateRowsAndHeader
     ''' </summary>
     Public Function AddColumnHeaders(ByVal dt As DataTable, ByVal addFldLst As List(Of SipServerComm.AdditionalField)) As Row
         'create column header
-        Dim posTitel, posAbstrakt, posOppo, posFiled, posPubl, posAppl, posInvent, posLegalStat, posSgt, posCit, pofPredOrderNumer As Integer
+        Dim posTitel, posAbstrakt, posOppo, posFiled, posPubl, posAppl, posInvent, posLegalStat, posSgt, posCit, posPrio As Integer
         Dim posIPC, posCPC As Integer
         Dim posPdfLink As Integer
         Dim posFamID As Integer
@@ -317,10 +317,10 @@ Public Class CreateRowsAndHeader
                     End If
                 ElseIf dc.ColumnName = "Priority Doc." Then
                     If ShowColumn.showCol.Prio Then
-                        pofPredOrderNumer = 14
-                        cell = edt.CreateTextCell(dc.ColumnName, pofPredOrderNumer, True)
-                        If Not inheaderDic.ContainsKey(pofPredOrderNumer) Then
-                            inheaderDic.Add(pofPredOrderNumer, cell)
+                        posPrio = 14
+                        cell = edt.CreateTextCell(dc.ColumnName, posPrio, True)
+                        If Not inheaderDic.ContainsKey(posPrio) Then
+                            inheaderDic.Add(posPrio, cell)
 
                         End If
                     End If
@@ -597,9 +597,9 @@ Public Class CreateRowsAndHeader
         ' Header cells are emitted in ascending position order, each in the next column, and
         ' m_columnNameList is filled in that same order. CreateContentRow walks that list and
         ' puts its cells in the next column too, so content cells line up with the headers.
-        Dim orderdict As List(Of Integer) = (inheaderDic.Keys).ToList
-        orderdict.Sort()
-        For Each i As Integer In orderdict
+        Dim sortedPos As List(Of Integer) = (inheaderDic.Keys).ToList
+        sortedPos.Sort()
+        For Each i As Integer In sortedPos
             For Each key As Integer In inheaderDic.Keys
 
                 If i.Equals(key) Then
