@@ -114,8 +114,8 @@ Public Class ExcelExport_v2
                         Try
                             hypCount = 2
                             For j = resList.Tables(0).Rows.Count - 1 To 0 Step -1
-                                For i2 = 0 To resList.Tables(0).Columns.Count - 1
-                                    If resList.Tables(0).Columns(i2).ToString = "Legal Status" Then
+                                For colIdx = 0 To resList.Tables(0).Columns.Count - 1
+                                    If resList.Tables(0).Columns(colIdx).ToString = "Legal Status" Then
                                         wsPart.AddHyperlinkRelationship(New Uri(CStr(resList.Tables(0).Rows(j).Item("LegalStatLink")), UriKind.Absolute), True, "r2Id" & hypCount)
                                         hypLinks.Append(editCellValue.AddHyperlinks("r2Id" & hypCount, hypCount, editCellValue.GetColumnName(addColumnHeader.LegalStatePos)))
 
@@ -137,8 +137,8 @@ Public Class ExcelExport_v2
 
 
                 ' Insert images.
-                Dim cnt2 As Integer
-                cnt2 = 0
+                Dim pdfCnt As Integer
+                pdfCnt = 0
                 cnt = 0
 
                 For i = imgList.Values.Count - 1 To 0 Step -1
@@ -171,11 +171,11 @@ Public Class ExcelExport_v2
                     For i = patList.Rows.Count - 1 To 0 Step -1
                         Try
                             ' Each row gets its own copy of the icon image.
-                            imgInsert.InsertImage(newSheet, My.Resources.documentpdf.Clone, cnt2 + 1, addColumnHeader.pdfLinkPos - 1, 25000, 300000, cnt2 + 1, True, patList.Rows(i).Item("PDF-Link"))
-                            cnt2 = cnt2 + 1
+                            imgInsert.InsertImage(newSheet, My.Resources.documentpdf.Clone, pdfCnt + 1, addColumnHeader.pdfLinkPos - 1, 25000, 300000, pdfCnt + 1, True, patList.Rows(i).Item("PDF-Link"))
+                            pdfCnt = pdfCnt + 1
                         Catch ex As Exception
                             Diagnostics.ErrorReporting.ReportError(ex)
-                            cnt2 = cnt2 + 1
+                            pdfCnt = pdfCnt + 1
                         End Try
                     Next
                 End If
