@@ -197,14 +197,14 @@ End Class
                     IP.FeedData(MemoryS)
                 End Using
 
-                Dim ImagePoint As Integer = DP.ImageParts.Count()
+                Dim imgPartCnt As Integer = DP.ImageParts.Count()
 
                 ' A worksheet takes only one Drawing element, so it is appended only when the
                 ' first image part exists in this drawings part.
-                If ImagePoint = 1 Then
-                    Dim Draaw As New DocumentFormat.OpenXml.Spreadsheet.Drawing()
-                    Draaw.Id = WSPart.GetIdOfPart(DP)
-                    ws.Append(Draaw)
+                If imgPartCnt = 1 Then
+                    Dim sheetDrawing As New DocumentFormat.OpenXml.Spreadsheet.Drawing()
+                    sheetDrawing.Id = WSPart.GetIdOfPart(DP)
+                    ws.Append(sheetDrawing)
                 End If
 
                 'Einde opslag
@@ -212,7 +212,7 @@ End Class
                 NvDp.Id = 1025UI
                 ' Numbering by image part count gives names like PatentArt2 for the second image
                 ' in the sheet.
-                NvDp.Name = "PatentArt" & ImagePoint.ToString
+                NvDp.Name = "PatentArt" & imgPartCnt.ToString
                 NvDp.Description = ""
 
                 If isLink = True Then
