@@ -43,8 +43,8 @@ Public Class ApplicantExport
         Dim xmlDoc As New XmlDocument
         xmlDoc.XmlResolver = Nothing
         xmlDoc.LoadXml(resStr)
-        Dim xmlDec = DirectCast(xmlDoc.SelectSingleNode("RN"), XmlElement)
-        For Each xmlApp As XmlNode In xmlDec
+        Dim xmlRoot = DirectCast(xmlDoc.SelectSingleNode("RN"), XmlElement)
+        For Each xmlApp As XmlNode In xmlRoot
             Dim appEntry As New AppPerYearAppEntry
             For Each xmlYear As XmlNode In xmlApp
                 Dim yearEntry As New AppPerYearAppEntry.AppPerYearYearEntry

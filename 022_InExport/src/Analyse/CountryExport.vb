@@ -57,8 +57,8 @@ Public Class CountryExport
         Dim yearCnt As Integer = 0
         Dim xmlDoc As New XmlDocument
         xmlDoc.LoadXml(resStr)
-        Dim xmlDec = DirectCast(xmlDoc.SelectSingleNode("RN"), XmlElement)
-        For Each xmlEmt As XmlNode In xmlDec
+        Dim xmlRoot = DirectCast(xmlDoc.SelectSingleNode("RN"), XmlElement)
+        For Each xmlEmt As XmlNode In xmlRoot
             Dim yy As New CountriesPerYearsYear
             If xmlEmt.Name = "years" Then
                 For Each xmlCcNd As XmlNode In xmlEmt
@@ -157,17 +157,17 @@ Public Class CountryExport
     Private Function ColumnHeaders(lst As List(Of CountriesPerYearsYear)) As Row
 
         Dim createStyle As New EditCellValues()
-        Dim rowCount As Integer = 2
+        Dim colCount As Integer = 2
         Dim row As New Row()
 
         row.Append(createStyle.CreateNumericOrTextCell("", 1, True))
 
         For Each yy In lst
-            row.Append(createStyle.CreateNumericOrTextCell(yy.year, rowCount, True))
-            rowCount += 1
+            row.Append(createStyle.CreateNumericOrTextCell(yy.year, colCount, True))
+            colCount += 1
         Next
 
-        row.Append(createStyle.CreateNumericOrTextCell("ALL", rowCount, True))
+        row.Append(createStyle.CreateNumericOrTextCell("ALL", colCount, True))
 
         Return row
     End Function
