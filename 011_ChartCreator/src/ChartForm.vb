@@ -160,7 +160,7 @@ Public Class ChartForm
     ''' right-clicked.
     ''' </summary>
     Private Sub ContextMenuBuilder(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Chart.MouseDown
-        Dim tempNode As Series = Chart.HitTest(e.X, e.Y).Series
+        Dim hitSeries As Series = Chart.HitTest(e.X, e.Y).Series
         Dim tempMenuItem As New LngSelect.LocalisedControls.ToolStripMenuItem
         Dim itemFound As Boolean
         Dim testResultSerie As System.Windows.Forms.DataVisualization.Charting.HitTestResult
@@ -170,8 +170,8 @@ Public Class ChartForm
         ' and that stops dragging in MouseMove.
         Me.dragSeries = testResultSerie.Series
 
-        If e.Button = Windows.Forms.MouseButtons.Right AndAlso tempNode IsNot Nothing Then
-            tempMenuItem.Text = tempNode.Name
+        If e.Button = Windows.Forms.MouseButtons.Right AndAlso hitSeries IsNot Nothing Then
+            tempMenuItem.Text = hitSeries.Name
 
             For Each item In Me.ContextMenuStripMain.Items
                 If item.Text = tempMenuItem.Text Then
