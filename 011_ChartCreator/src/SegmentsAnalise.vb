@@ -48,12 +48,12 @@ Public Class SegmentsAnalise
                 Dim ent As New IxsaLix.Types.Analyse.SegmentEntry
                 If cnd.Name = "topSegm" Then
                     For Each m In cnd
-                        Dim ent2 As New IxsaLix.Types.Analyse.SegmentEntry.SegmentEntryYearCnt
+                        Dim yearEnt As New IxsaLix.Types.Analyse.SegmentEntry.SegmentEntryYearCnt
                         ' Year nodes are read by position: name first, id second, year third,
                         ' count last.
-                        ent2.year = m.ChildNodes(2).InnerText
-                        ent2.cnt = m.LastChild.InnerText
-                        ent.years.Add(ent2)
+                        yearEnt.year = m.ChildNodes(2).InnerText
+                        yearEnt.cnt = m.LastChild.InnerText
+                        ent.years.Add(yearEnt)
                     ' Set once per year node, so the last year node's id and name win; a topSegm
                     ' with no children still adds an entry.
                     ent.sgtId = m.ChildNodes(1).InnerText
@@ -74,17 +74,17 @@ Public Class SegmentsAnalise
         For Each cnd In xRoot
             If cnd.Name = "topSegm" Then
                 For Each m In cnd
-                    Dim ent2 As New IxsaLix.Types.Analyse.SegmentEntryWithRs
-                    ent2.sgtNme = m.FirstChild.InnerText
-                    ent2.sgtId = m.ChildNodes(1).InnerText
+                    Dim ent As New IxsaLix.Types.Analyse.SegmentEntryWithRs
+                    ent.sgtNme = m.FirstChild.InnerText
+                    ent.sgtId = m.ChildNodes(1).InnerText
                     ' Fixed positions 0 to 6; a segment node with fewer children makes InnerText
                     ' throw on the missing node.
-                    ent2.cnt = m.ChildNodes(2).InnerText
-                    ent2.dead = m.ChildNodes(3).InnerText
-                    ent2.pub = m.ChildNodes(4).InnerText
-                    ent2.granted = m.ChildNodes(5).InnerText
-                    ent2.utility = m.ChildNodes(6).InnerText
-                    simpleLst.Add(ent2)
+                    ent.cnt = m.ChildNodes(2).InnerText
+                    ent.dead = m.ChildNodes(3).InnerText
+                    ent.pub = m.ChildNodes(4).InnerText
+                    ent.granted = m.ChildNodes(5).InnerText
+                    ent.utility = m.ChildNodes(6).InnerText
+                    simpleLst.Add(ent)
                 Next
             End If
         Next
