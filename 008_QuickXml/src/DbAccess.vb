@@ -238,13 +238,12 @@ ErrorExit:
         End Try
     End Sub
     Private Function DoWithAdo(ByVal tabNme As String)
-        Dim result As Boolean = True
         Dim columns As DataColumnCollection = Nothing
         If Not sipRs Is Nothing Then columns = sipRs.Columns
         On Error GoTo ErrorExit
         Dim sqlTxt As String
         'Kein ADO speziele Abfragen
-        Return result
+        Return True
         Exit Function
 ErrorExit:
     End Function
