@@ -47,7 +47,6 @@ namespace MellaLor
                 outStrm = new MemoryStream();
                 encrStrm = new MemoryStream();
                 byteArr = encd.GetBytes(inputVal);
-                string outString = "";
 
                 outStrm.Write(byteArr, 0, byteArr.Length);
                 outStrm.Flush();
@@ -75,8 +74,7 @@ namespace MellaLor
                 outStrm.Dispose();
                 encrStrm.Close();
                 encrStrm.Dispose();
-                outString = Convert.ToBase64String(outBytes);
-                retVal = outString;
+                retVal = Convert.ToBase64String(outBytes);
             }
             catch (Exception ex)
             {
@@ -111,7 +109,6 @@ namespace MellaLor
                 outStrm = new MemoryStream();
                 encrStrm = new MemoryStream();
                 byteArr = Convert.FromBase64String(encryptedVal);
-                string outString = "";
 
                 encrStrm.Write(byteArr, 0, byteArr.Length);
                 encrStrm.Flush();
@@ -125,8 +122,7 @@ namespace MellaLor
                 outBytes = outStrm.ToArray();
                 encrStrm.Close();
                 encrStrm.Dispose();
-                outString = encd.GetString(outBytes);
-                retVal = outString;
+                retVal = encd.GetString(outBytes);
             }
             catch (Exception ex)
             {
@@ -139,7 +135,6 @@ namespace MellaLor
 
         private TElPGPKeyring GetKeyring(string keyStrng, bool pub)
         {
-            TElPGPKeyring retVal;
             byte[] byteArr;
             TElPGPKeyring keyRing;
             MemoryStream strm = new MemoryStream();
@@ -178,9 +173,7 @@ namespace MellaLor
                 ErrorReporting.ReportError(ex);
             }
 
-            retVal = keyRing;
-
-            return retVal;
+            return keyRing;
         }
 
     }
