@@ -19,9 +19,9 @@ Public Class SymmetricCryption
             Array.Copy(hash, 0, bytes, 15, 16)
             AES.Key = bytes
             AES.Mode = Security.Cryptography.CipherMode.ECB
-            Dim DESEncrypter As ICryptoTransform = AES.CreateEncryptor
+            Dim aesEncryptor As ICryptoTransform = AES.CreateEncryptor
             Dim Buffer As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(input)
-            secret = System.Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+            secret = System.Convert.ToBase64String(aesEncryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Output = secret
 
         Catch ex As Exception
@@ -47,9 +47,9 @@ Public Class SymmetricCryption
             Array.Copy(hash, 0, bytes, 15, 16)
             AES.Key = bytes
             AES.Mode = Security.Cryptography.CipherMode.ECB
-            Dim DESDecrypter As ICryptoTransform = AES.CreateDecryptor
+            Dim aesDecryptor As ICryptoTransform = AES.CreateDecryptor
             Dim Buffer As Byte() = System.Convert.FromBase64String(input)
-            retStr = System.Text.ASCIIEncoding.ASCII.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+            retStr = System.Text.ASCIIEncoding.ASCII.GetString(aesDecryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
 
             ret = True
         Catch ex As Exception
