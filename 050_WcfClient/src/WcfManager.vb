@@ -124,9 +124,9 @@ Public Class WcfManager
         svrAdr = ""
         port = 0
         Dim tools As New Tools
-        Dim f As String = tools.GetConfigPath()
-        svrAdr = tools.GetIniVal("config.ini", "Client", keyWordSvrAdr, defValAdr, f)
-        port = CInt(tools.GetIniVal("config.ini", "Client", keyWordPort, defValPort, f))
+        Dim confPath As String = tools.GetConfigPath()
+        svrAdr = tools.GetIniVal("config.ini", "Client", keyWordSvrAdr, defValAdr, confPath)
+        port = CInt(tools.GetIniVal("config.ini", "Client", keyWordPort, defValPort, confPath))
         Return "http://" & svrAdr & ":" & CStr(port) & "/MsgCompWCFSvc"
     End Function
 
