@@ -8,7 +8,6 @@ Public Class SymmetricCryption
         Dim Output As String
         Dim Hash_AES As New MD5CryptoServiceProvider
         Dim hash As Byte()
-        Dim secret As String = ""
 
         Dim bytes(31) As Byte
         Try
@@ -21,8 +20,7 @@ Public Class SymmetricCryption
             AES.Mode = Security.Cryptography.CipherMode.ECB
             Dim aesEncryptor As ICryptoTransform = AES.CreateEncryptor
             Dim Buffer As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(input)
-            secret = System.Convert.ToBase64String(aesEncryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
-            Output = secret
+            Output = System.Convert.ToBase64String(aesEncryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
 
         Catch ex As Exception
             Output = ""
