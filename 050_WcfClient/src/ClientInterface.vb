@@ -113,8 +113,8 @@ Public Class ClientInterface
 
         'Portable Version
         If LicenceInfo.LicenceInfo.IsPortable Then
-            Dim xx As New SymmetricClientInterface(proxyObj, cnt, wcfMngr)
-            Return xx.SendSyncEncRequest(typStr, xmlInStr, procNo, retCode, snStr, ShowErrorWindow, retErrMsg, firstReq)
+            Dim symmClient As New SymmetricClientInterface(proxyObj, cnt, wcfMngr)
+            Return symmClient.SendSyncEncRequest(typStr, xmlInStr, procNo, retCode, snStr, ShowErrorWindow, retErrMsg, firstReq)
         End If
 
         saveProcNo = procNo
