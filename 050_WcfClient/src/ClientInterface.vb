@@ -345,8 +345,7 @@ Public Class ClientInterface
 
     Private Function SendInternRequest(ByVal procNo As Int32, ByVal xml As String, ByRef retCode As Int32, ByVal typStr As String, ByVal snStr As String) As String
         If mInternServerOpt = 2 Then
-            Dim resStr As String = SendSyncRequest(typStr, xml, procNo, retCode, snStr)
-            Return resStr
+            Return SendSyncRequest(typStr, xml, procNo, retCode, snStr)
 
         ElseIf Me.mInternServerOpt = 3 AndAlso Me.mInternServerObj IsNot Nothing Then
             Dim resObj As Object = _
