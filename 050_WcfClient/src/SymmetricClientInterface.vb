@@ -87,11 +87,11 @@ Public Class SymmetricClientInterface
 
         'crypt xml data
         xmlStr = toolBox.ComprssStrng(xmlStr)
-        Dim crfrom As New Cryption
-        xmlStr = crfrom.EncryptByKey(xmlStr, m_PubKeySvr)
+        Dim crypt As New Cryption
+        xmlStr = crypt.EncryptByKey(xmlStr, m_PubKeySvr)
         'encrypt public client key with server public key
         pubKeyClientCompressed = toolBox.ComprssStrng(m_PubKeyClient)
-        pubKeyClientCrypt = crfrom.EncryptByKey(pubKeyClientCompressed, m_PubKeySvr)
+        pubKeyClientCrypt = crypt.EncryptByKey(pubKeyClientCompressed, m_PubKeySvr)
 
         Try
             If pause = 0 Then
@@ -126,7 +126,7 @@ Public Class SymmetricClientInterface
                             System.Threading.Thread.Sleep(pause * 1000)
                             xmlStr = xmlInStr
                             xmlStr = toolBox.ComprssStrng(xmlStr)
-                            xmlStr = crfrom.EncryptByKey(xmlStr, m_PubKeySvr)
+                            xmlStr = crypt.EncryptByKey(xmlStr, m_PubKeySvr)
                         End If
                     ElseIf retVal = -1 Then
                         retCode = -1
@@ -166,7 +166,7 @@ Public Class SymmetricClientInterface
             Dim decrStr As String = xmlStr
             m_SnStr = snStr
             If decrStr <> Nothing Then
-                decrStr = crfrom.DecryptByKey(decrStr, m_PvtKeyClient)
+                decrStr = crypt.DecryptByKey(decrStr, m_PvtKeyClient)
                 If decrStr IsNot Nothing Then
                     decrStr = toolBox.DecomprssStrng(decrStr)
                 Else
@@ -178,7 +178,7 @@ Public Class SymmetricClientInterface
                 Return "-1"
             End If
             If symmkeyStr <> Nothing Then
-                symmkeyStr = crfrom.DecryptByKey(symmkeyStr, m_PvtKeyClient)
+                symmkeyStr = crypt.DecryptByKey(symmkeyStr, m_PvtKeyClient)
                 If symmkeyStr IsNot Nothing Then
                     symmkeyStr = toolBox.DecomprssStrng(symmkeyStr)
                     m_SymmKey = symmkeyStr
@@ -318,7 +318,7 @@ Public Class SymmetricClientInterface
         m_SnStr = localSettings.symmSnStr
 
         xmlStr = toolBox.ComprssStrng(xmlStr)
-        Dim crfrom As New Cryption
+        Dim crypt As New Cryption
         xmlStr = SymmetricCryption.AES_Encrypt(xmlStr, m_SymmKey)
 
         Try
