@@ -122,14 +122,14 @@ Imports IxsaLix.Types
 
             Dim reader As IxsaLix.IniSection = IxsaLix.IniFile.Open(path).CreateSection(section)
             Dim numVal As IxsaLix.IniValueLong = Nothing
-            Dim tmp As String = reader.ValStr(keyword)
-            If reader.TryGetValObj(keyword, numVal) Then tmp = numVal.Value.ToString
+            Dim iniVal As String = reader.ValStr(keyword)
+            If reader.TryGetValObj(keyword, numVal) Then iniVal = numVal.Value.ToString
 
             ' Values that are empty or only whitespace count as missing and give defaultVal.
-            If tmp.Trim() = "" Or tmp = vbNullString Then
+            If iniVal.Trim() = "" Or iniVal = vbNullString Then
                 Return defaultVal
             Else
-                Return tmp
+                Return iniVal
             End If
 
         Catch ex As Exception
