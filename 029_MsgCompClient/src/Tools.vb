@@ -259,10 +259,10 @@ Imports IxsaLix.Types
             ' The prefix written by ComprssStrng sets the size of the output buffer.
             Dim dataLength As Int32 = BitConverter.ToInt32(gZipBuffer, 0)
 
-            Const INT_4 As Integer = 4
+            Const LENGTH_PREFIX_SIZE As Integer = 4
 
             ' Copies only the GZip data, skipping the 4-byte prefix.
-            memoryStream.Write(gZipBuffer, INT_4, gZipBuffer.Length - INT_4)
+            memoryStream.Write(gZipBuffer, LENGTH_PREFIX_SIZE, gZipBuffer.Length - LENGTH_PREFIX_SIZE)
 
             Dim buffer As Byte() = New Byte(dataLength - 1) {}
 
