@@ -289,14 +289,13 @@ Public Class Cryption
         Try
             'decrypting
             Dim byts() As Byte
-            Dim encStr As String = encStrng
             Dim byfrmt(), encbyts() As Byte
             Dim dec As New TElPGPReader()
             Dim decStr As String
             Dim scrtmemstrm, memstrm As MemoryStream
             scrtmemstrm = New MemoryStream
             memstrm = New MemoryStream
-            encbyts = Convert.FromBase64String(encStr)
+            encbyts = Convert.FromBase64String(encStrng)
             decStr = ""
             memstrm.Write(encbyts, 0, encbyts.Length)
             memstrm.Flush()
