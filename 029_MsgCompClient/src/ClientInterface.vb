@@ -219,9 +219,9 @@ Public Class ClientInterface
                     End If
                 ElseIf ipAdr.Trim.Length = 0 Then
                     If remObj Is Nothing Then   ' no connection could be established
-                        retErrMsg = Convert.ToInt32(-10000002).ToString & ": Connection could not be established"
+                        retErrMsg = CInt(CNNERR.REMOBJ_NOT_SET).ToString & ": Connection could not be established"
                     Else
-                        retErrMsg = Convert.ToInt32(-10000003).ToString & ": " & ex.Message
+                        retErrMsg = CInt(CNNERR.UNKNOWN).ToString & ": " & ex.Message
                     End If
                     ShowErrorWindow = True
                     Threading.Thread.Sleep(7000)
