@@ -38,24 +38,24 @@ Public Class SipServerSegment
     ''' clone this object
     ''' </summary>
     Public Function Clone() As SipServerSegment
-        Dim inSgt As New SipServerSegment
-        inSgt.Id = Id
-        inSgt.ParId = ParId
-        inSgt.Pms = Pms
-        inSgt.Name = Name
-        inSgt.Description = Description
-        inSgt.FamilyCount = FamilyCount
-        inSgt.LastModUserId = LastModUserId
-        inSgt.LastModTime = LastModTime
-        inSgt.Comment = Comment
-        inSgt.SearchId = SearchId
-        inSgt.FilterId = FilterId
-        inSgt.IsGarbageCollector = IsGarbageCollector
-        inSgt.IsObservated = IsObservated
-        inSgt.IsTopLevel = IsTopLevel
-        inSgt.IsMyFolder = IsMyFolder
-        inSgt.IsMemBased = IsMemBased
-        Return inSgt
+        Dim segClone As New SipServerSegment
+        segClone.Id = Id
+        segClone.ParId = ParId
+        segClone.Pms = Pms
+        segClone.Name = Name
+        segClone.Description = Description
+        segClone.FamilyCount = FamilyCount
+        segClone.LastModUserId = LastModUserId
+        segClone.LastModTime = LastModTime
+        segClone.Comment = Comment
+        segClone.SearchId = SearchId
+        segClone.FilterId = FilterId
+        segClone.IsGarbageCollector = IsGarbageCollector
+        segClone.IsObservated = IsObservated
+        segClone.IsTopLevel = IsTopLevel
+        segClone.IsMyFolder = IsMyFolder
+        segClone.IsMemBased = IsMemBased
+        Return segClone
     End Function
 
 End Class
