@@ -27,7 +27,6 @@ Public Class GetUseridBySessnStr
     ''' <remarks></remarks>
     Private Function CreateServerXML(inUsrId As Int64, sessnStr As String) As String
 
-        Dim serverXML As String = ""
         Dim x As New Manager()
         x.AddTable("Info")
         x.AddField("usrId")
@@ -36,9 +35,7 @@ Public Class GetUseridBySessnStr
         x.ValNum("usrId") = inUsrId
         x.ValStr("sessnStr") = sessnStr
 
-        serverXML = x.Source()
-
-        Return serverXML
+        Return x.Source()
 
     End Function
 
