@@ -11,13 +11,13 @@ Public Class GetUseridBySessnStr
 
         Dim resStr As String = ""
         Dim serverXML As String = CreateServerXML(inUsrId, sessnStr)
-        ' 0 means no user. It is returned when the request fails, and ReadPubKey also returns
+        ' 0 means no user. It is returned when the request fails, and ReadUserId also returns
         ' 0 for an invalid response or one without an Info table.
         If Not SimpleInterface.ExecuteProcess(ServerObject.Type.InGetUseridBySession, serverXML, resStr) Then
             Return 0
         End If
 
-        Return ReadPubKey(resStr)
+        Return ReadUserId(resStr)
 
     End Function
 
@@ -45,17 +45,17 @@ Public Class GetUseridBySessnStr
     ''' <param name="resStr"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function ReadPubKey(resStr As String) As Int64
+    Private Function ReadUserId(resStr As String) As Int64
 
-        Dim aliasName As Int64 = 0
+        Dim usrId As Int64 = 0
         Dim x As New Manager(resStr)
         If x.IsValid AndAlso x.SetTable("Info") Then
             ' Reads the current row after SetTable. The string is converted implicitly to
             ' Int64, so non-numeric text throws InvalidCastException.
-            aliasName = x.ValStr("UsrId")
+            usrId = x.ValStr("UsrId")
         End If
 
-        Return aliasName
+        Return usrId
 
     End Function
 End Class
