@@ -34,7 +34,6 @@ Public Class SipResultSetLoader
     ''' count 25 asks for 25 rows beginning at 50.
     ''' </summary>
     Public Function LoadPatents(usrId As Long, inResSet As SipResultSet, start As Long, count As Long) As String
-        Dim resStr As String
         Dim reqMng As New Manager
         reqMng.AddTable("info")
         reqMng.AddField("usrId")
@@ -59,9 +58,7 @@ Public Class SipResultSetLoader
         reqMng.ValNum("usrid") = usrId
         reqMng.ValBool("content") = True
 
-        resStr = SimpleInterface.GetServerResponseF(ServerObject.Type.SBODbSearchMore, reqMng.Source, False)
-
-        Return resStr
+        Return SimpleInterface.GetServerResponseF(ServerObject.Type.SBODbSearchMore, reqMng.Source, False)
     End Function
 
 
