@@ -1,9 +1,7 @@
 Public Class ServerAnalyseOptions
 
     Public Function GetOptions(ByVal userId As Long, ByRef appLst As List(Of IxsaLix.Types.Analyse.Options), ByRef ctyLst As List(Of IxsaLix.Types.Analyse.Options), ByRef evalLst As List(Of IxsaLix.Types.Analyse.Options)) As Boolean
-        Dim isSuccess As Boolean = True
-
-        Return isSuccess
+        Return True
     End Function
 
 
