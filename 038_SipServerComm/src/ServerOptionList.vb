@@ -98,8 +98,7 @@ Public Class ServerOptionList
 #Region " Private Methods "
 
     Public Function GetOptionListCol() As List(Of SvrOpt)
-        Dim tmp As String = mOptions.ValStr(meOptionName)
-        Dim itmLst() As String = tmp.Split(New Char() {";"c})
+        Dim itmLst() As String = mOptions.ValStr(meOptionName).Split(New Char() {";"c})
         Dim rslLst As New List(Of SvrOpt)
 
         For Each itm As String In itmLst
