@@ -66,14 +66,14 @@ Public Class ServerOptionList
         If ContainsOption(inVal1) Then
 
             Dim updOptLst() As SvrOpt = GetOptionList()
-            Dim inp As New List(Of SvrOpt)
+            Dim remainingOpts As New List(Of SvrOpt)
 
             For Each optItm As SvrOpt In updOptLst
                 If Not optItm.Val1 = inVal1 Then
-                    inp.Add(optItm)
+                    remainingOpts.Add(optItm)
                 End If
             Next optItm
-            SetFromList(inp.ToArray)
+            SetFromList(remainingOpts.ToArray)
         End If
     End Sub
 
