@@ -13,8 +13,7 @@ Public Class SipServerTreeAssign
     ''' </summary>
     Public Function GetSegmentPatentsXML(usrId As Long, sgtId As Long) As String
         Dim reqStr As String = CreateXMLRequest(usrId, sgtId, True, False)
-        Dim resStr As String = SimpleInterface.GetServerResponse(ServerObject.Type.InGetPatLstFromSgt, reqStr)
-        Return resStr
+        Return SimpleInterface.GetServerResponse(ServerObject.Type.InGetPatLstFromSgt, reqStr)
     End Function
 
     Public Function GetSegmentPatents(usrId As Long, sgtId As Long) As Dictionary(Of Long, SipPatentMember)
@@ -122,8 +121,6 @@ Public Class SipServerTreeAssign
     ''' <param name="ids">array of member ids which should be assigned to the segment</param>
     ''' <returns>return flag which indicates if the call could be executed successfully</returns>
     Public Function AssignMemIdsToMembasedSegment(usrId As Long, targetSgtId As Long, ids() As Long, ByRef resStr As String) As Boolean
-        Dim rngVal As Boolean
-
         Dim xmlMng As New Manager
         xmlMng.AddTable("info")
         xmlMng.AddField("usrid")
@@ -146,9 +143,7 @@ Public Class SipServerTreeAssign
             xmlMng.ValNum("memId") = ids(i)
         Next
 
-        rngVal = SimpleInterface.ExecuteProcess(ServerObject.Type.InMembasedSgt, xmlMng.Source, resStr)
-
-        Return rngVal
+        Return SimpleInterface.ExecuteProcess(ServerObject.Type.InMembasedSgt, xmlMng.Source, resStr)
     End Function
 
     ''' <summary>
