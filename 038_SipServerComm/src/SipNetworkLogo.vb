@@ -57,7 +57,6 @@ Public Class SipNetworkLogo
     Private Function GetPicFromRes(resStr As String) As Image
         Dim resMng As New Manager(resStr)
         Dim retVal As String = ""
-        Dim img As Image = Nothing
 
         If resMng.IsValid AndAlso resMng.SetTable("logo") Then
             ' If the reply holds several logo rows, only the last one is used.
@@ -66,9 +65,7 @@ Public Class SipNetworkLogo
                 resMng.MoveNext()
             End While
         End If
-        img = TxtToImg(retVal)
-
-        Return img
+        Return TxtToImg(retVal)
     End Function
 
     Private Function GetLogoXml(usr As User) As String
@@ -125,15 +122,12 @@ Public Class SipNetworkLogo
 
         Try
             Dim byteImage1() As Byte = Convert.FromBase64String(txt)
-            Dim img As Image
             ' The stream stays open for the image's lifetime, as FromStream requires.
             Dim ms As New MemoryStream
             ms.Write(byteImage1, 0, byteImage1.Count())
             ' Rewinds after writing so FromStream reads from the first byte.
             ms.Position = 0
-            img = Image.FromStream(ms)
-
-            Return img
+            Return Image.FromStream(ms)
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
         End Try
