@@ -56,16 +56,16 @@ Public Class SipNetworkLogo
 
     Private Function GetPicFromRes(resStr As String) As Image
         Dim resMng As New Manager(resStr)
-        Dim retVal As String = ""
+        Dim logoTxt As String = ""
 
         If resMng.IsValid AndAlso resMng.SetTable("logo") Then
             ' If the reply holds several logo rows, only the last one is used.
             While Not resMng.EOF
-                retVal = resMng.ValStr("logo")
+                logoTxt = resMng.ValStr("logo")
                 resMng.MoveNext()
             End While
         End If
-        Return TxtToImg(retVal)
+        Return TxtToImg(logoTxt)
     End Function
 
     Private Function GetLogoXml(usr As User) As String
