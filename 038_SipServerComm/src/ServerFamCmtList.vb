@@ -149,16 +149,16 @@ Public Class ServerFamCmtList
     ''' </summary>
     Private Sub AddFromXml(ByVal inXml As String)
         Dim xmlMan As New IxsaLix.Data.XML.Manager(inXml)
-        Dim cmpNr As Int64 = 0
+        Dim memId As Int64 = 0
         If xmlMan.IsValid Then
             If xmlMan.SetTable("Comment") Then
                 Do While Not xmlMan.EOF
-                    cmpNr = xmlMan.ValNum("memId")
+                    memId = xmlMan.ValNum("memId")
 
-                    If Me.ContainsKey(cmpNr) Then
-                        MyBase.Item(cmpNr) = xmlMan.ValStr("cmt")
+                    If Me.ContainsKey(memId) Then
+                        MyBase.Item(memId) = xmlMan.ValStr("cmt")
                     Else
-                        MyBase.Add(cmpNr, xmlMan.ValStr("cmt"))
+                        MyBase.Add(memId, xmlMan.ValStr("cmt"))
                     End If
                     xmlMan.MoveNext()
                 Loop
