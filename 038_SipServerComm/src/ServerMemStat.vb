@@ -160,16 +160,16 @@ Public Class ServerMemStat
 
     Private Sub AddFromXml(ByVal inXml As String)
         Dim xmlMan As New IxsaLix.Data.XML.Manager(inXml)
-        Dim cmpNr As Int64 = 0
+        Dim memId As Int64 = 0
         If xmlMan.IsValid Then
             If xmlMan.SetTable("statList") Then
                 Do While Not xmlMan.EOF
-                    cmpNr = xmlMan.ValNum("memId")
+                    memId = xmlMan.ValNum("memId")
 
-                    If Me.ContainsKey(cmpNr) Then
-                        MyBase.Item(cmpNr) = xmlMan.ValNum("stat")
+                    If Me.ContainsKey(memId) Then
+                        MyBase.Item(memId) = xmlMan.ValNum("stat")
                     Else
-                        MyBase.Add(cmpNr, xmlMan.ValNum("stat"))
+                        MyBase.Add(memId, xmlMan.ValNum("stat"))
                     End If
                     xmlMan.MoveNext()
                 Loop
