@@ -139,17 +139,17 @@ Public Class WordList
             Return Nothing
         End If
 
-        Dim zeValue As String = inStrWordList.Substring(0, hshStartPos)
+        Dim sWordCnt As String = inStrWordList.Substring(0, hshStartPos)
         Dim lWordCnt As Long
-        If IsNumeric(zeValue) Then
-            lWordCnt = zeValue
+        If IsNumeric(sWordCnt) Then
+            lWordCnt = sWordCnt
         Else
             outCount = 0
             Return Nothing
         End If
         Dim cChars As Char() = inStrWordList.ToCharArray
         Dim lOffSet As Long = hshStartPos + 3
-        Dim lZwel As Long = -1
+        Dim lWordIdx As Long = -1
         Dim sZiffern As String
 
         If lWordCnt <= 0 OrElse lWordCnt > cChars.Length - lOffSet Then
@@ -159,7 +159,7 @@ Public Class WordList
 
         ReDim wordList(lWordCnt - 1)
 
-        ' Positions equal to lOffSet hold a length; lZwel indexes the word being filled, starting
+        ' Positions equal to lOffSet hold a length; lWordIdx indexes the word being filled, starting
         ' at -1.
         For i As Integer = hshStartPos + 3 To cChars.Length - 1
 
@@ -181,7 +181,7 @@ Public Class WordList
                 If IsNumeric(sZiffern) Then
                     Dim wordLength As Long = sZiffern
                     lOffSet = lOffSet + sZiffern.Length + wordLength
-                    lZwel = lZwel + 1
+                    lWordIdx = lWordIdx + 1
                 Else
                     'Technisch funktionell, es könnte auch 'Return Nothing' sein !!
                     wordList = Nothing
@@ -190,7 +190,7 @@ Public Class WordList
 
             Else
                 ' More words than the count make the whole result Nothing.
-                If lZwel > lWordCnt - 1 Then
+                If lWordIdx > lWordCnt - 1 Then
                     'Technisch funktionell, es könnte auch 'Return Nothing' sein !!
                     wordList = Nothing
                     Exit For
@@ -199,7 +199,7 @@ Public Class WordList
                     wordList = Nothing
                     Exit For
                 End If
-                wordList(lZwel) &= cChars(i).ToString
+                wordList(lWordIdx) &= cChars(i).ToString
             End If
         Next i
 
