@@ -312,39 +312,39 @@ Namespace SpecificClasses.Analyse
 
 #Region "create xml"
         Private Function CreateLegalStatusXml(ByVal usrId As Long, ByVal svrTabId As Long, ByVal isMemberbased As Boolean, Optional ByVal memLst As Long() = Nothing) As String
-            Dim idx As New XML.Manager
-            idx.AddTable("par")
+            Dim xmlMan As New XML.Manager
+            xmlMan.AddTable("par")
 
-            idx.AddField("usrid")
-            idx.AddField("svrtabid")
-            idx.AddField("memBased")
-            idx.AddField("useSelMem")
-            idx.AddField("memCnt")
-            idx.AddNew()
+            xmlMan.AddField("usrid")
+            xmlMan.AddField("svrtabid")
+            xmlMan.AddField("memBased")
+            xmlMan.AddField("useSelMem")
+            xmlMan.AddField("memCnt")
+            xmlMan.AddNew()
 
-            idx.ValNum("usrid") = usrId
-            idx.ValNum("svrtabid") = svrTabId
-            idx.ValBool("memBased") = isMemberbased
+            xmlMan.ValNum("usrid") = usrId
+            xmlMan.ValNum("svrtabid") = svrTabId
+            xmlMan.ValBool("memBased") = isMemberbased
 
             ' Unlike the other builders, memCnt is only written when a list is given.
             If (memLst Is Nothing) Then
-                idx.ValBool("useSelMem") = False
+                xmlMan.ValBool("useSelMem") = False
             Else
-                idx.ValBool("useSelMem") = True
-                idx.ValNum("memCnt") = memLst.Count
+                xmlMan.ValBool("useSelMem") = True
+                xmlMan.ValNum("memCnt") = memLst.Count
 
                 ' The selMem table is added only when memLst is not Nothing. An empty array gives
                 ' an empty table with memCnt 0.
-                idx.AddTable("selMem")
-                idx.AddField("memId")
+                xmlMan.AddTable("selMem")
+                xmlMan.AddField("memId")
 
                 For i As Integer = 0 To memLst.Count - 1
-                    idx.AddNew()
-                    idx.ValNum("memId") = memLst(i)
+                    xmlMan.AddNew()
+                    xmlMan.ValNum("memId") = memLst(i)
                 Next
             End If
 
-            CreateLegalStatusXml = idx.Source
+            CreateLegalStatusXml = xmlMan.Source
         End Function
 #End Region
 
@@ -352,20 +352,20 @@ Namespace SpecificClasses.Analyse
         Private Function CreateLsLst(ByVal xml As String) As List(Of LegalStatusEntry)
             CreateLsLst = New List(Of LegalStatusEntry)
 
-            Dim idx As New XML.Manager(xml)
+            Dim xmlMan As New XML.Manager(xml)
 
-            If Not idx.IsValid Then Exit Function
-            If idx.SetTable("topRs") Then
-                Do While Not idx.EOF
+            If Not xmlMan.IsValid Then Exit Function
+            If xmlMan.SetTable("topRs") Then
+                Do While Not xmlMan.EOF
                     Dim cls As New LegalStatusEntry
-                    cls.Published = idx.ValNum("Published")
-                    cls.Granted = idx.ValNum("Granted")
-                    cls.Dead = idx.ValNum("Dead")
-                    cls.Utility = idx.ValNum("Utility")
+                    cls.Published = xmlMan.ValNum("Published")
+                    cls.Granted = xmlMan.ValNum("Granted")
+                    cls.Dead = xmlMan.ValNum("Dead")
+                    cls.Utility = xmlMan.ValNum("Utility")
 
 
                     CreateLsLst.Add(cls)
-                    idx.MoveNext()
+                    xmlMan.MoveNext()
                 Loop
             End If
         End Function
@@ -388,48 +388,48 @@ Namespace SpecificClasses.Analyse
 
 #Region "create xml"
         Private Function CreatePatentsPerYearXml(ByVal svrTabId As Long, ByVal usrId As Long, ByVal startYear As Long, ByVal endYear As Long, ByVal isMemberbased As Boolean, ByVal dteType As AnalyseDate, Optional ByVal memLst As Long() = Nothing) As String
-            Dim idx As New XML.Manager
-            idx.AddTable("par")
-            idx.AddField("svrtabid")
-            idx.AddField("usrid")
-            idx.AddField("useSelMem")
-            idx.AddField("memCnt")
-            idx.AddField("startYear")
-            idx.AddField("endYear")
-            idx.AddField("memBased")
+            Dim xmlMan As New XML.Manager
+            xmlMan.AddTable("par")
+            xmlMan.AddField("svrtabid")
+            xmlMan.AddField("usrid")
+            xmlMan.AddField("useSelMem")
+            xmlMan.AddField("memCnt")
+            xmlMan.AddField("startYear")
+            xmlMan.AddField("endYear")
+            xmlMan.AddField("memBased")
 
 
-            idx.AddNew()
-            idx.Value("svrtabid") = svrTabId
-            idx.Value("usrid") = usrId
+            xmlMan.AddNew()
+            xmlMan.Value("svrtabid") = svrTabId
+            xmlMan.Value("usrid") = usrId
 
             If (memLst Is Nothing) Then
-                idx.ValBool("useSelMem") = False
-                idx.ValNum("memCnt") = 0
+                xmlMan.ValBool("useSelMem") = False
+                xmlMan.ValNum("memCnt") = 0
             Else
-                idx.ValBool("useSelMem") = True
-                idx.ValNum("memCnt") = memLst.Count
+                xmlMan.ValBool("useSelMem") = True
+                xmlMan.ValNum("memCnt") = memLst.Count
             End If
 
             ' The years are written as text with Value, not with ValNum as in the class builders.
-            idx.Value("startYear") = startYear.ToString
-            idx.Value("endYear") = endYear.ToString
+            xmlMan.Value("startYear") = startYear.ToString
+            xmlMan.Value("endYear") = endYear.ToString
 
-            idx.ValBool("memBased") = isMemberbased
+            xmlMan.ValBool("memBased") = isMemberbased
 
             If (Not memLst Is Nothing) Then
-                idx.AddTable("selMem")
-                idx.AddField("memId")
+                xmlMan.AddTable("selMem")
+                xmlMan.AddField("memId")
 
                 For i As Integer = 0 To memLst.Count - 1
-                    idx.AddNew()
-                    idx.ValNum("memId") = memLst(i)
+                    xmlMan.AddNew()
+                    xmlMan.ValNum("memId") = memLst(i)
                 Next
             End If
 
-            IxsaLix.Analyse.AnalyseTools.SetXmlDate(idx, dteType)
+            IxsaLix.Analyse.AnalyseTools.SetXmlDate(xmlMan, dteType)
 
-            CreatePatentsPerYearXml = idx.Source
+            CreatePatentsPerYearXml = xmlMan.Source
         End Function
 #End Region
 
@@ -437,17 +437,17 @@ Namespace SpecificClasses.Analyse
         Private Function CreatePatentsPerYearLst(ByVal xml As String) As List(Of YearAnaliseEntry)
             CreatePatentsPerYearLst = New List(Of YearAnaliseEntry)
 
-            Dim idx As New XML.Manager(xml)
+            Dim xmlMan As New XML.Manager(xml)
 
-            If Not idx.IsValid Then Exit Function
-            If idx.SetTable("topYears") Then
-                Do While Not idx.EOF
+            If Not xmlMan.IsValid Then Exit Function
+            If xmlMan.SetTable("topYears") Then
+                Do While Not xmlMan.EOF
                     Dim cls As New YearAnaliseEntry
-                    cls.year = idx.ValNum("year")
-                    cls.cnt = idx.ValNum("cnt")
+                    cls.year = xmlMan.ValNum("year")
+                    cls.cnt = xmlMan.ValNum("cnt")
 
                     CreatePatentsPerYearLst.Add(cls)
-                    idx.MoveNext()
+                    xmlMan.MoveNext()
                 Loop
             End If
         End Function
