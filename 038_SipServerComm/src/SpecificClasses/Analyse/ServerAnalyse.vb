@@ -287,10 +287,10 @@ Namespace SpecificClasses.Analyse
             If Not ir.IsValid Then Exit Function
             If ir.SetTable("topCc") Then
                 Do While Not ir.EOF
-                    Dim cls As New CountrySimple
-                    cls.ccId = ir.ValNum("cc")
-                    cls.cnt = ir.ValNum("cnt")
-                    CreateCountryLst.Add(cls)
+                    Dim cty As New CountrySimple
+                    cty.ccId = ir.ValNum("cc")
+                    cty.cnt = ir.ValNum("cnt")
+                    CreateCountryLst.Add(cty)
                     ir.MoveNext()
                 Loop
             End If
@@ -357,14 +357,14 @@ Namespace SpecificClasses.Analyse
             If Not xmlMan.IsValid Then Exit Function
             If xmlMan.SetTable("topRs") Then
                 Do While Not xmlMan.EOF
-                    Dim cls As New LegalStatusEntry
-                    cls.Published = xmlMan.ValNum("Published")
-                    cls.Granted = xmlMan.ValNum("Granted")
-                    cls.Dead = xmlMan.ValNum("Dead")
-                    cls.Utility = xmlMan.ValNum("Utility")
+                    Dim lsEntry As New LegalStatusEntry
+                    lsEntry.Published = xmlMan.ValNum("Published")
+                    lsEntry.Granted = xmlMan.ValNum("Granted")
+                    lsEntry.Dead = xmlMan.ValNum("Dead")
+                    lsEntry.Utility = xmlMan.ValNum("Utility")
 
 
-                    CreateLsLst.Add(cls)
+                    CreateLsLst.Add(lsEntry)
                     xmlMan.MoveNext()
                 Loop
             End If
@@ -442,11 +442,11 @@ Namespace SpecificClasses.Analyse
             If Not xmlMan.IsValid Then Exit Function
             If xmlMan.SetTable("topYears") Then
                 Do While Not xmlMan.EOF
-                    Dim cls As New YearAnaliseEntry
-                    cls.year = xmlMan.ValNum("year")
-                    cls.cnt = xmlMan.ValNum("cnt")
+                    Dim yearEntry As New YearAnaliseEntry
+                    yearEntry.year = xmlMan.ValNum("year")
+                    yearEntry.cnt = xmlMan.ValNum("cnt")
 
-                    CreatePatentsPerYearLst.Add(cls)
+                    CreatePatentsPerYearLst.Add(yearEntry)
                     xmlMan.MoveNext()
                 Loop
             End If
