@@ -197,7 +197,7 @@ Public Class InAdditionalField
     ''' <remarks></remarks>
     Public Shared Sub DeleteDistinctVal(fldId As Int64, fldVal As String)
 
-        Dim serverObjType As Integer = 134
+        Dim serverObjType As Integer = ServerObject.Type.InAddFldNew
         Dim srvXml As String = GetDeleteDistinctValXML(fldId, fldVal)
         Dim resStr As String = ""
 
