@@ -285,7 +285,7 @@ Public Class ServerDocComment
 
     Public Shared Function GetCmtStatForResultListXML(ByVal docIds() As Long, ByVal usrId As Long, ByVal isForResultList As Boolean) As String
         Dim x As New Manager()
-        Dim y As Long
+        Dim docId As Long
         x.AddTable("info")
         x.AddField("action")
         x.AddField("usrid")
@@ -297,9 +297,9 @@ Public Class ServerDocComment
         ' empty array sends the table with no rows.
         x.AddTable("doclst")
         x.AddField("docid")
-        For Each y In docIds
+        For Each docId In docIds
             x.AddNew()
-            x.ValNum("docid") = y
+            x.ValNum("docid") = docId
         Next
         Return x.Source
     End Function
@@ -358,12 +358,12 @@ Public Class ServerDocComment
 
     Private Function GetAddEditCmtStatXML(ByVal statId As Long, ByVal text As String, ByVal clr As Color, ByVal val As Long, ByVal isEdit As Boolean, ByVal usrId As Long, ByVal icon As Image) As String
         Dim x As New Manager()
-        Dim mStr As String = ""
+        Dim icoStr As String = ""
 
         If Not icon Is Nothing Then
             ' The icon travels as a Base64 string. With no icon, an empty string is sent,
             ' which CreateCmtStatusListFromXML reads back as no icon.
-            mStr = Graphics.ImageToBase64(icon)
+            icoStr = Graphics.ImageToBase64(icon)
         End If
 
         x.AddTable("info")
@@ -378,7 +378,7 @@ Public Class ServerDocComment
         x.AddNew()
         x.ValNum("statid") = statId
         x.ValStr("stattxt") = text
-        x.ValStr("staticon") = mStr
+        x.ValStr("staticon") = icoStr
         ' The colour is sent as signed 32-bit ARGB, e.g. opaque red is -65536 (&HFFFF0000). It
         ' is read back with Color.FromArgb, so the value must stay within Int32.
         x.ValNum("statclr") = clr.ToArgb()
