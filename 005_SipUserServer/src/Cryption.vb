@@ -63,7 +63,7 @@ Public Class Cryption
             Dim encrpytedStrngStream As New MemoryStream()
             Dim decrpytedDataStream As New MemoryStream()
             Dim barr1() As Byte
-            Dim k3 As String = ""
+            Dim decryptedStrng As String = ""
 
             encrpytedData = FromBase64String(encStrng)
             encrpytedStrngStream.Write(encrpytedData, 0, encrpytedData.Length)
@@ -79,12 +79,12 @@ Public Class Cryption
             barr1 = decrpytedDataStream.ToArray()
             encrpytedStrngStream.Close()
             encrpytedStrngStream.Dispose()
-            k3 = en.GetString(barr1)
+            decryptedStrng = en.GetString(barr1)
 
             Dim endTime As Date = Date.Now
             Dim timespend As TimeSpan = endTime - startTime
 
-            DecryptByKey = k3
+            DecryptByKey = decryptedStrng
         Catch ex As Exception
             DecryptByKey = Nothing
         End Try
@@ -147,7 +147,7 @@ Public Class Cryption
             Dim encrpytedDataStream As New MemoryStream()
 
             Dim barr2() As Byte = en.GetBytes(inputStrng)
-            Dim k2 As String = ""
+            Dim encryptedStrng As String = ""
 
             clearTextStrngStream.Write(barr2, 0, barr2.Length)
             clearTextStrngStream.Flush()
@@ -176,12 +176,12 @@ Public Class Cryption
 
             encrpytedDataStream.Close()
             encrpytedDataStream.Dispose()
-            k2 = System.Convert.ToBase64String(barr3)
+            encryptedStrng = System.Convert.ToBase64String(barr3)
 
             Dim endTime As Date = Date.Now
             Dim timespend As TimeSpan = endTime - startTime
 
-            EncryptByKey = k2
+            EncryptByKey = encryptedStrng
         Catch ex As Exception
             Glob.Log("Error in EncryptByKey")
             EncryptByKey = Nothing
