@@ -115,8 +115,8 @@ Public Class ServerObject
     End Function
 
     Protected Function GetTreeId(ByVal usrId As Long) As Long
-        Dim t2 As Long = 0
-        Return GetTreeId(usrId, t2)
+        Dim isSuperAdm As Long = 0
+        Return GetTreeId(usrId, isSuperAdm)
     End Function
 
     Protected Function GetTreeId(ByVal usrId As Long, ByRef isSuperAdm As Long) As Long
