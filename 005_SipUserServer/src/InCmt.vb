@@ -12,10 +12,10 @@ Public Class InCmt
 	Public Overrides Function Process(ByVal inXML As String, ByRef outStr As String) As Integer
 		Dim xMan As New Manager(inXML)
 		Dim getNewCmt, getHstr, isSrch, isCmtLst As Boolean
-		Dim retVal, usrId, famId, memId, treeId, famList As Int64
+		Dim retVal, usrId, famId, memId, treeId, isSuperAdm As Int64
 
 		isCmtLst = False
-		famList = 0
+		isSuperAdm = 0
 
 		If Not xMan.IsValid Then
 			outStr = "xml parameter load failed"
@@ -30,7 +30,7 @@ Public Class InCmt
 			isCmtLst = xMan.ValBool("isgetcmtlst")
 			famId = xMan.ValNum("famId")
 			memId = xMan.ValNum("memId")
-			treeId = GetTreeId(usrId, famList)
+			treeId = GetTreeId(usrId, isSuperAdm)
 			If treeId <= 0 Then
 				outStr = "no network permission"
 				CloseDatabase()
@@ -67,8 +67,8 @@ Public Class InCmt
 		Dim rs As IxsaLix.Data.Database.RecordSet
 		Dim s As String
 
-		Dim famList As Int64 = 0
-		Dim treeId As Int64 = GetTreeId(x.ValNum("usrid"), famList)
+		Dim isSuperAdm As Int64 = 0
+		Dim treeId As Int64 = GetTreeId(x.ValNum("usrid"), isSuperAdm)
 
 		If x.SetTable("DocLst") Then
 			While Not x.EOF
@@ -302,12 +302,12 @@ Public Class InCmt
 		Dim cond As String
 		Dim pats As PatentList
 		Dim setSearch As New List(Of Int64)
-		Dim famList As Int64
+		Dim isSuperAdm As Int64
 
 		cond = ""
-		famList = 0
+		isSuperAdm = 0
 
-		Dim treeId As Int64 = GetTreeId(usrId, famList)
+		Dim treeId As Int64 = GetTreeId(usrId, isSuperAdm)
 		InDocComment.RebuildTabIMIndex(DB, treeId, 1)
 
 		cond = "select famid from im_famcmt where cmt MATCH '" + InDocComment.CorrectSearchString(txtCnd) + "'"
