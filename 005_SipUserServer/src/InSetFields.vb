@@ -18,13 +18,13 @@ Public Class InSetFields
         Dim treeId As Long
         Dim result As Long
 
-        Dim superAdminID As Long = 0
+        Dim isSuperAdm As Long = 0
 
         If x.SetTable("info") Then
             usrId = x.ValNum("usrid")
             doSetNetCmt = x.ValBool("setnetcmt")
 
-            result = GetTreeId(usrId, superAdminID)
+            result = GetTreeId(usrId, isSuperAdm)
             If result <= 0 Then
                 CloseDatabase()
                 Return 3001
