@@ -308,7 +308,7 @@ Public Class InCmt
 		isSuperAdm = 0
 
 		Dim treeId As Int64 = GetTreeId(usrId, isSuperAdm)
-		InDocComment.RebuildTabIMIndex(DB, treeId, 1)
+		InDocComment.RebuildTabIMIndex(DB, treeId, InDocComment.InDocCommentType.NetCmt)
 
 		cond = "select famid from im_famcmt where cmt MATCH '" + InDocComment.CorrectSearchString(txtCnd) + "'"
 
