@@ -22,13 +22,13 @@ Partial Public Class InAdditionalField
         Dim idLstType As Long
         Dim idLst As List(Of Long)
         Dim csv, sep As String
-        Dim stId As Integer
+        Dim isSuperAdm As Integer
         Dim grpId As Long
 
         err = 0
         usrid = 0
         act = 0
-        stId = 0
+        isSuperAdm = 0
         treeId = 0
         fldId = 0
         docId = 0
@@ -58,7 +58,7 @@ Partial Public Class InAdditionalField
             csv = rn.ValStr("csv")
             sep = rn.ValStr("sep")
             actDwnldDate = rn.ValDate("actDwnldDate")
-            treeId = GetTreeId(usrid, stId)
+            treeId = GetTreeId(usrid, isSuperAdm)
         End If
 
         idLstType = 0
@@ -87,7 +87,7 @@ Partial Public Class InAdditionalField
                 err = 0
             Case 2
             Case 3 '"Set"
-                err = SetFieldValue(usrid, treeId, fldId, docId, fldVal, stId)
+                err = SetFieldValue(usrid, treeId, fldId, docId, fldVal, isSuperAdm)
             Case 6 '"GetHistory"
                 outStr = GetFieldHistory(treeId, fldId, docId)
             Case 17 '"GetFieldList"
