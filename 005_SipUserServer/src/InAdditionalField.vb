@@ -716,23 +716,23 @@ Partial Public Class InAdditionalField
         Dim patList As PatentList
         Dim sql As String = ""
         Dim cnt As Integer = 0
-        Dim cr, lf As Char
+        Dim lf, cr As Char
         Dim s1() As String
         Dim tmp2 As String
         Dim retLst As List(Of Long)
         Dim pat As SipServerComm.SipPatentMember
         Dim vals() As Long
 
-        cr = System.Convert.ToChar(&HA) '"\n"
-        lf = System.Convert.ToChar(&HD) '"\r"
-        txtCnd = txtCnd.Replace("###chr10", cr.ToString)
-        txtCnd = txtCnd.Replace("###chr13", lf.ToString)
+        lf = System.Convert.ToChar(&HA) '"\n"
+        cr = System.Convert.ToChar(&HD) '"\r"
+        txtCnd = txtCnd.Replace("###chr10", lf.ToString)
+        txtCnd = txtCnd.Replace("###chr13", cr.ToString)
 
         If txtCnd.Trim.Length > 0 Then
             InDocComment.RebuildTabIMIndex(DB, treeId, 3)
         End If
 
-        s1 = txtCnd.Split(New [Char]() {cr, lf})
+        s1 = txtCnd.Split(New [Char]() {lf, cr})
         tmp2 = ""
 
         For Each s As String In s1
