@@ -717,8 +717,8 @@ Partial Public Class InAdditionalField
         Dim sql As String = ""
         Dim cnt As Integer = 0
         Dim lf, cr As Char
-        Dim s1() As String
-        Dim tmp2 As String
+        Dim condLines() As String
+        Dim matchStr As String
         Dim retLst As List(Of Long)
         Dim pat As SipServerComm.SipPatentMember
         Dim vals() As Long
@@ -732,25 +732,25 @@ Partial Public Class InAdditionalField
             InDocComment.RebuildTabIMIndex(DB, treeId, 3)
         End If
 
-        s1 = txtCnd.Split(New [Char]() {lf, cr})
-        tmp2 = ""
+        condLines = txtCnd.Split(New [Char]() {lf, cr})
+        matchStr = ""
 
-        For Each s As String In s1
+        For Each s As String In condLines
             If s.Trim.Length > 0 Then
                 cnt += 1
 
                 If cnt > 1 Then
-                    tmp2 &= " OR "
+                    matchStr &= " OR "
                 End If
 
-                tmp2 &= InDocComment.CorrectSearchString(s.Trim())
+                matchStr &= InDocComment.CorrectSearchString(s.Trim())
             End If
         Next
 
         sql &= "select distinct d.docid from indocfielddata d, indocfield f where d.fldid = f.fldid and "
         sql = sql & " f.treeid = " & treeId.ToString
 
-        If tmp2.Length > 0 Then
+        If matchStr.Length > 0 Then
             sql = sql & " and d.docId in (select dID from im_addfld where txt MATCH @txt)"
 
             Dim cmd As New SQLite.SQLiteCommand
@@ -759,7 +759,7 @@ Partial Public Class InAdditionalField
 
             cmd.Connection = DB.Connection.DBConnection
             cmd.CommandText = sql
-            cmd.Parameters.AddWithValue("@txt", tmp2)
+            cmd.Parameters.AddWithValue("@txt", matchStr)
             reader = cmd.ExecuteReader
 
             If (reader IsNot Nothing) Then
