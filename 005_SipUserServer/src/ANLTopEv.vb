@@ -44,11 +44,11 @@ Public Class ANLTopEv
         If isYear Then
             xml.SetTable("famPrio")
             While Not xml.EOF
-                Dim tmp As New IxsaLix.Types.Analyse.FamYear
-                tmp.FamId = xml.ValNum("famId")
+                Dim famPrioEntry As New IxsaLix.Types.Analyse.FamYear
+                famPrioEntry.FamId = xml.ValNum("famId")
                 ' CShort throws an OverflowException for a prio outside -32768 to 32767.
-                tmp.PrioYear = CShort(xml.ValNum("prio"))
-                famPrio.Add(tmp)
+                famPrioEntry.PrioYear = CShort(xml.ValNum("prio"))
+                famPrio.Add(famPrioEntry)
                 xml.MoveNext()
             End While
 
