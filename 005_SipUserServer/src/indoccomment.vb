@@ -112,7 +112,6 @@ Partial Public Class InDocComment
     End Function
 
     Private Function GetDocIdListFromXml(ByVal x As IxsaLix.Data.XML.Manager) As Long()
-        Dim docIds As Long()
         Dim docId As Long
         Dim idList = New List(Of Long)
 
@@ -124,9 +123,7 @@ Partial Public Class InDocComment
             End While
         End If
 
-        docIds = idList.ToArray()
-
-        Return docIds
+        Return idList.ToArray()
     End Function
 
     Private Function SetStatusGroupPms(ByVal usrId As Long, _
