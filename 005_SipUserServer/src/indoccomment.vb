@@ -9,7 +9,7 @@ Partial Public Class InDocComment
         read = 1
         add = 2
         write = 3
-        max = 3
+        max = write
     End Enum
 
     Public Sub New()
