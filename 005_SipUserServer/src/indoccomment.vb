@@ -1166,7 +1166,7 @@ Partial Public Class InDocComment
                     x.ValNum("pms") = pms
                     x.ValNum("orgpms") = pms
                 Else
-                    x.ValNum("pms") = 3
+                    x.ValNum("pms") = CmtStatPms.max
                     x.ValNum("orgpms") = pms
                 End If
             End While
