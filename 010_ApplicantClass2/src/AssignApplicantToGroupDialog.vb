@@ -222,7 +222,7 @@ Public Class AssignApplicantToGroupDialog
 
     Public Delegate Sub AfterAssLoadedDelegate()
     ''' <summary>
-    ''' txtFilterAss and cbHideAssignedApplicant are enabled only here, so RebuidAssFilter always
+    ''' txtFilterAss and cbHideAssignedApplicant are enabled only here, so RebuildAssFilter always
     ''' finds assTree set.
     ''' </summary>
     Public Sub AfterAssLoaded()
@@ -284,7 +284,7 @@ Public Class AssignApplicantToGroupDialog
         Try
 
 
-            RebuidAssFilter()
+            RebuildAssFilter()
 
             txtFilterAss.BackColor = System.Drawing.Color.White
 
@@ -466,8 +466,8 @@ Public Class AssignApplicantToGroupDialog
         Using dlg As New EditGroupDialog(m_userass.UserId, EditGroupDialog.EditOption.create, 0)
             If dlg.ShowDialog() = DialogResult.OK Then
                 Dim newid As Long = m_userass.CreateNew(dlg.GroupName, dlg.NetwPms, New List(Of Long))
-                Dim userAsssGrp As New UserAss.UserAssGroup(newid, dlg.IsPublic, dlg.GroupName, m_userass)
-                Dim newNode As New UserAssGrpNode(userAsssGrp)
+                Dim userAssGrp As New UserAss.UserAssGroup(newid, dlg.IsPublic, dlg.GroupName, m_userass)
+                Dim newNode As New UserAssGrpNode(userAssGrp)
                 m_groupView.AddNode(newNode, m_groupView.Root)
                 groupTree.AddAndScrollToNode(newNode)
             End If
@@ -629,13 +629,13 @@ Public Class AssignApplicantToGroupDialog
     End Sub
 
     Private Sub cbHideAssignedApplicant_CheckedChanged(sender As Object, e As EventArgs) Handles cbHideAssignedApplicant.CheckedChanged
-        RebuidAssFilter()
+        RebuildAssFilter()
     End Sub
     ''' <summary>
     ''' The text filter is wrapped by OnlyUnrelatedFilter when hiding is on. With empty text and
     ''' hiding off, Nothing clears the filter.
     ''' </summary>
-    Private Sub RebuidAssFilter()
+    Private Sub RebuildAssFilter()
 
         Dim assFilter As NodeFilter = Nothing
 
