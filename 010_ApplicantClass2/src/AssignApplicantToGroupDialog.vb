@@ -178,7 +178,7 @@ Public Class AssignApplicantToGroupDialog
         Me.groupTree.Dock = DockStyle.Fill
         AddColumns(groupTree, False)
         panelAssGroups.Controls.Add(groupTree)
-        Me.groupTree.Sort(0, 1)
+        Me.groupTree.Sort(0, SortingDirection.Asc)
 
         groupTree.ContextMenuStrip = Me.cmsGroups
     End Sub
@@ -640,7 +640,7 @@ Public Class AssignApplicantToGroupDialog
         Dim assFilter As NodeFilter = Nothing
 
         If Not String.IsNullOrEmpty(txtFilterAss.Text) Then
-            assFilter = New StringNodeFilter(1, txtFilterAss.Text, 0)
+            assFilter = New StringNodeFilter(SipStdNode.Applicant, txtFilterAss.Text, 0)
         End If
 
         If Me.cbHideAssignedApplicant.Checked Then
@@ -701,9 +701,9 @@ Public Class AssignApplicantToGroupDialog
                 frmPmsMg.BeginUpdate()
                 frmPmsMg.PmsObjectName = CStr(selection(0).GetValue(SipStdNode.Applicant))
                 frmPmsMg.LoadPms()
-                frmPmsMg.AddPmsType(1, 2722L)
-                frmPmsMg.AddPmsType(4, 2723L)
-                frmPmsMg.AddPmsType(64, 2724L)
+                frmPmsMg.AddPmsType(Permissions.Permission.pread, 2722L)
+                frmPmsMg.AddPmsType(Permissions.Permission.pwrite, 2723L)
+                frmPmsMg.AddPmsType(Permissions.Permission.padmin, 2724L)
                 frmPmsMg.EndUpdate()
                 frmPmsMg.LoadPms()
                 frmPmsMg.ShowDialog()

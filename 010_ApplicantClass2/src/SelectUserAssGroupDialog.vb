@@ -74,7 +74,7 @@ Public Class SelectUserAssGroupDialog
 
         panelAssGroups.Controls.Add(m_groupTree)
         ' Sorts by column index, so it depends on the column order set up in AddColumns.
-        m_groupTree.Sort(1, 1)
+        m_groupTree.Sort(1, SortingDirection.Asc)
     End Sub
 
     Public Sub AfterGroupsLoadError()
