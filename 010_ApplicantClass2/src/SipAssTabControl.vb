@@ -35,16 +35,16 @@ Public Class SipAssTabControl
         End If
 
         'make tabs smaller so that there is enough space for the labels
-        Dim newWith As Integer = IxsaLix.Tools.Text.GetTextSize(inText, Me.Font).Width + 40
+        Dim newWidth As Integer = IxsaLix.Tools.Text.GetTextSize(inText, Me.Font).Width + 40
         ' Example: text 150 wide gives 190, which drops to 170 on a 180-wide control. Text 50
         ' wide gives 90, which is raised to the 100 minimum.
-        If newWith >= Me.Width Then
-            newWith -= 20
+        If newWidth >= Me.Width Then
+            newWidth -= 20
         End If
-        If newWith < 100 Then
-            newWith = 100
+        If newWidth < 100 Then
+            newWidth = 100
         End If
-        Me.AddTab(CStr(mTabCnt), inText, newWith)
+        Me.AddTab(CStr(mTabCnt), inText, newWidth)
         ' This reads ActTab straight after AddTab, so it relies on onTabAdded having already
         ' placed the page.
         If Not m_tabCollection.Contains(ActTab) Then

@@ -124,7 +124,7 @@ Public Class SipAssTabPage : Inherits Panel
 
     Private Sub mBtnSrch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mBtnSrch.Click
         Try
-            StartSeach()
+            StartSearch()
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
             MsgBox(ex.Message)
@@ -134,11 +134,11 @@ Public Class SipAssTabPage : Inherits Panel
     Private Sub mTxtSrch_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles mTxtSrch.KeyDown
         If (e.KeyCode = Keys.Enter) Then
             e.Handled = True
-            StartSeach()
+            StartSearch()
         End If
     End Sub
 
-    Private Sub StartSeach()
+    Private Sub StartSearch()
         ' Blank or whitespace-only queries are ignored.
         If (mTxtSrch.Text.Trim.Length > 0) Then
             ' The header shows the full query, but its width is measured on the first 15
@@ -149,14 +149,14 @@ Public Class SipAssTabPage : Inherits Panel
                 newTxt = newTxt.Substring(0, 15)
             End If
             'make tabs smaller so that there is enough space for the labels
-            Dim newWith As Integer = IxsaLix.Tools.Text.GetTextSize(newTxt, Me.Font).Width + 40
-            If newWith >= Me.Width Then
-                newWith -= 20
+            Dim newWidth As Integer = IxsaLix.Tools.Text.GetTextSize(newTxt, Me.Font).Width + 40
+            If newWidth >= Me.Width Then
+                newWidth -= 20
             End If
-            If newWith < 100 Then
-                newWith = 100
+            If newWidth < 100 Then
+                newWidth = 100
             End If
-            mTab.Width = newWith
+            mTab.Width = newWidth
 
             ' The inputs stay disabled until AfterSearch runs on the UI thread.
             mTxtSrch.Enabled = False
@@ -214,7 +214,7 @@ Public Class SipAssTabPage : Inherits Panel
         RaiseEvent SelectionChanged(Me, Nothing)
         mTxtSrch.Enabled = True
         mBtnSrch.Enabled = True
-        ' Lets the next StartSeach start a new thread.
+        ' Lets the next StartSearch start a new thread.
         m_searchThread = Nothing
     End Sub
     ''' <summary>
