@@ -219,14 +219,11 @@ Public Class UserAssGroupView
     ''' Example: terms "A","B" and applicant "C" give "A"; with none of either, "New Group".
     ''' </summary>
     Private Function GetBestName(ByVal assNodeList As List(Of AssNode), ByVal atNodeList As List(Of SipStdNode)) As String
-        Dim rv As String
         For Each atNde In atNodeList
-            rv = atNde.Term.Name
-            Return rv
+            Return atNde.Term.Name
         Next
         For Each assNde In assNodeList
-            rv = assNde.Ass.Name
-            Return rv
+            Return assNde.Ass.Name
         Next
         Return "New Group"
     End Function
