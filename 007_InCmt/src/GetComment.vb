@@ -15,7 +15,7 @@ Public Class GetComment
         ' Returns True only when comments were downloaded. It returns False when the server
         ' reports nothing new, on any failure, and after an exception.
         Dim mngr As New Manager, svrResStr As String = "", db As IxsaLix.Data.Database.Connector, lstAcc As String
-        Dim memIdLst As Collection, connected As Boolean
+        Dim memIdLst As Collection, downloaded As Boolean
         db = New IxsaLix.Data.Database.Connector()
         db.Connect(pwDbPath)
         Try
@@ -58,11 +58,11 @@ Public Class GetComment
             memIdLst = GetNewCmtLst(db, svrResStr)
             ' An empty list still moves the stored time forward, yet the result stays False.
             If memIdLst.Count = 0 Then
-                connected = False
+                downloaded = False
                 SetLastAccess(db, lstAcc)
             Else
-                connected = DownloadCmt(db, pwDbPath, usrId, memIdLst)
-                If connected Then
+                downloaded = DownloadCmt(db, pwDbPath, usrId, memIdLst)
+                If downloaded Then
                     SetLastAccess(db, lstAcc)
                 End If
             End If
@@ -72,11 +72,11 @@ Public Class GetComment
             Call db.Execute("drop table updMem")
             Call db.Execute("drop table updDoc")
         Catch ex As Exception
-            ' Exceptions are reported, not rethrown, and connected keeps the value it had.
+            ' Exceptions are reported, not rethrown, and downloaded keeps the value it had.
             Call ErrorReporting.ReportError(ex)
         End Try
         db.Close()
-        Return connected
+        Return downloaded
     End Function
     ''' <summary>
     ''' Stores the xml-list of new comments in the updMem table
