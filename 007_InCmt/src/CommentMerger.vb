@@ -62,7 +62,7 @@ Public Class CommentMerger
     ''' </summary>
     Private Sub ShowLockPatent(ByVal rsStr As String)
         Dim locks As New IxsaLix.Data.XML.Manager()
-        Dim copyRecordSet As RecordSet = Nothing
+        Dim docRecordSet As RecordSet = Nothing
         Dim strMsg As String = String.Concat(LocalisationDb.GetLng(1681), ControlChars.CrLf, ControlChars.CrLf), hasLocks As Boolean
         Dim em As String, memId As Long, usrNme As String
 
@@ -74,10 +74,10 @@ Public Class CommentMerger
             usrNme = locks.ValStr("lockusrnme")
             em = locks.ValStr("email")
             db.Execute("update netCmt set toMerge = 1 where memId = " & memId)
-            copyRecordSet = db.GetRecordSet("select d.CC, d.DocNo, d.KD from DocRel d where memid = " & memId)
-            strMsg = String.Concat(strMsg, """", copyRecordSet.ValStr("CC"), " ", copyRecordSet.ValStr("DocNo"), " ", copyRecordSet.ValStr("KD"), """ ", _
+            docRecordSet = db.GetRecordSet("select d.CC, d.DocNo, d.KD from DocRel d where memid = " & memId)
+            strMsg = String.Concat(strMsg, """", docRecordSet.ValStr("CC"), " ", docRecordSet.ValStr("DocNo"), " ", docRecordSet.ValStr("KD"), """ ", _
                                     LocalisationDb.GetLng(1682), " ", usrNme, "(", em, ")", ControlChars.CrLf)
-            copyRecordSet.Close()
+            docRecordSet.Close()
             locks.MoveNext()
         Loop
         strMsg &= ControlChars.CrLf & LocalisationDb.GetLng(1683)
