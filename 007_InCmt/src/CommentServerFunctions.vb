@@ -14,7 +14,7 @@ Public Class CommentServerFunctions
                                        ByVal usrId As Long)
         ' famId is always sent as 0, so only memid carries the patent's id. The reply in resStr is
         ' not read.
-        Dim xmlMngr As New IxsaLix.Data.XML.Manager, xmlStr As String = "", resStr As String = ""
+        Dim xmlMngr As New IxsaLix.Data.XML.Manager, resStr As String = ""
         With xmlMngr
             .AddTable("info")
             .AddField("setnetcmt")
@@ -33,10 +33,8 @@ Public Class CommentServerFunctions
             .ValStr("netCmt") = svrCmt
             .ValDate("LMod") = lMod
             .ValNum("memid") = memid
-
-            xmlStr = .Source
         End With
-        SipServerComm.SimpleInterface.ExecuteProcess(SipServerComm.ServerObject.Type.comments, xmlStr, resStr)
+        SipServerComm.SimpleInterface.ExecuteProcess(SipServerComm.ServerObject.Type.comments, xmlMngr.Source, resStr)
     End Sub
     ''' <summary>
     ''' LockCmt and FreeCmt send the same info layout and differ only in the state text, lock or
