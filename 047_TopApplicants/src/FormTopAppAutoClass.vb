@@ -148,7 +148,7 @@ Public Class FormTopAppAutoClass
                     End If
                 Next
 
-                atIds.Add(CType(atId, Long))
+                atIds.Add(atId)
             End If
         Next
 
