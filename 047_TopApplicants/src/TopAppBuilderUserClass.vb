@@ -32,20 +32,20 @@ Partial Public Class TopAppBuilderUserClass
         ' The server reply must contain an RN/topapp element; each of its children is one
         ' applicant.
         Dim xmlTopCont As XmlElement = xmlDoc.SelectSingleNode("RN/topapp")
-        Dim applLst As ApplicantEntry
+        Dim applEntry As ApplicantEntry
         For Each node In xmlTopCont
-            applLst = New ApplicantEntry
+            applEntry = New ApplicantEntry
             ' Child nodes are read by position: 0 is the id, 1 is the name, 2 is the count.
-            applLst.ApplicantId = node.ChildNodes(0).InnerText
-            applLst.Name = node.ChildNodes(1).InnerText
-            applLst.Name = IxsaLix.Data.XML.EntityConverter.Convert(applLst.Name, True)
+            applEntry.ApplicantId = node.ChildNodes(0).InnerText
+            applEntry.Name = node.ChildNodes(1).InnerText
+            applEntry.Name = IxsaLix.Data.XML.EntityConverter.Convert(applEntry.Name, True)
             ' These replacements run on the output of EntityConverter.Convert, so they act on the
             ' converted text.
-            applLst.Name = Replace(applLst.Name, "<BR>", " ")
-            applLst.Name = Replace(applLst.Name, ";", " ")
-            applLst.cnt = node.ChildNodes(2).InnerText
-            applLst.maxCnt = 10000
-            lst.Add(applLst)
+            applEntry.Name = Replace(applEntry.Name, "<BR>", " ")
+            applEntry.Name = Replace(applEntry.Name, ";", " ")
+            applEntry.cnt = node.ChildNodes(2).InnerText
+            applEntry.maxCnt = 10000
+            lst.Add(applEntry)
         Next
         ' This stores a reference to the same list, not a copy, so the lst.Clear() in Start also
         ' empties what Glob holds.
@@ -122,7 +122,7 @@ Partial Public Class TopAppBuilderUserClass
         Glob.frmTpAppUserClass.lstTopApp.Columns.Add(clmRank)
         Glob.frmTpAppUserClass.lstTopApp.Columns.Add(clmApp)
         Glob.frmTpAppUserClass.lstTopApp.Columns.Add(clmCount)
-        Dim strTmp As DataGridViewTextBoxCell
+        Dim textCell As DataGridViewTextBoxCell
         Dim row As Controls.SipViewRow
         Dim cellChecked As DataGridViewCheckBoxCell
         ' This reads the field lst. In BuildAssClassList, the same list is passed as appLst.
@@ -131,18 +131,18 @@ Partial Public Class TopAppBuilderUserClass
             cellChecked = New DataGridViewCheckBoxCell
             cellChecked.Value = False
             row.Cells.Add(cellChecked)
-            strTmp = New DataGridViewTextBoxCell
+            textCell = New DataGridViewTextBoxCell
             ' The rank is the position in the server's order. It is set before the grid is sorted,
             ' so it does not follow later sorting.
-            strTmp.Value = i + 1
-            row.Cells.Add(strTmp)
-            strTmp = New DataGridViewTextBoxCell
-            strTmp.Value = lst(i).Name
-            row.Cells.Add(strTmp)
+            textCell.Value = i + 1
+            row.Cells.Add(textCell)
+            textCell = New DataGridViewTextBoxCell
+            textCell.Value = lst(i).Name
+            row.Cells.Add(textCell)
 
-            strTmp = New DataGridViewTextBoxCell
-            strTmp.Value = lst(i).cnt
-            row.Cells.Add(strTmp)
+            textCell = New DataGridViewTextBoxCell
+            textCell.Value = lst(i).cnt
+            row.Cells.Add(textCell)
             Glob.frmTpAppUserClass.lstTopApp.Rows.Add(i, row)
         Next
         Glob.frmTpAppUserClass.lstTopApp.Columns.Item(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
