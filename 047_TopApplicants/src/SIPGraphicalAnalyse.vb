@@ -96,68 +96,68 @@ Partial Public Class TopApplicantsPerYear
 
     Private Sub buildAppOverview(ByVal anlType As IxsaLix.Types.Analyse.ApplicantAnalise, ByVal isMemberbased As Boolean)
 
-        Dim a As DataGridViewColumn
-        Dim n As DataGridViewCheckBoxColumn
-        Dim h, h1 As DataGridViewColumn
+        Dim appCol As DataGridViewColumn
+        Dim checkCol As DataGridViewCheckBoxColumn
+        Dim countCol, rankCol As DataGridViewColumn
         Dim idx As Integer = 0
         myAppOverview.lstTopApp.Rows.Clear()
         myAppOverview.lstTopApp.Columns.Clear()
 
-        n = New DataGridViewCheckBoxColumn
-        n.Width = 75
-        n.HeaderText = LocalisationDb.GetLng(2778)
-        n.Name = "clmCheck"
+        checkCol = New DataGridViewCheckBoxColumn
+        checkCol.Width = 75
+        checkCol.HeaderText = LocalisationDb.GetLng(2778)
+        checkCol.Name = "clmCheck"
 
 
-        h1 = New DataGridViewTextBoxColumn
-        h1.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
-        h1.Width = 55
-        h1.SortMode = DataGridViewColumnSortMode.Automatic
-        h1.HeaderText = LocalisationDb.GetLng(1021)
-        h1.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-        h1.Name = "clmRank"
+        rankCol = New DataGridViewTextBoxColumn
+        rankCol.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        rankCol.Width = 55
+        rankCol.SortMode = DataGridViewColumnSortMode.Automatic
+        rankCol.HeaderText = LocalisationDb.GetLng(1021)
+        rankCol.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        rankCol.Name = "clmRank"
 
-        a = New DataGridViewTextBoxColumn
-        a.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
-        a.SortMode = DataGridViewColumnSortMode.Automatic
-        a.HeaderText = LocalisationDb.GetLng(78)
-        a.Name = "clmApp"
+        appCol = New DataGridViewTextBoxColumn
+        appCol.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        appCol.SortMode = DataGridViewColumnSortMode.Automatic
+        appCol.HeaderText = LocalisationDb.GetLng(78)
+        appCol.Name = "clmApp"
 
-        h = New DataGridViewTextBoxColumn
-        h.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
-        h.Width = 90
-        h.SortMode = DataGridViewColumnSortMode.Automatic
-        h.HeaderText = LocalisationDb.GetLng(1050)
-        h.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-        h.Name = "clmCount"
+        countCol = New DataGridViewTextBoxColumn
+        countCol.HeaderCell = New IxsaLix.Controls.SipSortArrowColumnHeaderCell
+        countCol.Width = 90
+        countCol.SortMode = DataGridViewColumnSortMode.Automatic
+        countCol.HeaderText = LocalisationDb.GetLng(1050)
+        countCol.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        countCol.Name = "clmCount"
 
         'header
-        myAppOverview.lstTopApp.Columns.Add(n)
-        myAppOverview.lstTopApp.Columns.Add(h1)
-        myAppOverview.lstTopApp.Columns.Add(a)
-        myAppOverview.lstTopApp.Columns.Add(h)
+        myAppOverview.lstTopApp.Columns.Add(checkCol)
+        myAppOverview.lstTopApp.Columns.Add(rankCol)
+        myAppOverview.lstTopApp.Columns.Add(appCol)
+        myAppOverview.lstTopApp.Columns.Add(countCol)
 
         'body 
 
-        For Each tmpName As ApplicantEntry In m_OverviewAppLst
+        For Each appEntry As ApplicantEntry In m_OverviewAppLst
             Dim row As New IxsaLix.Controls.SipViewRow
-            Dim serial As DataGridViewTextBoxCell
-            Dim appColumn As DataGridViewTextBoxCell
-            Dim rankColumn As DataGridViewTextBoxCell
-            Dim newdata As DataGridViewCheckBoxCell
+            Dim nameCell As DataGridViewTextBoxCell
+            Dim countCell As DataGridViewTextBoxCell
+            Dim rankCell As DataGridViewTextBoxCell
+            Dim checkCell As DataGridViewCheckBoxCell
 
-            newdata = New DataGridViewCheckBoxCell
-            newdata.Value = False
-            row.Cells.Add(newdata)
-            rankColumn = New DataGridViewTextBoxCell
-            rankColumn.Value = idx + 1
-            row.Cells.Add(rankColumn)
-            serial = New DataGridViewTextBoxCell
-            serial.Value = tmpName.Name
-            row.Cells.Add(serial)
-            appColumn = New DataGridViewTextBoxCell
-            appColumn.Value = tmpName.cnt
-            row.Cells.Add(appColumn)
+            checkCell = New DataGridViewCheckBoxCell
+            checkCell.Value = False
+            row.Cells.Add(checkCell)
+            rankCell = New DataGridViewTextBoxCell
+            rankCell.Value = idx + 1
+            row.Cells.Add(rankCell)
+            nameCell = New DataGridViewTextBoxCell
+            nameCell.Value = appEntry.Name
+            row.Cells.Add(nameCell)
+            countCell = New DataGridViewTextBoxCell
+            countCell.Value = appEntry.cnt
+            row.Cells.Add(countCell)
             myAppOverview.lstTopApp.Rows.Add(idx, row)
             idx += 1
         Next
