@@ -184,10 +184,10 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     Private Function GetCheckedTypes() As IPCSelect.IPCItemType
         Dim returnValue As IPCSelect.IPCItemType = 0
 
-        If Me.chkIpc.Checked Then returnValue += 1
-        If Me.chkEcla.Checked Then returnValue += 2
-        If Me.chkIco.Checked Then returnValue += 4
-        If Me.chkCpc.Checked Then returnValue += 8
+        If Me.chkIpc.Checked Then returnValue += IPCSelect.IPCItemType.IPC
+        If Me.chkEcla.Checked Then returnValue += IPCSelect.IPCItemType.ECLA
+        If Me.chkIco.Checked Then returnValue += IPCSelect.IPCItemType.Ico
+        If Me.chkCpc.Checked Then returnValue += IPCSelect.IPCItemType.CPC
 
         Return returnValue
     End Function
@@ -483,9 +483,9 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     ''' </summary>
     Private Sub mFormSearch_ItemSelected(ByVal itm As IPCSelect.IPCItem)
         Dim ipcLst As New Dictionary(Of Long, IPCSelect.IPCItem)
-        If (itm.Type And 2) = 2 And chkEcla.Checked = False Then chkEcla.Checked = True
-        If (itm.Type And 4) = 4 And chkIco.Checked = False Then chkIco.Checked = True
-        If (itm.Type And 8) = 8 And chkCpc.Checked = False Then chkCpc.Checked = True
+        If (itm.Type And IPCSelect.IPCItemType.ECLA) = IPCSelect.IPCItemType.ECLA And chkEcla.Checked = False Then chkEcla.Checked = True
+        If (itm.Type And IPCSelect.IPCItemType.Ico) = IPCSelect.IPCItemType.Ico And chkIco.Checked = False Then chkIco.Checked = True
+        If (itm.Type And IPCSelect.IPCItemType.CPC) = IPCSelect.IPCItemType.CPC And chkCpc.Checked = False Then chkCpc.Checked = True
         ipcLst.Add(itm.Id, itm)
         Try
             CheckMarkNodes(ipcLst, 1)
