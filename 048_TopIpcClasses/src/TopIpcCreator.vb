@@ -88,25 +88,25 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
     ' The first half of the bar counts as done; each row adds 50 / Count, so 4 rows give 62.5,
     ' 75, 87.5 and 100.
     Dim percentPerResult As Double = 50
-    Dim dgview As DataGridViewTextBoxCell
-    Dim progresbar As SipProgressCellSimple
+    Dim textCell As DataGridViewTextBoxCell
+    Dim progressCell As SipProgressCellSimple
     For i As Integer = 0 To ipcLst.Count - 1
 
       Dim row As New SipViewRow
 
 
       'Num
-      dgview = New DataGridViewTextBoxCell
-      dgview.Value = i + 1
-      row.Cells.Add(dgview)
+      textCell = New DataGridViewTextBoxCell
+      textCell.Value = i + 1
+      row.Cells.Add(textCell)
 
       'Number
-      dgview = New DataGridViewTextBoxCell
-      dgview.Value = ipcLst(i).IpcName
-      row.Cells.Add(dgview)
+      textCell = New DataGridViewTextBoxCell
+      textCell.Value = ipcLst(i).IpcName
+      row.Cells.Add(textCell)
 
       'Text
-      dgview = New DataGridViewTextBoxCell
+      textCell = New DataGridViewTextBoxCell
 
       tmpStr = ipcLst(i).IpcText
       ' Text shorter than 5 characters makes IndexOf throw; the error is reported and the full
@@ -125,16 +125,16 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
       End Try
 
 
-      dgview.Value = tmpStr
-      row.Cells.Add(dgview)
+      textCell.Value = tmpStr
+      row.Cells.Add(textCell)
 
       'Count 
-      dgview = New DataGridViewTextBoxCell
-      dgview.Value = ipcLst(i).Cnt
-      row.Cells.Add(dgview)
+      textCell = New DataGridViewTextBoxCell
+      textCell.Value = ipcLst(i).Cnt
+      row.Cells.Add(textCell)
 
       'Result
-      progresbar = New SipProgressCellSimple
+      progressCell = New SipProgressCellSimple
 
       ' This is Cnt * 100 / MaxVal, so Cnt 25 with MaxVal 200 gives 12.5; MaxVal 0 gives
       ' Infinity or NaN, not an exception.
@@ -150,27 +150,27 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
         percStr = Format(perc, "n")
       End If
 
-      Dim value As String
+      Dim maxValStr As String
 
       ' Pads MaxVal by its digit count so the labels line up; six or more digits get no padding.
       If ipcLst(i).MaxVal < 10 Then
-        value = "          " & ipcLst(i).MaxVal
+        maxValStr = "          " & ipcLst(i).MaxVal
       ElseIf ipcLst(i).MaxVal < 100 Then
-        value = "        " & ipcLst(i).MaxVal
+        maxValStr = "        " & ipcLst(i).MaxVal
       ElseIf ipcLst(i).MaxVal < 1000 Then
-        value = "      " & ipcLst(i).MaxVal
+        maxValStr = "      " & ipcLst(i).MaxVal
       ElseIf ipcLst(i).MaxVal < 10000 Then
-        value = "    " & ipcLst(i).MaxVal
+        maxValStr = "    " & ipcLst(i).MaxVal
       ElseIf ipcLst(i).MaxVal < 100000 Then
-        value = "  " & ipcLst(i).MaxVal
+        maxValStr = "  " & ipcLst(i).MaxVal
       Else
-        value = ipcLst(i).MaxVal.ToString
+        maxValStr = ipcLst(i).MaxVal.ToString
       End If
 
-      progresbar.ToolTipText = value & " (" & percStr & "%)"
-      progresbar.Text = value & " (" & percStr & "%)"
+      progressCell.ToolTipText = maxValStr & " (" & percStr & "%)"
+      progressCell.Text = maxValStr & " (" & percStr & "%)"
 
-      row.Cells.Add(progresbar)
+      row.Cells.Add(progressCell)
 
       row.Key = CType(ipcLst(i).IpcId, Int32)
       _topIpcFrm.lstTopIpc.Rows.Add(row.Key, row)
