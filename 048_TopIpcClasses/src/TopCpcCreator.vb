@@ -107,19 +107,19 @@ Public Class TopCpcCreator
 
             Dim viewRow As New IxsaLix.Controls.SipViewRow
 
-            Dim clmRow As New DataGridViewTextBoxCell
-            clmRow.Value = i + 1
-            viewRow.Cells.Add(clmRow)
-            clmRow = New DataGridViewTextBoxCell
+            Dim textCell As New DataGridViewTextBoxCell
+            textCell.Value = i + 1
+            viewRow.Cells.Add(textCell)
+            textCell = New DataGridViewTextBoxCell
             ' IpcId 0 is the group of patents without a CPC class, and its code shows as "0".
             If ipcLst(i).IpcId <> 0 Then
-                clmRow.Value = ipcLst(i).IpcName
+                textCell.Value = ipcLst(i).IpcName
             Else
-                clmRow.Value = "0"
+                textCell.Value = "0"
             End If
-            viewRow.Cells.Add(clmRow)
+            viewRow.Cells.Add(textCell)
 
-            clmRow = New DataGridViewTextBoxCell
+            textCell = New DataGridViewTextBoxCell
             If ipcLst(i).IpcId <> 0 Then
 
                 Dim txt As String = ipcLst(i).IpcText
@@ -152,15 +152,15 @@ Public Class TopCpcCreator
 
                 txt = txt.Substring(spcCount, txt.Length - spcCount)
 
-                clmRow.Value = txt
+                textCell.Value = txt
             Else
-                clmRow.Value = "Patents with no Cpc-Classification"
+                textCell.Value = "Patents with no Cpc-Classification"
             End If
-            viewRow.Cells.Add(clmRow)
+            viewRow.Cells.Add(textCell)
 
-            clmRow = New DataGridViewTextBoxCell
-            clmRow.Value = ipcLst(i).Cnt
-            viewRow.Cells.Add(clmRow)
+            textCell = New DataGridViewTextBoxCell
+            textCell.Value = ipcLst(i).Cnt
+            viewRow.Cells.Add(textCell)
 
 
             Dim prgBox As New IxsaLix.Controls.SipProgressCellSimple
@@ -168,35 +168,35 @@ Public Class TopCpcCreator
             ' Percentage = Cnt / (MaxVal / 100), rounded to two places. Cnt 25 and MaxVal 200 give
             ' 12.5. The math is Double, so a MaxVal of 0 gives Infinity or NaN instead of an
             ' exception.
-            Dim maxVal As Double = ipcLst(i).MaxVal / 100
-            maxVal = ipcLst(i).Cnt / maxVal
-            maxVal = Math.Round(maxVal, 2)
-            Dim str As String
-            Dim str2 As String
+            Dim perc As Double = ipcLst(i).MaxVal / 100
+            perc = ipcLst(i).Cnt / perc
+            perc = Math.Round(perc, 2)
+            Dim maxValStr As String
+            Dim percStr As String
             ' A value below 10 gets two leading blanks so the text lines up in the cell.
-            If maxVal < 10 Then
-                str2 = "  " & Format(maxVal, "n")
+            If perc < 10 Then
+                percStr = "  " & Format(perc, "n")
             Else
-                str2 = Format(maxVal, "n")
+                percStr = Format(perc, "n")
             End If
 
             ' Pads to a common width, with two fewer blanks per extra digit. 5 gets ten blanks and
             ' 50 gets eight.
             If ipcLst(i).MaxVal < 10 Then
-                str = "          " & ipcLst(i).MaxVal
+                maxValStr = "          " & ipcLst(i).MaxVal
             ElseIf ipcLst(i).MaxVal < 100 Then
-                str = "        " & ipcLst(i).MaxVal
+                maxValStr = "        " & ipcLst(i).MaxVal
             ElseIf ipcLst(i).MaxVal < 1000 Then
-                str = "      " & ipcLst(i).MaxVal
+                maxValStr = "      " & ipcLst(i).MaxVal
             ElseIf ipcLst(i).MaxVal < 10000 Then
-                str = "    " & ipcLst(i).MaxVal
+                maxValStr = "    " & ipcLst(i).MaxVal
             ElseIf ipcLst(i).MaxVal < 100000 Then
-                str = "  " & ipcLst(i).MaxVal
+                maxValStr = "  " & ipcLst(i).MaxVal
             Else
-                str = ipcLst(i).MaxVal.ToString
+                maxValStr = ipcLst(i).MaxVal.ToString
             End If
-            prgBox.ToolTipText = str & " (" & str2 & "%)"
-            prgBox.Text = str & " (" & str2 & "%)"
+            prgBox.ToolTipText = maxValStr & " (" & percStr & "%)"
+            prgBox.Text = maxValStr & " (" & percStr & "%)"
 
             viewRow.Cells.Add(prgBox)
 
