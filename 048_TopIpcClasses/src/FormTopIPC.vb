@@ -732,13 +732,13 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     End Sub
 
     Private Sub FormTopIPC_ResizeBegin(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ResizeBegin
-        Dim colAge As Integer = 0
+        Dim colWidthSum As Integer = 0
         For Each col As DataGridViewColumn In lstTopIpc.Columns
-            colAge += col.Width
+            colWidthSum += col.Width
         Next
         ' While resizing, column 2 fills the spare width when the columns together are narrower
         ' than the form minus 20 px; ResizeEnd fixes its width again.
-        If colAge < (Me.Width - 20) And lstTopIpc.ColumnCount > 1 Then
+        If colWidthSum < (Me.Width - 20) And lstTopIpc.ColumnCount > 1 Then
             lstTopIpc.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         End If
     End Sub
@@ -750,13 +750,13 @@ Public Class FormTopIpc : Inherits SipSimpleForm
     End Sub
 
     Private Sub FormTopIPC_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        Dim colAge As Integer = 0
+        Dim colWidthSum As Integer = 0
 
         If lstTopIpc.Columns.Count > 0 Then
             For Each col As DataGridViewColumn In lstTopIpc.Columns
-                colAge += col.Width
+                colWidthSum += col.Width
             Next
-            If colAge < (Me.Width - 20) And lstTopIpc.ColumnCount > 1 Then
+            If colWidthSum < (Me.Width - 20) And lstTopIpc.ColumnCount > 1 Then
                 lstTopIpc.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             End If
         End If
