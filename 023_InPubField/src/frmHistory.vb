@@ -345,7 +345,6 @@ Public Class frmHistory
         Dim ndeDocKey As String
         Dim ndeType As NodeType
         Dim fldValue As FieldObject
-        Dim docValue As DocObject
         Dim ndeDoc As TreeNode
 
         ' A value node's parent is its "#2_" document node, and that node's parent is its "#1_"
@@ -356,9 +355,7 @@ Public Class frmHistory
 
         fldValue = GetParentField(ndeDoc)
 
-        docValue = fldValue.Item(Convert.ToInt64(ndeDocKey))
-
-        Return docValue
+        Return fldValue.Item(Convert.ToInt64(ndeDocKey))
     End Function
 
     Private Function GetParentField(ByVal inNode As TreeNode) As FieldObject
@@ -366,21 +363,16 @@ Public Class frmHistory
 
         Dim ndeFldKey As String
         Dim ndeType As NodeType
-        Dim fldValue As FieldObject
         Dim ndeFld As TreeNode
 
         ndeFld = inNode.Parent
 
         ndeFldKey = GetKey(ndeFld.Name, ndeType)
 
-        fldValue = hstrList.Item(Convert.ToInt64(ndeFldKey))
-
-        Return fldValue
+        Return hstrList.Item(Convert.ToInt64(ndeFldKey))
     End Function
 
     Private Function GetKey(ByVal inKey As String, ByRef ndeType As NodeType) As String
-
-        Dim rsKey As String = ""
 
         If inKey.StartsWith("#1_") Then
             ndeType = NodeType.field
@@ -397,9 +389,7 @@ Public Class frmHistory
         End If
 
         ' Every name has a 3-character prefix, so this returns the id or time part.
-        rsKey = inKey.Substring(3)
-
-        Return rsKey
+        Return inKey.Substring(3)
 
     End Function
 
