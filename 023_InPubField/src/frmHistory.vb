@@ -177,9 +177,9 @@ Public Class frmHistory
 
     Private Sub SetTree()
 
-        Dim childNode As TreeNode
-        Dim ndeDoc As DocumentType
         Dim docNode As TreeNode
+        Dim ndeDoc As DocumentType
+        Dim fldNode As TreeNode
 
         Dim chlFirst As Boolean
         Dim hasDocs As Boolean
@@ -200,10 +200,10 @@ Public Class frmHistory
             ' hstrList is empty.
             hasDocs = False
 
-            docNode = treeMain.Nodes.Add(fldKey.name)
+            fldNode = treeMain.Nodes.Add(fldKey.name)
             ' The node name is the type prefix plus an id. GetKey strips the first 3 characters to
             ' get the id back.
-            docNode.Name = "#1_" + fldKey.id.ToString
+            fldNode.Name = "#1_" + fldKey.id.ToString
 
             'loop for the document nodes
             For Each docKey In fldKey.Documents.Values
@@ -220,8 +220,8 @@ Public Class frmHistory
                     hasValues = False
 
                     'add this document to the history tree
-                    childNode = docNode.Nodes.Add(ndeDoc.cc + " " + ndeDoc.docNo + " " + ndeDoc.kd)
-                    childNode.Name = "#2_" + docKey.docId.ToString
+                    docNode = fldNode.Nodes.Add(ndeDoc.cc + " " + ndeDoc.docNo + " " + ndeDoc.kd)
+                    docNode.Name = "#2_" + docKey.docId.ToString
 
                     'sort the values based on LastModTime
                     lstSort = New IxsaLix.Collections.SortedList(docKey.Values.Values, "LastModTime", IxsaLix.Collections.SortedList.AttributeType.attDateTime)
@@ -231,7 +231,7 @@ Public Class frmHistory
                     While Not valKey Is Nothing
                         'there are values for this document node
                         hasValues = True
-                        valNode = childNode.Nodes.Add(valKey.LastModTime.ToString("yyyy.MM.dd HH:mm:ss") + " " + valKey.LastModUserName.ToUpper + " " + Chr(34) + GetShortText(valKey.Value) + Chr(34))
+                        valNode = docNode.Nodes.Add(valKey.LastModTime.ToString("yyyy.MM.dd HH:mm:ss") + " " + valKey.LastModUserName.ToUpper + " " + Chr(34) + GetShortText(valKey.Value) + Chr(34))
                         ' This key format must match the ParseExact format in
                         ' treeMain_AfterSelect. It keeps the time only to the second.
                         valNode.Name = "#3_" + valKey.LastModTime.ToString("yyyyMMddHHmmss")
@@ -241,7 +241,7 @@ Public Class frmHistory
 
                     If hasValues = False Then
                         'node for no versions found
-                        valNode = childNode.Nodes.Add("No Versons found")
+                        valNode = docNode.Nodes.Add("No Versons found")
                         valNode.Name = "#6_" + "-999"
                     End If
                 End If
@@ -249,15 +249,15 @@ Public Class frmHistory
 
             If hasDocs = False Then
                 'if there are no docs and version for a field than add a node telling this information
-                childNode = docNode.Nodes.Add("No Documents found")
-                childNode.Name = "#5_" + "-99"
+                docNode = fldNode.Nodes.Add("No Documents found")
+                docNode.Name = "#5_" + "-99"
             End If
         Next
 
         If chlFirst = False Then
             'if there are no fields than add a node telling this information
-            docNode = treeMain.Nodes.Add("No Fields found")
-            docNode.Name = "#4_" + "-9"
+            fldNode = treeMain.Nodes.Add("No Fields found")
+            fldNode.Name = "#4_" + "-9"
         End If
 
         If expandHstrTree Then
@@ -289,7 +289,7 @@ Public Class frmHistory
     Private Sub treeMain_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles treeMain.AfterSelect
 
         'when selected a value display it
-        Dim strdate As Date
+        Dim lModTime As Date
         Dim strKey As String
         Dim ndeValue As ValueObject
         Dim ndeDoc As DocObject
@@ -303,11 +303,11 @@ Public Class frmHistory
         ' to revert.
         If ndeType = NodeType.value Then
             'it is a value node
-            strdate = Date.ParseExact(strKey, "yyyyMMddHHmmss", Nothing)
+            lModTime = Date.ParseExact(strKey, "yyyyMMddHHmmss", Nothing)
             ' The time key alone is not unique, so the value is found through its parent document
             ' node.
             ndeDoc = GetParentDoc(e.Node)
-            ndeValue = ndeDoc.Item(strdate)
+            ndeValue = ndeDoc.Item(lModTime)
             lastSelectedValue = ndeValue.Value
 
             'set the content of the rich text box
