@@ -308,12 +308,9 @@ Public Class FileIPCData
     End Function
 
     Public Function GetItemById(ByVal id As Integer) As IPCItem
-        Dim itm As IPCItem = Nothing
-
         'set index position
         SetIndexPositions()
-        itm = GetItem(GetDataPos1(id))
-        Return itm
+        Return GetItem(GetDataPos1(id))
     End Function
 
     Private Function GetItem(ByVal p As Integer) As IPCItem
@@ -841,7 +838,7 @@ Public Class FileIPCData
 
     Private Sub CreateIdIndex()
         Dim i, ii As Integer
-        Dim itm, ip As IPCItem
+        Dim itm As IPCItem
 
         'add jumpers to id
         For i = 0 To meSortedIdList.Count - 1
@@ -859,8 +856,7 @@ Public Class FileIPCData
 
         'add values
         For ii = 0 To meSortedIdList.Count - 1
-            ip = meItemList.Item(meSortedIdList(ii))
-            itm = ip
+            itm = meItemList.Item(meSortedIdList(ii))
             itm.KeyPosition1 = meBuffer.Length
             If itm.JumperPosition1 > 0 Then meBuffer.SetValue(itm.JumperPosition1 + 4, BitConverter.GetBytes(itm.KeyPosition1))
             meBuffer.Append(BitConverter.GetBytes(itm.Id))
