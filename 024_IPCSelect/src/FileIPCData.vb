@@ -166,14 +166,14 @@ Public Class FileIPCData
     End Function
 
     Public Shared Function GetIPCType(ByVal rs As RecordSet) As IPCItemType
-        Dim tYype As IPCItemType = IPCItemType.NONE
+        Dim itemType As IPCItemType = IPCItemType.NONE
 
         ' Each set flag column adds its IPCItemType value to the result.
-        If rs.ValBool("isIpc") Then tYype += IPCItemType.IPC
-        If rs.ValBool("isEcla") Then tYype += IPCItemType.Ecla
-        If rs.ValBool("isIco") Then tYype += IPCItemType.Ico
-        If rs.ValBool("isCPC") Then tYype += IPCItemType.Cpc
-        Return tYype
+        If rs.ValBool("isIpc") Then itemType += IPCItemType.IPC
+        If rs.ValBool("isEcla") Then itemType += IPCItemType.Ecla
+        If rs.ValBool("isIco") Then itemType += IPCItemType.Ico
+        If rs.ValBool("isCPC") Then itemType += IPCItemType.Cpc
+        Return itemType
     End Function
 
     ''' <summary>
