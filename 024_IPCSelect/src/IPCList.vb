@@ -74,7 +74,7 @@ Public Class IPCList
   ''' call, whatever limit is passed.
   ''' </summary>
   Public Function GetItemsByString(ByVal inString As String, ByVal isKey As Boolean, ByVal limit As Int32) As IPCItem()
-    Dim itm As IPCItem() = New IPCItem() {}
+    Dim itms As IPCItem() = New IPCItem() {}
     Dim key As String = inString.Trim.ToLower
     Dim ids As Int32() = New Int32() {}
     Dim dic As Dictionary(Of String, Int32())
@@ -84,27 +84,27 @@ Public Class IPCList
       dic = meTermItemList
     End If
     If dic.ContainsKey(key) Then
-      itm = GetItemList(dic(key))
+      itms = GetItemList(dic(key))
       ' On a cache hit no file search runs to raise per-item events. Term searches therefore raise
       ' ItemFound once with the whole list, and key searches raise nothing.
       If (Not isKey) Then
-        RaiseEvent ItemFound(itm)
+        RaiseEvent ItemFound(itms)
       End If
     Else
       Dim abort As Boolean = False
       If (isKey) Then
-        itm = meIpcData.GetItemsByKey(key, limit, False)
+        itms = meIpcData.GetItemsByKey(key, limit, False)
       Else
-        itm = meIpcData.GetAllItems(key, abort)
+        itms = meIpcData.GetAllItems(key, abort)
       End If
       ' When the search reports abort, the result is returned but not cached, so the next call
       ' searches the file again.
       If (Not abort) Then
-        Me.AddItemsToList(itm, ids)
+        Me.AddItemsToList(itms, ids)
         dic.Add(key, ids)
       End If
     End If
-    Return itm
+    Return itms
   End Function
 
   ''' <summary>
@@ -121,14 +121,14 @@ Public Class IPCList
   End Function
 
   Private Sub AddItemsToList(ByVal itms() As IPCItem, ByRef ids() As Int32)
-    Dim id As New List(Of Int32)
+    Dim idList As New List(Of Int32)
     For Each itm As IPCItem In itms
       If (Not (meItemList.ContainsKey(itm.Id))) Then
         meItemList.Add(itm.Id, itm)
       End If
-      id.Add(itm.Id)
+      idList.Add(itm.Id)
     Next
-    ids = id.ToArray
+    ids = idList.ToArray
   End Sub
 
   Public Event ItemComparison(ByVal searchString As String, ByVal itm As IPCItem, _
