@@ -62,29 +62,29 @@ Partial Public Class TopAppBuilderAutoClass
         'convert entity reference to characters
 
         Dim topAv As Xml.XmlNode
-        Dim tmpApEntr As ApplicantEntry
+        Dim applEntry As ApplicantEntry
 
-        Dim d As New Xml.XmlDocument
-        d.LoadXml(xml)
-        Dim Entr As Xml.XmlElement
+        Dim xmlDoc As New Xml.XmlDocument
+        xmlDoc.LoadXml(xml)
+        Dim xmlTopCont As Xml.XmlElement
         ' The reply must have root RN with one topapp element whose children are the entries. A
         ' bare topapp root, as in the sample above, finds nothing.
-        Entr = d.SelectSingleNode("RN/topapp")
+        xmlTopCont = xmlDoc.SelectSingleNode("RN/topapp")
 
-        For Each topAv In Entr         'RN
-            tmpApEntr = New ApplicantEntry
+        For Each topAv In xmlTopCont         'RN
+            applEntry = New ApplicantEntry
             ' Fields are read by position, not by name, so each entry's children must come in the
             ' order atid, nme, cnt, maxcnt. CLng throws on non-numeric text.
-            tmpApEntr.ApplicantId = CLng(topAv.ChildNodes(0).InnerText)
-            tmpApEntr.Name = topAv.ChildNodes(1).InnerText
+            applEntry.ApplicantId = CLng(topAv.ChildNodes(0).InnerText)
+            applEntry.Name = topAv.ChildNodes(1).InnerText
             ' Entities are decoded before the replacements, so an encoded break such as &lt;BR&gt;
             ' becomes <BR> and is then replaced by a space.
-            tmpApEntr.Name = IxsaLix.Data.XML.EntityConverter.Convert(tmpApEntr.Name, True)
-            tmpApEntr.Name = Replace(tmpApEntr.Name, "<BR>", " ")
-            tmpApEntr.Name = Replace(tmpApEntr.Name, ";", " ")
-            tmpApEntr.cnt = CLng(topAv.ChildNodes(2).InnerText)
-            tmpApEntr.maxCnt = CLng(topAv.ChildNodes(3).InnerText)
-            lst.Add(tmpApEntr)
+            applEntry.Name = IxsaLix.Data.XML.EntityConverter.Convert(applEntry.Name, True)
+            applEntry.Name = Replace(applEntry.Name, "<BR>", " ")
+            applEntry.Name = Replace(applEntry.Name, ";", " ")
+            applEntry.cnt = CLng(topAv.ChildNodes(2).InnerText)
+            applEntry.maxCnt = CLng(topAv.ChildNodes(3).InnerText)
+            lst.Add(applEntry)
         Next
         ' This shares the list object rather than copying it.
         Glob.appLstAutoClass = lst
