@@ -84,7 +84,7 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
   End Sub
 
   Private Sub BuildTopIpc(ByVal ipcLst As List(Of Analyse.ClassEty))
-    Dim tmpStr As String
+    Dim ipcText As String
     ' The first half of the bar counts as done; each row adds 50 / Count, so 4 rows give 62.5,
     ' 75, 87.5 and 100.
     Dim percentPerResult As Double = 50
@@ -108,16 +108,16 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
       'Text
       textCell = New DataGridViewTextBoxCell
 
-      tmpStr = ipcLst(i).IpcText
+      ipcText = ipcLst(i).IpcText
       ' Text shorter than 5 characters makes IndexOf throw; the error is reported and the full
       ' text is kept.
       Try
         ' Cuts the leading code off at the first space from index 5, else from index 3; the
         ' space stays in the text.
-        If tmpStr.IndexOf(" ", 5, StringComparison.CurrentCulture) <> -1 Then
-          tmpStr = tmpStr.Substring(tmpStr.IndexOf(" ", 5, StringComparison.CurrentCulture), tmpStr.Length - tmpStr.IndexOf(" ", 5, StringComparison.CurrentCulture))
-        ElseIf tmpStr.IndexOf(" ", 3, StringComparison.CurrentCulture) <> -1 Then
-          tmpStr = tmpStr.Substring(tmpStr.IndexOf(" ", 3, StringComparison.CurrentCulture), tmpStr.Length - tmpStr.IndexOf(" ", 3, StringComparison.CurrentCulture))
+        If ipcText.IndexOf(" ", 5, StringComparison.CurrentCulture) <> -1 Then
+          ipcText = ipcText.Substring(ipcText.IndexOf(" ", 5, StringComparison.CurrentCulture), ipcText.Length - ipcText.IndexOf(" ", 5, StringComparison.CurrentCulture))
+        ElseIf ipcText.IndexOf(" ", 3, StringComparison.CurrentCulture) <> -1 Then
+          ipcText = ipcText.Substring(ipcText.IndexOf(" ", 3, StringComparison.CurrentCulture), ipcText.Length - ipcText.IndexOf(" ", 3, StringComparison.CurrentCulture))
 
         End If
       Catch ex As Exception
@@ -125,7 +125,7 @@ Public Class TopIpcCreator : Inherits ClassificationCreator
       End Try
 
 
-      textCell.Value = tmpStr
+      textCell.Value = ipcText
       row.Cells.Add(textCell)
 
       'Count 
