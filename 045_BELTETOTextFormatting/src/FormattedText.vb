@@ -196,9 +196,8 @@ Public Class FormattedText
   Public Overridable Function GetRtf() As String
     ' Each call uses a new creator with a fresh default FormatStyle.
     Dim creator As New RtfFormatCreator(Me)
-    Dim tmp As String = creator.GetFormat
 
-    Return tmp
+    Return creator.GetFormat
   End Function
 
   ''' <summary>
@@ -211,8 +210,7 @@ Public Class FormattedText
     ' An empty list instead of Nothing makes the creator ignore all sections, so the whole text
     ' gets the default style.
     creator.SetDelimiter(New List(Of FormatSectionDelimiter))
-    Dim tmp As String = creator.GetFormat
-    Return tmp
+    Return creator.GetFormat
   End Function
 
 End Class
