@@ -452,7 +452,7 @@ Public Class RtfFormatCreator
     Dim tmp As Long = 0
     For Each tmpStr As String In m_fontTbl
       If tmpStr = font Then
-        Return CLng(tmp)
+        Return tmp
       End If
       tmp += 1
     Next
