@@ -431,8 +431,8 @@ Public Class RtfFormatCreator
     ' already present (IsEqual) keeps its index. A new one is appended and gets Count, e.g. 3 when
     ' two colours were listed.
     For i As Integer = 1 To m_colorTbl.Count
-      Dim ftmp As FormatColor = m_colorTbl(i - 1)
-      If color.IsEqual(ftmp) Then
+      Dim listedColor As FormatColor = m_colorTbl(i - 1)
+      If color.IsEqual(listedColor) Then
         Return i
       End If
     Next
@@ -449,12 +449,12 @@ Public Class RtfFormatCreator
   Protected Function GetFontIdx(ByVal font As String) As Long
     ' This is the 0-based position in m_fontTbl, as the header numbers the fonts from \f0, and an
     ' unknown font is appended. Example: with two fonts listed, a new font gets 2.
-    Dim tmp As Long = 0
-    For Each tmpStr As String In m_fontTbl
-      If tmpStr = font Then
-        Return tmp
+    Dim idx As Long = 0
+    For Each listedFont As String In m_fontTbl
+      If listedFont = font Then
+        Return idx
       End If
-      tmp += 1
+      idx += 1
     Next
     m_fontTbl.Add(font)
     Return CLng(m_fontTbl.Count - 1)
