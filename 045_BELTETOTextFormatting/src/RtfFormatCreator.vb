@@ -114,9 +114,9 @@ Public Class RtfFormatCreator
   ''' <param name="style">The style.</param>
   ''' <remarks></remarks>
   Protected Sub AddStyleToHdr(ByVal style As FormatStyle)
-    Dim tmp As Long = GetColorIdx(style.ForeColor)
-    tmp = GetColorIdx(style.BackColor)
-    tmp = GetFontIdx(style.FontName)
+    GetColorIdx(style.ForeColor)
+    GetColorIdx(style.BackColor)
+    GetFontIdx(style.FontName)
   End Sub
 
   ''' <summary>
