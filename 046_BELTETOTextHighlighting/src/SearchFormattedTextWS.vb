@@ -80,8 +80,7 @@ Public Class SearchFormattedTextWS
         ' Only the additional delimiters are passed here; UseOnlyAdditionalFormats is not
         ' read.
         f.SetDelimiter(m_additionalDelims)
-        Dim rtfformat = f.GetFormat()
-        Return rtfformat
+        Return f.GetFormat()
     End Function
 
 End Class
