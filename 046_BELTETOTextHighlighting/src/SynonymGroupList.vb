@@ -53,20 +53,20 @@ Public Class SynonymGroupList
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseUp(e)
         Dim pnt As System.Drawing.Point = New System.Drawing.Point(e.X, e.Y)
-        Dim userList As ListViewHitTestInfo = Me.HitTest(pnt.X, pnt.Y)
+        Dim hitInfo As ListViewHitTestInfo = Me.HitTest(pnt.X, pnt.Y)
 
-        If (Not userList.Item Is Nothing) Then
+        If (Not hitInfo.Item Is Nothing) Then
             ' Find the index of the column being clicked
             Dim idx As Integer = 0
-            For i As Integer = 0 To userList.Item.SubItems.Count - 1
-                If (userList.Item.SubItems(i).Equals(userList.SubItem)) Then
+            For i As Integer = 0 To hitInfo.Item.SubItems.Count - 1
+                If (hitInfo.Item.SubItems(i).Equals(hitInfo.SubItem)) Then
                     ' i is the index of the column clicked 
                     idx = i
                     Exit For
                 End If
             Next
 
-            Dim lvi As UserListViewItem(Of SynonymGroup) = TryCast(userList.Item, UserListViewItem(Of SynonymGroup))
+            Dim lvi As UserListViewItem(Of SynonymGroup) = TryCast(hitInfo.Item, UserListViewItem(Of SynonymGroup))
 
             If (Not lvi Is Nothing) Then
                 If (idx = m_bgColId) Then
