@@ -99,8 +99,8 @@ Public Class SynonymImportDialog
         Dim firstPart As String
 
         ' Synonyme hinzufügen
-        For Each snyLine As String In txtSynList.Lines
-            synTrimmedLine = snyLine.Trim()
+        For Each synLine In txtSynList.Lines
+            synTrimmedLine = synLine.Trim()
             If (String.IsNullOrEmpty(synTrimmedLine)) Then
                 Continue For
             End If
@@ -110,7 +110,7 @@ Public Class SynonymImportDialog
             End If
 
             ' Terms are split on comma or semicolon. Empty parts and blank lines add no synonym.
-            parts = snyLine.Split(",;".ToCharArray())
+            parts = synLine.Split(",;".ToCharArray())
             For Each part In parts
                 part = part.Trim()
                 If (Not String.IsNullOrEmpty(synTrimmedLine) AndAlso Not String.IsNullOrEmpty(part)) Then
