@@ -66,11 +66,11 @@ Public Class SynonymImportDialog
     End Sub
 
     Private Sub cmdOk_Click(sender As System.Object, e As System.EventArgs) Handles cmdOk.Click
-        Dim oneGroup As Boolean
+        Dim groupPerLine As Boolean
 
         Dim synGroup As SynonymGroup = Nothing
 
-        ' oneGroup is True when rbMultiGroup is checked, and then a new group is made for each
+        ' groupPerLine is True when rbMultiGroup is checked, and then a new group is made for each
         ' line.
         If (rbOneGroup.Checked) Then
             If (m_synGrpDict.ContainsKey(cbSynGroups.SelectedIndex)) Then
@@ -81,12 +81,12 @@ Public Class SynonymImportDialog
                 synGroup = New SynonymGroup(m_schema, cbSynGroups.Text, CType(Nothing, List(Of Synonym)))
             End If
 
-            oneGroup = False
+            groupPerLine = False
         Else
-            oneGroup = True
+            groupPerLine = True
         End If
 
-        If (synGroup Is Nothing And Not oneGroup) Then
+        If (synGroup Is Nothing And Not groupPerLine) Then
             MsgBox("Unknown Import Error", MsgBoxStyle.Exclamation, "")
             Return
         End If
@@ -105,7 +105,7 @@ Public Class SynonymImportDialog
                 Continue For
             End If
             firstPart = ""
-            If (oneGroup) Then
+            If (groupPerLine) Then
                 synGroup = New SynonymGroup(m_schema, "", CType(Nothing, List(Of Synonym)))
             End If
 
@@ -120,7 +120,7 @@ Public Class SynonymImportDialog
                 End If
             Next
 
-            If (oneGroup) Then
+            If (groupPerLine) Then
                 ' The group takes the last non-empty term of its line: "red, crimson; scarlet"
                 ' gives "scarlet".
                 synGroup.Name = firstPart
