@@ -116,7 +116,7 @@ Public Class UserListViewItem(Of t As IUserObject)
             i += 1
         Next
     End Sub
-    Public Sub xy() Handles m_obj.PropertyChanged
+    Public Sub m_obj_PropertyChanged() Handles m_obj.PropertyChanged
         Refresh()
     End Sub
 
