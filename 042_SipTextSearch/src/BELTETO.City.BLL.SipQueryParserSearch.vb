@@ -71,17 +71,15 @@ Public Class SipQParserSearch
         Return lRet.ToArray
     End Function
     Private Shared Function GetSearchExpression(ByVal inExp() As ISearchExpr, ByVal exp As String) As ISearchExpr
-        Dim lRet As ISearchExpr = Nothing
         For Each lExp As ISearchExpr In inExp
             Dim lStr As String = lExp.Expression.Trim
             ' Comparison uses the same separator replacement and trimming as the request. The
             ' first equal expression wins, so duplicates all map to it.
             If DoReplace(lStr).Trim.Equals(exp.Trim) Then
-                lRet = lExp
-                Return lRet
+                Return lExp
             End If
         Next
-        Return lRet
+        Return Nothing
     End Function
     Private Shared Function GetValNum(ByVal nde As XmlNode, ByVal atName As String) As Integer
         Try
