@@ -13,11 +13,11 @@ Public Class SearchExpression
   ''' </summary>
   Public Shared Function GetSearchExpr(ByVal expression As String, Optional ByVal caseSensitive As Boolean = False) As ISearchExpr()
     Dim ret(0) As ISearchExpr
-    Dim tmpExpr As New SearchExpression
-    tmpExpr.Expression = expression
-    tmpExpr.MarkWholeWord = True
-    tmpExpr.CaseSensitive = caseSensitive
-    ret(0) = tmpExpr
+    Dim newExpr As New SearchExpression
+    newExpr.Expression = expression
+    newExpr.MarkWholeWord = True
+    newExpr.CaseSensitive = caseSensitive
+    ret(0) = newExpr
     Return ret
   End Function
 
