@@ -8,7 +8,7 @@ Imports IxsaLix.Util
 Public Class FormDocumentLinkBrowser
 
     Public Event LinkListChanged(ByVal docId As Long, ByVal cnt As Integer)
-    Private Shared obj As FormDocumentLinkBrowser = Nothing
+    Private Shared instance As FormDocumentLinkBrowser = Nothing
     Private gUserId As Integer
     Private gDocId As Integer
     Private options As ServerUserOptions
@@ -96,10 +96,10 @@ Public Class FormDocumentLinkBrowser
     End Sub
 
     Public Shared Function GetInstance(ByVal userId As Integer, ByVal opt As ServerUserOptions) As FormDocumentLinkBrowser
-        If obj Is Nothing Then
-            obj = New FormDocumentLinkBrowser(userId, opt)
+        If instance Is Nothing Then
+            instance = New FormDocumentLinkBrowser(userId, opt)
         End If
-        Return obj
+        Return instance
     End Function
 
 
@@ -202,7 +202,7 @@ Public Class FormDocumentLinkBrowser
             e.Cancel = True
             Me.Hide()
         Else
-            obj = Nothing
+            instance = Nothing
         End If
     End Sub
 
