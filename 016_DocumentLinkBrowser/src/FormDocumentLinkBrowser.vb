@@ -212,7 +212,7 @@ Public Class FormDocumentLinkBrowser
         If f.ShowDialog() = DialogResult.OK Then
             RefreshLinkList()
         End If
-        RaiseEvent LinkListChanged(gDocId, DocumentLinkList.Rows.Count.ToString)
+        RaiseEvent LinkListChanged(gDocId, DocumentLinkList.Rows.Count)
     End Sub
 
     Private Sub tsbAddPatentLink_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tsbAddPatentLink.Click, mitAddPatentLink.Click
@@ -220,7 +220,7 @@ Public Class FormDocumentLinkBrowser
         If f.ShowDialog() = DialogResult.OK Then
             RefreshLinkList()
         End If
-        RaiseEvent LinkListChanged(gDocId, DocumentLinkList.Rows.Count.ToString)
+        RaiseEvent LinkListChanged(gDocId, DocumentLinkList.Rows.Count)
     End Sub
 
     Private Sub tsbModify_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbModify.Click, mitModify.Click, ctmModify.Click
@@ -251,7 +251,7 @@ Public Class FormDocumentLinkBrowser
                 DocumentLinkBrowserFunctions.DeleteLink(linkid)
                 RefreshLinkList()
             End If
-            RaiseEvent LinkListChanged(gDocId, DocumentLinkList.Rows.Count.ToString)
+            RaiseEvent LinkListChanged(gDocId, DocumentLinkList.Rows.Count)
         End If
     End Sub
 
