@@ -46,7 +46,7 @@ Public Class SipOptCheckBox
         mNoCheckEvent = False
     End Sub
 
-    Private Sub SipOptRadioButton_CheckedChanged(sender As Object, e As EventArgs) Handles MyBase.CheckedChanged
+    Private Sub SipOptCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles MyBase.CheckedChanged
         If Not mNoCheckEvent Then
             SetChanged()
             RaiseEvent CheckedChanged(sender, e)
