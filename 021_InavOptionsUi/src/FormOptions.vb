@@ -33,7 +33,7 @@ Public Class FormOptions
 
     Private mDialogResult As DialogResult = Windows.Forms.DialogResult.None
 
-    Private Sub FromOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub FormOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Icon = My.Resources.options
 
         AddKeyCombination(New KeyCombination(System.Windows.Forms.Keys.Escape, Keys.None))
