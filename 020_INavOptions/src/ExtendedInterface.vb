@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class ExtendedInterface
 
-    Private Shared g_simpleItf As ExtendedInterface
+    Private Shared g_extendedItf As ExtendedInterface
 
     Private _GoToTestServer As Boolean
     Public Property GoToTestServer() As Boolean
@@ -23,10 +23,10 @@ Public Class ExtendedInterface
     ''' </summary>
     Public Shared ReadOnly Property [Default]() As ExtendedInterface
         Get
-            If g_simpleItf Is Nothing Then
-                g_simpleItf = New ExtendedInterface()
+            If g_extendedItf Is Nothing Then
+                g_extendedItf = New ExtendedInterface()
             End If
-            Return g_simpleItf
+            Return g_extendedItf
         End Get
     End Property
 
