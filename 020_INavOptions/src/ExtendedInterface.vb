@@ -521,13 +521,13 @@ Public Class ExtendedInterface
 
     Public ReadOnly Property EvDataPath() As String
         Get
-            Dim asspath As String = GetCorrectPath(smplItf.OptionText("evDataPath"), "evData.db")
-            Dim asspath2 As String = If(String.IsNullOrEmpty(smplItf.SpecOption("evDataPath")), "", GetCorrectPath(smplItf.SpecOption("evDataPath"), "evData.db"))
+            Dim optPath As String = GetCorrectPath(smplItf.OptionText("evDataPath"), "evData.db")
+            Dim specPath As String = If(String.IsNullOrEmpty(smplItf.SpecOption("evDataPath")), "", GetCorrectPath(smplItf.SpecOption("evDataPath"), "evData.db"))
             ' Same precedence as ApplicantPath.
-            If asspath2.Length > 0 Then
-                Return asspath2
+            If specPath.Length > 0 Then
+                Return specPath
             Else
-                Return asspath
+                Return optPath
             End If
         End Get
     End Property
