@@ -40,14 +40,14 @@ Public Class PasswordEncryption
     Public Shared Function Decrypt(ByVal inString As String) As String
         Dim encryptStepSize As Integer = 0
         Dim encryptChar As Char
-        Dim encryptCounter As Char() = inString.ToCharArray()
-        Dim encryptFound As Integer = 0
+        Dim encryptLst As Char() = inString.ToCharArray()
+        Dim encryptCounter As Integer = 0
         Dim isFirst As Boolean = True
         Dim cFirst As Char
         Dim encryptSb As New Text.StringBuilder()
         Dim result As String
-        For encryptFound = 0 To encryptCounter.Length - 1
-            encryptChar = encryptCounter(encryptFound)
+        For encryptCounter = 0 To encryptLst.Length - 1
+            encryptChar = encryptLst(encryptCounter)
             If isFirst Then
                 isFirst = False
                 cFirst = encryptChar
