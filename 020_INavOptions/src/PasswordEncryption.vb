@@ -45,7 +45,6 @@ Public Class PasswordEncryption
         Dim isFirst As Boolean = True
         Dim cFirst As Char
         Dim encryptSb As New Text.StringBuilder()
-        Dim result As String
         For encryptCounter = 0 To encryptLst.Length - 1
             encryptChar = encryptLst(encryptCounter)
             If isFirst Then
@@ -58,8 +57,7 @@ Public Class PasswordEncryption
                 encryptSb.Append(encryptChar)
             End If
         Next
-        result = encryptSb.ToString()
-        Return result
+        Return encryptSb.ToString()
     End Function
 
     ''' <summary>
