@@ -63,8 +63,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Default Public Property OptionBool(ByVal optionName As String) As Boolean
         Get
-            Dim temp As OptionValue = optLst(optionName)
-            Return temp.ValBool
+            Return optLst(optionName).ValBool
         End Get
         Set(ByVal value As Boolean)
             Dim optVal As New OptionValue(optionName, OptionType.Bool)
@@ -82,8 +81,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public Property OptionNum(ByVal optionName As String) As Long
         Get
-            Dim temp As OptionValue = optLst(optionName)
-            Return temp.ValNum
+            Return optLst(optionName).ValNum
         End Get
         Set(ByVal inVal As Long)
             Dim optVal As New OptionValue(optionName, OptionType.Number)
@@ -102,8 +100,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public Property OptionInt(ByVal optionName As String) As Integer
         Get
-            Dim temp As OptionValue = optLst(optionName)
-            Return temp.ValInt
+            Return optLst(optionName).ValInt
         End Get
         Set(ByVal value As Integer)
             Dim optVal As New OptionValue(optionName, OptionType.Number)
@@ -121,8 +118,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public Property OptionText(ByVal optionName As String) As String
         Get
-            Dim temp As OptionValue = optLst(optionName)
-            Return temp.ValText
+            Return optLst(optionName).ValText
         End Get
         Set(ByVal inVal As String)
             Dim optVal As New OptionValue(optionName, OptionType.Text)
@@ -161,8 +157,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public Property OptionMemo(ByVal optionName As String) As String
         Get
-            Dim temp As OptionValue = optLst(optionName)
-            Return temp.ValText
+            Return optLst(optionName).ValText
         End Get
         Set(ByVal inVal As String)
             Dim optVal As New OptionValue(optionName, OptionType.Memo)
@@ -180,8 +175,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public ReadOnly Property InitParamNum(ByVal optionName As String) As Integer
         Get
-            Dim temp As OptionValue = initLst(optionName)
-            Dim tempStr As String = temp.ValText
+            Dim tempStr As String = initLst(optionName).ValText
             If IsNumeric(tempStr) Then
                 Return Convert.ToInt32(tempStr)
             Else : Return 0
@@ -197,8 +191,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public Property InitParamBool(ByVal optionName As String) As Boolean
         Get
-            Dim temp As OptionValue = initLst(optionName)
-            Dim tempStr As String = temp.ValText
+            Dim tempStr As String = initLst(optionName).ValText
             If tempStr.ToLower.Trim.Equals("true") Then
                 Return True
             Else : Return False
@@ -222,8 +215,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public Property InitParam(ByVal optionName As String) As String
         Get
-            Dim temp As OptionValue = initLst(optionName)
-            Return temp.ValText
+            Return initLst(optionName).ValText
         End Get
         Set(ByVal inVal As String)
             Dim optVal As New OptionValue(optionName, OptionType.Text)
@@ -240,8 +232,7 @@ Public Class SimpleInterface
     ''' <remarks></remarks>
     Public Property InavInitParam(ByVal optionName As String) As String
         Get
-            Dim temp As OptionValue = inavInitLst(optionName)
-            Return temp.ValText
+            Return inavInitLst(optionName).ValText
         End Get
         Set(ByVal inVal As String)
             Dim optVal As New OptionValue(optionName, OptionType.Text)
@@ -252,15 +243,13 @@ Public Class SimpleInterface
 
     Public ReadOnly Property SpecOption(ByVal optionName As String) As String
         Get
-            Dim temp As OptionValue = specOptLst(optionName)
-            Return temp.ValText
+            Return specOptLst(optionName).ValText
         End Get
     End Property
 
     Public ReadOnly Property InavInitParamLng(ByVal optionName As String) As Long
         Get
-            Dim temp As OptionValue = inavInitLst(optionName)
-            Return temp.ValNum
+            Return inavInitLst(optionName).ValNum
         End Get
     End Property
 End Class
