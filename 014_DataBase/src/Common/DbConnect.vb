@@ -123,17 +123,17 @@ Namespace Common
   Public Function Connect(ByVal iDbPath As String, Optional bReadOnly As Boolean = False, Optional noMsg As Boolean = False) As Boolean
     Dim dbMsg As String = ""
     Dim conStr As String
-    Dim dbName As String = ""
+    Dim usrPw As String = ""
     Dim serverName As String = ""
     Dim usrName As String = ""
 
     If String.IsNullOrEmpty(iDbPath.Trim) Then Return False
 
     Try
-      If GetOraDbInfo(iDbPath, usrName, dbName, serverName) Then
-        ' GetOraDbInfo fills its third argument with the part between / and @, so dbName holds the
-        ' password and serverName the part after @.
-        conStr = "Provider=OraOLEDB.ORACLE;Password=" & dbName & ";User ID=" & usrName & ";Data Source=" & serverName
+      If GetOraDbInfo(iDbPath, usrName, usrPw, serverName) Then
+        ' GetOraDbInfo fills usrPw with the part between / and @ and serverName with the part
+        ' after @.
+        conStr = "Provider=OraOLEDB.ORACLE;Password=" & usrPw & ";User ID=" & usrName & ";Data Source=" & serverName
         actDbType = DbType.oracle
       ElseIf LCase(Right(iDbPath, 4)).Equals(".xls") Then
         conStr = "Provider=Microsoft.Jet.OLEDB.4.0;" & _
