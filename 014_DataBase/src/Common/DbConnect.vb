@@ -693,12 +693,11 @@ Namespace Common
   ''' Any path containing both / and @ counts as an Oracle connection.
   ''' </summary>
   Public Shared Function isOra(path As String) As Boolean
-    Dim sConnStr As String = path
     Dim usr As String = ""
     Dim pw As String = ""
     Dim dbNme As String = ""
 
-    If GetOraDbInfo(sConnStr, usr, pw, dbNme) Then
+    If GetOraDbInfo(path, usr, pw, dbNme) Then
       Return True
     End If
 
