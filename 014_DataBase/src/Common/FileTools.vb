@@ -245,7 +245,6 @@ Friend Class FileTools
         Dim intCount As Short = 0
         Dim intNull As Short = 1
         Dim intSearchStart As Short = 1
-        Dim finaleOut As String
 
         ' convert all "|" characters to Nulls
         Do
@@ -281,8 +280,7 @@ Friend Class FileTools
             strFilterOut = strFilterOut & vbNullChar
         End If
 
-        finaleOut = strFilterOut
-        Return finaleOut
+        Return strFilterOut
     End Function
 
     ' OPENFILENAME_to_MSA_OPENFILENAME
@@ -353,12 +351,10 @@ Friend Class FileTools
     ''' <returns>boolean</returns>
     ''' <remarks></remarks>
     Public Function SysFileExists(ByRef fName As Object) As Boolean
-        Dim ret As Boolean
         Dim s As String
         ' fName is a bare name that is appended to the system directory after a backslash.
         s = GetSysDir() & "\" + fName
-        ret = FindFilePath(s)
-        Return ret
+        Return FindFilePath(s)
     End Function
 
     ''' <summary>
@@ -534,11 +530,9 @@ L0:     msg = Err.Description
     End Function
 
     Public Function IsFile(ByRef pth As String) As Boolean
-        Dim ret As Boolean
         ' IsDir creates a missing path as a folder, so IsFile on a missing path returns False and
         ' leaves a new folder behind.
-        ret = Not IsDir(pth)
-        Return ret
+        Return Not IsDir(pth)
     End Function
     Public Function IsDir(ByRef pth As String) As Boolean
         Dim ret As Boolean
