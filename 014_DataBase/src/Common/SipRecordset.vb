@@ -119,8 +119,7 @@ Public Class SipRecordset
                 Return GetFieldValue(field)
             Catch ex As Exception
                 ' Date(1, 1, 1) equals Date.MinValue, which callers can test for as "no value".
-                Dim d As New Date(1, 1, 1)
-                Return d
+                Return New Date(1, 1, 1)
             End Try
         End Get
         Set(ByVal value As Date)
