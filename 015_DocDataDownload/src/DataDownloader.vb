@@ -182,10 +182,10 @@ Public Class DataDownloader
     End Function
 
     Private Shared Sub SetEmptyValues(ByVal dd As Document(), ByVal p As DownloadParameter)
-        ' 30 = 2 + 4 + 8 + 16, so only a parameter whose bits all lie in that mask gets an
+        ' FullText = 2 + 4 + 8 + 16, so only a parameter whose bits all lie in that mask gets an
         ' empty full-text value. Comment gets an empty comment. Every other parameter is left
         ' unset.
-        If (30 And p) = p Then
+        If (DownloadParameter.FullText And p) = p Then
             ParseFullText(dd, Nothing, p, True)
         ElseIf p = DownloadParameter.Comment Then
             ParseComment(dd, Nothing, True)
