@@ -550,18 +550,18 @@ Public Class DataDownloader
                 For Each d As Document In origDocs
                     Dim lgSel As FullTextLGValue
                     Dim trans As TranslationValue
-                    Dim state As String
+                    Dim lng As String
                     Dim avlTransStatus As TranslationValue.AvailableTranslationStatus
                     If Not d.Values.ContainsKey(DownloadParameter.FullTextLG) Then d.Values.Add(DownloadParameter.FullTextLG, New FullTextLGValue)
                     If Not d.Values.ContainsKey(DownloadParameter.Translation) Then d.Values.Add(DownloadParameter.Translation, New TranslationValue)
 
                     trans = d.Values(DownloadParameter.Translation)
-                    state = x.ValStr("lng")
+                    lng = x.ValStr("lng")
                     ' Flags for a language already seen are only ever switched on, never off,
                     ' so they end up as the OR over all rows. Lng and IsLight keep the values
                     ' from the first row for that language.
-                    If trans.AvailTransStatus.ContainsKey(state) Then
-                        avlTransStatus = trans.AvailTransStatus(state)
+                    If trans.AvailTransStatus.ContainsKey(lng) Then
+                        avlTransStatus = trans.AvailTransStatus(lng)
                         If x.ValBool("title") And Not avlTransStatus.Title Then avlTransStatus.Title = True
                         If x.ValBool("abst") And Not avlTransStatus.Abst Then avlTransStatus.Abst = True
                         If x.ValBool("clm") And Not avlTransStatus.Clm Then avlTransStatus.Clm = True
@@ -580,10 +580,10 @@ Public Class DataDownloader
                     lgSel = d.Values(DownloadParameter.FullTextLG)
                     ' Every text type is set to this row's language, so the last status row
                     ' for a document decides the display language.
-                    lgSel.SetLg(TextType.Abstract, state)
-                    lgSel.SetLg(TextType.Claims, state)
-                    lgSel.SetLg(TextType.Title, state)
-                    lgSel.SetLg(TextType.Description, state)
+                    lgSel.SetLg(TextType.Abstract, lng)
+                    lgSel.SetLg(TextType.Claims, lng)
+                    lgSel.SetLg(TextType.Title, lng)
+                    lgSel.SetLg(TextType.Description, lng)
                 Next
 
                 x.MoveNext()
