@@ -448,9 +448,9 @@ Public Class Itf
 
             'Download
             For ii As Int32 = 1 To 5
-                Dim errMsg As String = ""
-                isDown = DataDownloader.Download(dd, meUsr, inLng, errMsg)
-                If isDown And errMsg.Trim.Length <> 0 Then Exit For
+                Dim outXml As String = ""
+                isDown = DataDownloader.Download(dd, meUsr, inLng, outXml)
+                If isDown And outXml.Trim.Length <> 0 Then Exit For
                 System.Threading.Thread.Sleep(200)
             Next
 
