@@ -262,14 +262,14 @@ Public Class FullTextLoader
     ''' </summary>
     Private Class FTValue
         Public DocId As Long = 0
-        Public Title As String = "" : Public Abstract As String = "" : Public Claims As String = "" : Public Desctiption As String = ""
-        Public TitleLG As String = "" : Public AbstractLG As String = "" : Public ClaimsLG As String = "" : Public DesctiptionLG As String = ""
+        Public Title As String = "" : Public Abstract As String = "" : Public Claims As String = "" : Public Description As String = ""
+        Public TitleLG As String = "" : Public AbstractLG As String = "" : Public ClaimsLG As String = "" : Public DescriptionLG As String = ""
         Public Sub New(ByVal inDocId As Long)
             DocId = inDocId
         End Sub
         Public Sub New(ByVal inDocId As Long, ByVal t As String, ByVal a As String, ByVal c As String, ByVal d As String, ByVal tLg As String, ByVal aLg As String, ByVal cLg As String, ByVal dLg As String)
-            DocId = inDocId : Title = t : Abstract = a : Claims = c : Desctiption = d
-            TitleLG = tLg : AbstractLG = aLg : ClaimsLG = cLg : DesctiptionLG = dLg
+            DocId = inDocId : Title = t : Abstract = a : Claims = c : Description = d
+            TitleLG = tLg : AbstractLG = aLg : ClaimsLG = cLg : DescriptionLG = dLg
         End Sub
     End Class
 
@@ -315,12 +315,12 @@ Public Class FullTextLoader
 
     Public ReadOnly Property Description As String
         Get
-            Return mActFtValue.Desctiption
+            Return mActFtValue.Description
         End Get
     End Property
     Public ReadOnly Property DescriptionLng() As String
         Get
-            Return mActFtValue.DesctiptionLG
+            Return mActFtValue.DescriptionLG
         End Get
     End Property
 
@@ -350,7 +350,7 @@ Public Class FullTextLoader
                         If p = DownloadParameter.Title Then ftValue.Title = .Text : ftValue.TitleLG = .OrgLg
                         If p = DownloadParameter.Abstract Then ftValue.Abstract = .Text : ftValue.AbstractLG = .OrgLg
                         If p = DownloadParameter.Claims Then ftValue.Claims = .Text : ftValue.ClaimsLG = .OrgLg
-                        If p = DownloadParameter.Description Then ftValue.Desctiption = .Text : ftValue.DesctiptionLG = .OrgLg
+                        If p = DownloadParameter.Description Then ftValue.Description = .Text : ftValue.DescriptionLG = .OrgLg
                     End With
                 End If
             Next
