@@ -173,11 +173,11 @@ Public Class FormattedText
   End Sub
 
   Private Function getCharN(ByVal x As Integer, ByVal c As String) As String
-    Dim tmp As String = ""
+    Dim repeated As String = ""
     For i As Integer = 1 To x
-      tmp &= c
+      repeated &= c
     Next
-    Return tmp
+    Return repeated
   End Function
 
   ''' <summary>
