@@ -43,7 +43,7 @@ Public Class TextRegexSearcher
     Protected m_currentExpr As ISearchExpr
 
     Private Class Match
-        Public obj As ISearchExpr
+        Public expr As ISearchExpr
         Public start As Integer
         Public lenght As Integer
     End Class
@@ -84,7 +84,7 @@ Public Class TextRegexSearcher
 
             For Each regexMatch In matchCol
                 newMatch = New Match()
-                newMatch.obj = expr
+                newMatch.expr = expr
                 newMatch.start = regexMatch.Index
                 newMatch.lenght = regexMatch.Length
                 m_matches.Add(newMatch)
@@ -111,7 +111,7 @@ Public Class TextRegexSearcher
         curMatch = m_matches(m_current)
         m_foundPos = curMatch.start
         m_foundLenght = curMatch.lenght
-        m_currentExpr = curMatch.obj
+        m_currentExpr = curMatch.expr
         ' m_current counts the hits already returned, so after the third Next CurrentHit is 3.
         m_current = m_current + 1
 
