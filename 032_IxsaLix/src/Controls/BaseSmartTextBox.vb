@@ -216,7 +216,7 @@ Public Class BaseSmartTextBox
         dropDownList.Hide()
         SelectedText = keyString
         ' This runs the KeyUp handling for a key typed while the list had focus.
-        OnKeyUp(New KeyEventArgs(CType(e.KeyCode, Keys)))
+        OnKeyUp(New KeyEventArgs(e.KeyCode))
 
     End Sub
 
