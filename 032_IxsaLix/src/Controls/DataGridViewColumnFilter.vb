@@ -59,14 +59,14 @@ Public Class DataGridViewColumnFilter
 
     Private Sub mList_ColumnWidthChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles mList.ColumnWidthChanged
         If Me.Controls.ContainsKey(e.Column.Index.ToString) Then
-            CType(Me.Controls.Item(e.Column.Index.ToString), Control).Width = e.Column.Width
+            Me.Controls.Item(e.Column.Index.ToString).Width = e.Column.Width
         End If
     End Sub
 
     Private Sub mList_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles mList.Resize
         For Each c As DataGridViewColumn In mList.Columns
             If Me.Controls.ContainsKey(c.Index.ToString) Then
-                CType(Me.Controls.Item(c.Index.ToString), Control).Width = c.Width
+                Me.Controls.Item(c.Index.ToString).Width = c.Width
             End If
         Next
     End Sub
