@@ -322,7 +322,7 @@ Partial Public Class SipSimpleView
 
             If hti.RowIndex > -1 Then
                 row = Me.Rows(hti.RowIndex)
-                If hti.ColumnIndex > -1 Then cell = CType(row.Cells(hti.ColumnIndex), DataGridViewCell)
+                If hti.ColumnIndex > -1 Then cell = row.Cells(hti.ColumnIndex)
                 ret = True
             End If
         Catch ex As Exception
