@@ -679,9 +679,9 @@ Public Class SipList
         End If
         ' This is the pixel difference between the current and the target offset, and a positive
         ' value moves rows down. Example: offset 135 and NewValue 2 give 135 - 80 = 55.
-        Dim host As Double = GetActRowPos() - (newScrollValue * 40)
-        If host <> 0 Then
-            ScrollRows(CInt(host))
+        Dim offsetDiff As Double = GetActRowPos() - (newScrollValue * 40)
+        If offsetDiff <> 0 Then
+            ScrollRows(CInt(offsetDiff))
         End If
 
     End Sub
