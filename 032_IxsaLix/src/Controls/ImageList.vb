@@ -103,11 +103,11 @@ Public Class ImageList
         'Thumbnail can yield when dealing with huge images.
         'We'll try to reduce huge images in background thread with time limit.
         Dim par() As Object = {iImg, maxSize, Nothing}
-        Dim th67 As New Thread(AddressOf THREAD_CreateValidThumbnail)
-        th67.Start(par)
+        Dim thumbThread As New Thread(AddressOf THREAD_CreateValidThumbnail)
+        thumbThread.Start(par)
         ' Waits at most 2000 ms; on timeout par(2) is still Nothing, so Nothing is returned and
         ' the worker is left running.
-        th67.Join(2000)
+        thumbThread.Join(2000)
         Return CType(par(2), Image)
     End Function
 
