@@ -445,10 +445,10 @@ Inherits TreeNode
   Private Function GetScrollPos(ByVal isVert As Boolean) As Integer
     Dim pos As Integer = 0
     Try
-      Dim typeSTR As Integer = 0
+      Dim nBar As Integer = 0
       ' Bar 1 is the vertical scroll bar and 0 the horizontal one. A failure gives 0.
-      If isVert Then typeSTR = 1
-      pos = User32.GetScrollPos(TreeView.Handle, typeSTR)
+      If isVert Then nBar = 1
+      pos = User32.GetScrollPos(TreeView.Handle, nBar)
     Catch ex As Exception
       Diagnostics.ErrorReporting.ReportError(ex)
       pos = 0
