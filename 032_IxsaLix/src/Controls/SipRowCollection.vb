@@ -42,9 +42,7 @@ Namespace Controls
         End Property
 
         Public Function ContainsKey(rowKey As Long) As Boolean
-            Dim result As Boolean = False
-            result = meKeyIndexCol.ContainsKey(rowKey)
-            Return result
+            Return meKeyIndexCol.ContainsKey(rowKey)
         End Function
 
         Default Public ReadOnly Property Item(rowKey As Long) As SipViewRow
