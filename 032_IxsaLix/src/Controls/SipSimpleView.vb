@@ -549,10 +549,8 @@ Protected Overrides Sub OnCellMouseLeave(ByVal e As System.Windows.Forms.DataGri
     ''' (0,40) of height 22 with visible columns 100 and 150 wide gives (1,41,250,20).
     ''' </summary>
     Private Function GetMyRowBounds(ByVal inRowBounds As Rectangle) As Rectangle
-        Dim outRect As Rectangle
-        outRect = New Rectangle(inRowBounds.X + 1, inRowBounds.Y + 1, _
+        Return New Rectangle(inRowBounds.X + 1, inRowBounds.Y + 1, _
         Me.GetVisibleColumnWidth, inRowBounds.Height - 2)
-        Return outRect
     End Function
 
     ''' <summary>
@@ -560,9 +558,7 @@ Protected Overrides Sub OnCellMouseLeave(ByVal e As System.Windows.Forms.DataGri
     ''' the cell. An 80x24 cell gives a 79x22 rectangle.
     ''' </summary>
     Private Function GetMyCellBounds(ByVal inRowBounds As Rectangle) As Rectangle
-        Dim outRect As Rectangle
-        outRect = New Rectangle(inRowBounds.X, inRowBounds.Y, inRowBounds.Width - 1, inRowBounds.Height - 2)
-        Return outRect
+        Return New Rectangle(inRowBounds.X, inRowBounds.Y, inRowBounds.Width - 1, inRowBounds.Height - 2)
     End Function
 
     Protected Overrides Sub OnRowPrePaint(ByVal e As System.Windows.Forms.DataGridViewRowPrePaintEventArgs)
