@@ -544,9 +544,7 @@ Inherits TreeView
   End Sub
 
   Private Function GetTreeNodeMouseClickEventArgs(ByVal nde As SipTreeNode, ByVal inEventArgs As System.Windows.Forms.MouseEventArgs) As System.Windows.Forms.TreeNodeMouseClickEventArgs
-    Dim ret As System.Windows.Forms.TreeNodeMouseClickEventArgs
-    ret = New TreeNodeMouseClickEventArgs(nde, inEventArgs.Button, inEventArgs.Clicks, inEventArgs.X, inEventArgs.Y)
-    Return ret
+    Return New TreeNodeMouseClickEventArgs(nde, inEventArgs.Button, inEventArgs.Clicks, inEventArgs.X, inEventArgs.Y)
   End Function
 
   Public Function GetNodeAt(ByVal p As System.Drawing.Point) As SipTreeNode
