@@ -1196,8 +1196,7 @@ Namespace Controls
             Try
                 diff = TextBox.GetPositionFromCharIndex(TextBox.TextLength).Y - TextBox.GetPositionFromCharIndex(0).Y
 
-                Dim proportion As Double = CDbl(TextBox.Height) / CDbl(diff)
-                Return proportion
+                Return CDbl(TextBox.Height) / CDbl(diff)
             Catch ex As Exception
                 Diagnostics.ErrorReporting.ReportError(ex)
                 Return 1
