@@ -361,7 +361,7 @@ Public Class SipRTFCell
 
         End Sub
 
-        Private Function GetTTTWidth(ByVal inText As String) As Integer
+        Private Function GetRenderedTextWidth(ByVal inText As String) As Integer
             Dim usePoint As New Point(10, 10)
             Dim flags As TextFormatFlags = TextFormatFlags.NoClipping Or TextFormatFlags.NoPadding
             Dim proposedSize As New Size(Int32.MaxValue, Int32.MaxValue)
