@@ -606,14 +606,14 @@ Namespace Controls
             ' EventArgs carries no position, so the cursor is mapped into client coordinates.
             Dim p As Point = Me.PointToClient(Cursor.Position)
             Dim cell As DataGridViewCell = Nothing, row As SipViewRow = Nothing
-            Dim bool As Boolean = True
+            Dim passToBase As Boolean = True
             If IsContentClick(p.X, p.Y, cell, row) Then
                 ' A double-click on content in a listed column does not reach the base handler.
                 If meContentClickIndexList.Contains(cell.ColumnIndex) Then
-                    bool = False
+                    passToBase = False
                 End If
             End If
-            If bool Then MyBase.OnDoubleClick(e)
+            If passToBase Then MyBase.OnDoubleClick(e)
         End Sub
 
         Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
