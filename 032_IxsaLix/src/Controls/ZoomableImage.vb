@@ -44,9 +44,9 @@ Public Class ZoomableImage
     Private Sub SetImage()
         ' While hidden, nothing is rendered until the next call.
         If Visible Then
-            Dim Thread2 As System.Threading.Thread
-            Thread2 = New System.Threading.Thread(AddressOf THREAD_SetImage)
-            Thread2.Start()
+            Dim setImageThread As System.Threading.Thread
+            setImageThread = New System.Threading.Thread(AddressOf THREAD_SetImage)
+            setImageThread.Start()
         End If
     End Sub
 
@@ -137,9 +137,9 @@ Public Class ZoomableImage
     End Sub
 
     Private Sub StartImageResize()
-        Dim Thread2 As System.Threading.Thread
-        Thread2 = New System.Threading.Thread(AddressOf THREAD_ResizeImage)
-        Thread2.Start()
+        Dim resizeThread As System.Threading.Thread
+        resizeThread = New System.Threading.Thread(AddressOf THREAD_ResizeImage)
+        resizeThread.Start()
     End Sub
 
     Private Sub THREAD_ResizeImage()
