@@ -107,10 +107,10 @@ Namespace Controls
                 ' The step is sized so the gap closes in about OneStepTimeMS. For example, a gap
                 ' of 40 with OneStepTimeMS 2000 gives 40 / 2000 * 500 = 10 per tick, so 4 ticks of
                 ' 500 ms. Small gaps still move at least 1 per tick.
-                Dim fivePercenStep As Integer = CInt((grayDiff / meOneStepTimeMS) * WaitMS)
-                If fivePercenStep < 1 Then fivePercenStep = 1
+                Dim tickStep As Integer = CInt((grayDiff / meOneStepTimeMS) * WaitMS)
+                If tickStep < 1 Then tickStep = 1
                 While meGrayPercent < newVal
-                    SetGrayPercent(Math.Min(GrayPercent + fivePercenStep, newVal))
+                    SetGrayPercent(Math.Min(GrayPercent + tickStep, newVal))
                     Thread.Sleep(WaitMS)
                 End While
 
