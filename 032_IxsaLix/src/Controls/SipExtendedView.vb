@@ -648,20 +648,20 @@ Namespace Controls
         ''' point counts as content, but outRow is set only for image hits.
         ''' </summary>
         Private Function IsContentClick(ByVal x As Integer, ByVal y As Integer, ByRef outCell As System.Windows.Forms.DataGridViewCell, ByRef outRow As SipViewRow) As Boolean
-            Dim cell As Integer
-            Dim row As SipViewRow = GetRowUnder(x, y, cell)
+            Dim cellIdx As Integer
+            Dim row As SipViewRow = GetRowUnder(x, y, cellIdx)
             IsContentClick = False
             If row IsNot Nothing Then
-                If TypeOf row.Cells(cell) Is SipImageCell Then
-                    Dim imageBounds As Rectangle = CType(row.Cells(cell), SipImageCell).ImageBounds
+                If TypeOf row.Cells(cellIdx) Is SipImageCell Then
+                    Dim imageBounds As Rectangle = CType(row.Cells(cellIdx), SipImageCell).ImageBounds
                     If x >= imageBounds.X And x <= imageBounds.X + imageBounds.Width And _
                         y >= imageBounds.Y And y <= imageBounds.Y + imageBounds.Height Then
-                        outCell = row.Cells(cell)
+                        outCell = row.Cells(cellIdx)
                         outRow = row
                         Return True
                     End If
                 Else
-                    outCell = row.Cells(cell)
+                    outCell = row.Cells(cellIdx)
                     Return True
                 End If
             End If
