@@ -403,12 +403,10 @@ Inherits TreeNode
   End Sub
 
   Protected Overridable Function GetSelBounds() As System.Drawing.Rectangle
-    Dim rec As Rectangle
-    rec = New Rectangle(Me.meIconBounds.X - 2,
+    Return New Rectangle(Me.meIconBounds.X - 2,
                         Me.meBounds.Y,
                         Me.meBounds.Width,
                         Me.meBounds.Height)
-    Return rec
   End Function
 
   Protected Overridable Sub DrawText(ByVal g As System.Drawing.Graphics)
