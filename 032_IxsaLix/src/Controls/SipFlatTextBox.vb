@@ -279,15 +279,11 @@ Namespace Controls
         End Sub
 
         Private Function GetLinkUnder(ByVal p As Point) As Boolean
-            Dim idx As Integer = GetCharIndexFromPosition(p)
-
-            Return IndexIsLink(idx, New Link)
+            Return IndexIsLink(GetCharIndexFromPosition(p), New Link)
         End Function
 
         Private Function GetLinkUnder(ByVal p As Point, ByRef outLink As Link) As Boolean
-            Dim idx As Integer = GetCharIndexFromPosition(p)
-
-            Return IndexIsLink(idx, outLink)
+            Return IndexIsLink(GetCharIndexFromPosition(p), outLink)
         End Function
 
         Private Function IndexIsLink(ByVal idx As Integer, ByRef outLink As Link) As Boolean
