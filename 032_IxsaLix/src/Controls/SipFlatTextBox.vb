@@ -1099,7 +1099,7 @@ Namespace Controls
         End Sub
 
         Private Function RemoveImages(ByVal inRtf As String) As String
-            Dim outTxt As New List(Of Integer())
+            Dim keptRanges As New List(Of Integer())
 
             Dim idx As Integer = 0
             ' Each "{\pict" group is cut up to the first "}" after it and replaced by a single
@@ -1107,7 +1107,7 @@ Namespace Controls
             Dim pIdx As Integer = inRtf.IndexOf("{\pict", idx)
 
             While pIdx > -1
-                outTxt.Add(New Integer() {idx, pIdx})
+                keptRanges.Add(New Integer() {idx, pIdx})
 
                 idx = inRtf.IndexOf("}", pIdx + 1) + 1
                 pIdx = inRtf.IndexOf("{\pict", idx)
@@ -1115,10 +1115,10 @@ Namespace Controls
 
             ' The last segment ends at Length - 1, so the final character of the RTF is not
             ' copied.
-            outTxt.Add(New Integer() {idx, inRtf.Length - 1})
+            keptRanges.Add(New Integer() {idx, inRtf.Length - 1})
 
             Dim sbOut As New System.Text.StringBuilder
-            For Each ar As Integer() In outTxt
+            For Each ar As Integer() In keptRanges
                 sbOut.Append(inRtf.Substring(ar(0), ar(1) - ar(0)) + " ")
             Next
 
