@@ -798,7 +798,7 @@ End Sub
         Dim state As Constants.MouseState = MState
 
         ' A fixed mouse state stands in only for the normal state, so hover and press still show.
-        If meFixedMState > 0 AndAlso state = Constants.MouseState.normal Then state = meFixedMState
+        If meFixedMState > Constants.MouseState.none AndAlso state = Constants.MouseState.normal Then state = meFixedMState
 
         'Lower half
         If meBackgroundGradientStyle = Drawing2D.LinearGradientMode.Vertical Then
