@@ -105,7 +105,7 @@ Public Class SipLinkParser
     Private Shared Function ParseLink(ByVal inText As String, ByRef outIndex As Integer, ByRef outClr As Drawing.Color, ByRef outUrl As String, ByRef outLinkKey As String) As String
         Dim xml As String
         Dim outXml As System.Xml.XmlDocument
-        Dim outPath As String
+        Dim linkText As String
         Dim indexString As String
         Dim rgbArr() As String
         Dim rgbString As String
@@ -113,7 +113,7 @@ Public Class SipLinkParser
         ' The fragment is wrapped in a root element so XmlDocument accepts it.
         ' FirstChild.FirstChild is then the link element itself.
         xml = "<xml>" & inText & "</xml>"
-        outPath = ""
+        linkText = ""
 
         Try
 
@@ -122,7 +122,7 @@ Public Class SipLinkParser
             outXml.XmlResolver = Nothing
             outXml.LoadXml(xml)
 
-            outPath = outXml.FirstChild.FirstChild.InnerText
+            linkText = outXml.FirstChild.FirstChild.InnerText
 
             ' Link Index
             If outXml.FirstChild.FirstChild.Attributes("index") Is Nothing Then
@@ -162,10 +162,10 @@ Public Class SipLinkParser
 
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
-            outPath = ""
+            linkText = ""
         End Try
 
-        Return outPath
+        Return linkText
 
     End Function
 
