@@ -42,12 +42,12 @@ Namespace Controls
         ''' </summary>
         Private Sub ResizeColumns()
             Dim resizeCol() As SipListColumnHeader = GetDynamicColumns()
-            Dim staticWidth As Integer = Width - GetWidth()
+            Dim freeWidth As Integer = Width - GetWidth()
             ' With less than 30 pixels free or no dynamic column, widths stay as they are and no
             ' event is raised.
-            If staticWidth < 30 Or resizeCol.Length = 0 Then Exit Sub 'just abort the resize
+            If freeWidth < 30 Or resizeCol.Length = 0 Then Exit Sub 'just abort the resize
 
-            Dim lstColWidth As Integer = CType(staticWidth / resizeCol.Length, Integer)
+            Dim lstColWidth As Integer = CType(freeWidth / resizeCol.Length, Integer)
             For Each col As SipListColumnHeader In resizeCol
                 If col.ColumnInfo.MinWidth <= lstColWidth Then
                     col.Width = lstColWidth
