@@ -177,7 +177,7 @@ Public Class ZoomableImage
         End If
     End Sub
 
-    Private Sub FormBigFigure_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, imgFigure.KeyDown
+    Private Sub ZoomableImage_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, imgFigure.KeyDown
         If e.Control Then
             mCtrlDown = True
         End If
@@ -193,7 +193,7 @@ Public Class ZoomableImage
         End If
     End Sub
 
-    Private Sub FormBigFigure_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp, imgFigure.KeyUp
+    Private Sub ZoomableImage_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp, imgFigure.KeyUp
         ' Releasing plus or minus keeps Ctrl registered so repeated presses keep zooming; any
         ' other key-up, Ctrl included, clears it.
         If (e.KeyCode = Keys.Add) Or (e.KeyCode = Keys.Subtract) Then
@@ -203,7 +203,7 @@ Public Class ZoomableImage
         End If
     End Sub
 
-    Private Sub FormBigFigure_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseWheel, imgFigure.MouseWheel
+    Private Sub ZoomableImage_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseWheel, imgFigure.MouseWheel
         If mCtrlDown Then
             ' One wheel notch reports a delta of 120, so this gives one zoom step per notch.
             Dim steps As Integer = e.Delta / 120
