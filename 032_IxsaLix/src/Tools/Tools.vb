@@ -143,7 +143,7 @@ Namespace Tools
 
             ' Inserts from the highest position down, so each insertion leaves the lower recorded
             ' positions valid.
-            For idx As Integer = CInt(newLines.Count - 1) To 0 Step -1
+            For idx As Integer = newLines.Count - 1 To 0 Step -1
                 nextPos = CInt(newLines(idx))
                 inText = inText.Insert(nextPos, Environment.NewLine)
             Next
