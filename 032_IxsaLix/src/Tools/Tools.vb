@@ -114,7 +114,6 @@ Namespace Tools
             Dim startPos As Integer = 0
             Dim stopPos As Integer = 0
             Dim lastStopPos As Integer = 0
-            Dim stopWidth As Integer = 0
             Dim cont As Boolean = True
 
             While cont
@@ -262,7 +261,6 @@ Namespace Tools
 
         Private Shared Function IsSep(ByVal inC As Char, ByVal inCArr() As Char) As Boolean
             Dim retVal As Boolean = False
-            Dim audChar As String = CStr(inC)
             For Each myc As Char In inCArr
                 If myc.Equals(inC) Then
                     retVal = True
