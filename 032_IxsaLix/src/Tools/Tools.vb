@@ -53,15 +53,13 @@ Namespace Tools
             Return retArr
         End Function
         Shared Function IdListToLongArray(ByVal inString As String, ByVal inSeparator As String) As Integer()
-            Dim retLng() As Integer
             Dim retStr() As String
             If String.IsNullOrEmpty(inString) Then
                 Return New Integer() {}
             Else
                 ' Only the first character of inSeparator is used as the delimiter.
                 retStr = inString.Split(CType(inSeparator, Char))
-                retLng = StringArrayToLongArray(retStr)
-                Return retLng
+                Return StringArrayToLongArray(retStr)
             End If
         End Function
         ''' <summary>
