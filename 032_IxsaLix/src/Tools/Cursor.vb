@@ -82,14 +82,12 @@ Public Class Cursor
     Dim arrowSize As Size = GetArrowSize()
     Dim width As Integer = arrowSize.Width + textSize.Width
     Dim height As Integer = arrowSize.Height + textSize.Height
-    Dim tmp As New Size(width * 2, height * 2)
-    Return tmp
+    Return New Size(width * 2, height * 2)
   End Function
 
   Private Shared Function GetArrowSize() As Size
     Dim arrowSize As Size = Cursors.Arrow.Size
-    Dim result As New Size(arrowSize.Width - Cursors.Arrow.HotSpot.X, arrowSize.Height - Cursors.Arrow.HotSpot.Y)
-    Return result
+    Return New Size(arrowSize.Width - Cursors.Arrow.HotSpot.X, arrowSize.Height - Cursors.Arrow.HotSpot.Y)
   End Function
 
   Private Shared Function GetTextSize(ByVal inText As String) As Size
@@ -101,8 +99,7 @@ Public Class Cursor
     End Using
     test.Dispose()
     testBmp.Dispose()
-    Dim result As New Size(CInt(sizeF.Width + 3), CInt(sizeF.Height + 3))
-    Return result
+    Return New Size(CInt(sizeF.Width + 3), CInt(sizeF.Height + 3))
   End Function
 #End Region
 
