@@ -46,20 +46,20 @@ Namespace Imaging
             ind += 2
 
             'Image array
-            Dim tmpInd As Int64 = ind + dataIn.Length + 4
+            Dim ifdOffset As Int64 = ind + dataIn.Length + 4
             ' The IFD must start on a word boundary, so the data end (8 + length) is rounded up to
             ' a multiple of 4. For example, length 10 gives 18, which becomes 20.
-            While tmpInd Mod 4 <> 0
-                tmpInd += 1
+            While ifdOffset Mod 4 <> 0
+                ifdOffset += 1
             End While
             ' Header bytes 4..7 point to the IFD. Only the low 4 of the 8 Int64 bytes are copied,
             ' which is correct for little-endian.
-            Array.Copy(BitConverter.GetBytes(tmpInd), 0, dataOut, ind, 4)
+            Array.Copy(BitConverter.GetBytes(ifdOffset), 0, dataOut, ind, 4)
             ind += 4
             Array.Copy(dataIn, 0, dataOut, ind, dataIn.Length)
             ind += dataIn.Length
             'Padding
-            While Not ind = tmpInd
+            While Not ind = ifdOffset
                 dataOut(ind) = 0
                 ind += 1
             End While
@@ -104,12 +104,12 @@ Namespace Imaging
 
             ' A RATIONAL needs 8 bytes and cannot fit in the entry. This slot is reserved and
             ' later receives the offset of its value.
-            Dim tmpInd2 As Int64 = ind
+            Dim xResOffsetSlot As Int64 = ind
             ind += 4
 
             Array.Copy(DICT_YRES, 0, dataOut, ind, 8)
             ind += 8
-            Dim tmpInd3 As Int64 = ind
+            Dim yResOffsetSlot As Int64 = ind
             ind += 4
 
             Array.Copy(DICT_PC, 0, dataOut, ind, 12)
@@ -121,11 +121,11 @@ Namespace Imaging
             ind += 4
             ' The X rational is placed right after the IFD terminator, and the Y rational follows
             ' it.
-            Array.Copy(BitConverter.GetBytes(ind), 0, dataOut, tmpInd2, 4)
+            Array.Copy(BitConverter.GetBytes(ind), 0, dataOut, xResOffsetSlot, 4)
 
             Array.Copy(DICT_RES300DPI, 0, dataOut, ind, 8)
             ind += 8
-            Array.Copy(BitConverter.GetBytes(ind), 0, dataOut, tmpInd3, 4)
+            Array.Copy(BitConverter.GetBytes(ind), 0, dataOut, yResOffsetSlot, 4)
 
             Array.Copy(DICT_RES300DPI, 0, dataOut, ind, 8)
             ind += 8
