@@ -4,8 +4,8 @@ Namespace Imaging
     ''' data, one 14-entry IFD, then two resolution rationals. The data itself is copied unchanged.
     ''' </summary>
     Public Class CITTFaxDecoder
-        Private LIDDLE_INDIAN As Byte() = {&H49, &H49}
-        Private BIG_INDIAN As Byte() = {&H4D, &H4D}
+        Private LITTLE_ENDIAN As Byte() = {&H49, &H49}
+        Private BIG_ENDIAN As Byte() = {&H4D, &H4D}
         Private TIFF_ID As Byte() = {&H2A, 0}
         Private DICT_COUNT As Byte() = {14, 0}
         ''' <summary>
@@ -40,7 +40,7 @@ Namespace Imaging
             ' result is trimmed at the end.
             Dim dataOut(dataIn.Length + 10000) As Byte
             Dim ind As Int64 = 0
-            Array.Copy(LIDDLE_INDIAN, 0, dataOut, ind, 2)
+            Array.Copy(LITTLE_ENDIAN, 0, dataOut, ind, 2)
             ind += 2
             Array.Copy(TIFF_ID, 0, dataOut, ind, 2)
             ind += 2
