@@ -579,10 +579,10 @@ Public Class DialogBox
             Me.UseFixedBackColor = True
             Me.TextAlign = SipSimpleButton.SipButtonTextAlign.left
             FixedBackColor = System.Drawing.Color.Transparent
-            Dim aborth As System.IntPtr
+            Dim callbackData As System.IntPtr
             ' The callback is Nothing and the data pointer stays zero. The arrow is scaled to
             ' 16x16.
-            Me.Image = My.Resources.Arrow.GetThumbnailImage(16, 16, Nothing, aborth)
+            Me.Image = My.Resources.Arrow.GetThumbnailImage(16, 16, Nothing, callbackData)
             Me.Height = 40
         End Sub
 
