@@ -1022,7 +1022,7 @@ Namespace Data
                             Dim cnm As String = row("COLUMN_NAME").ToString.ToLower.Trim
                             radNo = 7
                             If cnm.Length > 0 AndAlso (Me.Columns.Item(cnm).DataType Is GetType(Integer) Or Me.Columns.Item(cnm).DataType Is GetType(Long)) Then
-                                If Not retVal.Contains(cnm) Then retVal.Add(CStr(cnm))
+                                If Not retVal.Contains(cnm) Then retVal.Add(cnm)
                             End If
                         End If
                     Next
@@ -1034,7 +1034,7 @@ Namespace Data
                             Dim cnm As String = row("COLUMN_NAME").ToString.ToLower.Trim
                             radNo = 10
                             If cnm.Length > 0 AndAlso Not (Me.Columns.Item(cnm).DataType Is GetType(Integer) Or Me.Columns.Item(cnm).DataType Is GetType(Long)) Then
-                                If Not retVal.Contains(cnm) Then retVal.Add(CStr(cnm))
+                                If Not retVal.Contains(cnm) Then retVal.Add(cnm)
                             End If
                         End If
                     Next
