@@ -5,26 +5,26 @@ Public Class FileAssociation
                                 ByVal description As String, _
                                 ByVal exePath As String)
         Try
-            Dim regKey1, regKey2 As RegistryKey
+            Dim fileTypeKey, extensionKey As RegistryKey
             Dim classesRoot As RegistryKey = Microsoft.Win32.Registry.ClassesRoot
-            regKey2 = classesRoot.OpenSubKey(extension, False)
+            extensionKey = classesRoot.OpenSubKey(extension, False)
             ' Only an extension that is not yet registered is set up; an existing association is
             ' left untouched.
-            If (regKey2 Is Nothing) Then
+            If (extensionKey Is Nothing) Then
                 'if extension is not registered
-                regKey2 = classesRoot.CreateSubKey(extension)
-                Dim descriptionKey As RegistryKey = regKey2.CreateSubKey(description)
+                extensionKey = classesRoot.CreateSubKey(extension)
+                Dim descriptionKey As RegistryKey = extensionKey.CreateSubKey(description)
                 descriptionKey.CreateSubKey("ShellNew").Close()
                 descriptionKey.Close()
 
 
-                regKey2.SetValue("", description)
-                regKey1 = classesRoot.CreateSubKey(description)
-                Dim iconKey As RegistryKey = regKey1.CreateSubKey("DefaultIcon")
+                extensionKey.SetValue("", description)
+                fileTypeKey = classesRoot.CreateSubKey(description)
+                Dim iconKey As RegistryKey = fileTypeKey.CreateSubKey("DefaultIcon")
                 iconKey.SetValue("", exePath + ",0")
                 iconKey.Close()
                 Dim subKey As RegistryKey
-                subKey = regKey1.CreateSubKey("shell")
+                subKey = fileTypeKey.CreateSubKey("shell")
                 subKey.SetValue("", "open")
                 Dim openKey As RegistryKey = subKey.CreateSubKey("open")
                 subKey.Close()
@@ -36,9 +36,9 @@ Public Class FileAssociation
                 ' Quoting both the program and %1 keeps paths with spaces as single arguments.
                 subKey.SetValue("", """" & exePath & """ ""%1""")
                 subKey.Close()
-                regKey1.Close()
+                fileTypeKey.Close()
             End If
-            regKey2.Close()
+            extensionKey.Close()
         Catch error_ As Exception
             ' Errors are reported, not rethrown, so callers cannot tell whether the keys were
             ' written.
