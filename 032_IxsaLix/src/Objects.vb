@@ -9,7 +9,6 @@ Public Class Objects
     End Class
 
     Public Shared Function Clone(ByVal inObject As Object) As Object
-        Dim oReturn As Object
         Dim otype As Type
 
         otype = inObject.GetType
@@ -21,8 +20,7 @@ Public Class Objects
 
         ' MemberwiseClone is protected, hence NonPublic. The copy is shallow, so referenced
         ' objects are shared with the original. A Nothing input throws.
-        oReturn = otype.InvokeMember("memberwiseclone", oFlags, Nothing, inObject, Nothing)
-        Return oReturn
+        Return otype.InvokeMember("memberwiseclone", oFlags, Nothing, inObject, Nothing)
     End Function
 
     Public Shared Function Clone2(ByVal inObject As Object) As Object
