@@ -127,12 +127,12 @@ Public Class Objects
         Next
 
         ' Fields
-        For Each oPropertyInfo As FieldInfo In oFields
+        For Each oFieldInfo As FieldInfo In oFields
             oAttribute = New ObjectAttribute()
-            oAttribute.Name = oPropertyInfo.Name
-            oAttribute.Value = oPropertyInfo.GetValue(inObject)
+            oAttribute.Name = oFieldInfo.Name
+            oAttribute.Value = oFieldInfo.GetValue(inObject)
             oAttribute.isProperty = False
-            res.Add(oPropertyInfo.Name, oAttribute)
+            res.Add(oFieldInfo.Name, oAttribute)
         Next
 
         Return res
