@@ -25,7 +25,7 @@ Public Class Registry
         meClass = GetStartClass(meClassType)
         ' Without a name, the current process name keys the settings, so renaming the executable
         ' switches to a different key.
-        meApplicationName = GetCallingAssembly()
+        meApplicationName = GetProcessName()
     End Sub
 
     ''' <summary>
@@ -45,7 +45,7 @@ Public Class Registry
     Public Shared Function GetSettingNum(ByVal startClassType As Classes, ByVal key As String) As Long
         Try
 
-            Dim settingValue As String = GetSetting(startClassType, GetCallingAssembly(), key)
+            Dim settingValue As String = GetSetting(startClassType, GetProcessName(), key)
             ' Non-numeric and empty values give 0. Convert.ToInt32 also limits the result to the
             ' Int32 range despite the Long return type: "3.5" or "3000000000" throws, is reported,
             ' and 0 is returned.
@@ -61,7 +61,7 @@ Public Class Registry
     End Function
 
     Public Shared Function GetSetting(ByVal startClassType As Classes, ByVal key As String) As String
-        Return GetSetting(startClassType, GetCallingAssembly(), key)
+        Return GetSetting(startClassType, GetProcessName(), key)
     End Function
     ''' <summary>
     ''' Settings live under a fixed Software path plus the application name. Even a read opens the
@@ -84,7 +84,7 @@ Public Class Registry
 
 
     Public Shared Sub SaveSetting(ByVal startClassType As Classes, ByVal key As String, ByVal value As String)
-        SaveSetting(startClassType, GetCallingAssembly(), key, value)
+        SaveSetting(startClassType, GetProcessName(), key, value)
     End Sub
 
     Public Shared Sub SaveSetting(ByVal startClassType As Classes, ByVal applicationName As String, ByVal key As String, ByVal value As String)
@@ -150,8 +150,8 @@ Public Class Registry
         Return startClass
     End Function
 
-    Private Shared Function GetCallingAssembly() As String
-        GetCallingAssembly = System.Diagnostics.Process.GetCurrentProcess().ProcessName
+    Private Shared Function GetProcessName() As String
+        GetProcessName = System.Diagnostics.Process.GetCurrentProcess().ProcessName
     End Function
 
 End Class
