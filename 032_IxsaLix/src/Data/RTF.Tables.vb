@@ -373,8 +373,8 @@ Public Class Cell
 	        Dim bUseAPI As Boolean = False
             If Not bUseAPI Then
                 ' The goal size is pixels / 96 * TWIPS_PER_INCH.
-                Me.twWidth = GetWidth2(Me.Width)
-                Me.twHeight = GetHeight2(Me.Height)
+                Me.twWidth = GetWidthTwips(Me.Width)
+                Me.twHeight = GetHeightTwips(Me.Height)
 			
                 screenHRes = System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width
                 screenVRes = System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height
@@ -391,8 +391,8 @@ Public Class Cell
 	    If Not meImage Is Nothing Then
 	        rtfText.Append("{\pict\wmetafile8" & Environment.NewLine)
 	        ' \picw and \pich use HMM_PER_INCH, while the goal sizes use TWIPS_PER_INCH.
-	        rtfText.Append("\picw" & GetWidth1(meImage.Width).ToString & Environment.NewLine)
-	        rtfText.Append("\pich" & GetHeight1(meImage.Height).ToString &  Environment.NewLine)
+	        rtfText.Append("\picw" & GetWidthHmm(meImage.Width).ToString & Environment.NewLine)
+	        rtfText.Append("\pich" & GetHeightHmm(meImage.Height).ToString &  Environment.NewLine)
 	        rtfText.Append("\picwgoal" & twWidth.ToString & Environment.NewLine)
 	        rtfText.Append("\pichgoal" & twHeight.ToString &  Environment.NewLine)
             AddImageHex(meImage, rtfText)
@@ -409,20 +409,20 @@ Public Class Cell
 	    End Get
 	End Property
 	
-	Private Function GetWidth1(ByVal inWidth As Integer) As Integer
+	Private Function GetWidthHmm(ByVal inWidth As Integer) As Integer
 	    ' CType rounds half to even when converting from Double.
 	    Return CType(inWidth / xDpi * Screen.HMM_PER_INCH, Integer)
 	End Function
 	
-	Private Function GetHeight1(ByVal inHeight As Integer) As Integer
+	Private Function GetHeightHmm(ByVal inHeight As Integer) As Integer
         Return CType(inHeight / yDpi * Screen.HMM_PER_INCH, Integer)
 	End Function
 	
-	Private Function GetWidth2(ByVal inWidth As Integer) As Integer
+	Private Function GetWidthTwips(ByVal inWidth As Integer) As Integer
         Return CType(inWidth / xDpi * Screen.TWIPS_PER_INCH, Integer)
 	End Function
 	
-	Private Function GetHeight2(ByVal inHeight As Integer) As Integer
+	Private Function GetHeightTwips(ByVal inHeight As Integer) As Integer
         Return CType(inHeight / yDpi * Screen.TWIPS_PER_INCH, Integer)
 	End Function
 	
