@@ -115,7 +115,6 @@ Public Class PDF
             Dim fin As Boolean = True
             Dim opt As New [Object].[Option]("")
             Dim optionName As String = ""
-            Dim tmp As String = ByteTools.ToString(inBytes)
             While fin
                 i = i + 1
                 strEnd = ByteTools.IndexOf(inBytes, spaceSep, strBegin + 1)
