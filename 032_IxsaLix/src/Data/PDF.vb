@@ -218,7 +218,7 @@ Public Class PDF
 
         Private Shared Function GetObjStartPos(ByVal inByte() As Byte, ByVal pos As Integer) As Integer
             Dim startPos As Integer = 0
-            Dim tmp As Integer
+            Dim charCode As Integer
             Dim tmpPos As Integer = 0
             Dim nrCnt As Integer = 0
             Dim bo As Boolean = False
@@ -228,9 +228,9 @@ Public Class PDF
             tmpPos = 0
 
             For i As Integer = pos To 0 Step -1
-                tmp = Convert.ToInt32(inByte(i))
+                charCode = Convert.ToInt32(inByte(i))
 
-                If tmp > 47 And tmp < 58 Then
+                If charCode > 47 And charCode < 58 Then
                     If bo = False Then
                         nrCnt = nrCnt + 1
                         tmpPos = i
