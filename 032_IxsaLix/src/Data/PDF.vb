@@ -268,18 +268,18 @@ Public Class PDF
             Objects = DocumentParser.GetObjectList(b)
         End Sub
         Public Function ExtractImage() As Byte()
-            Dim tmp() As Byte = {}
+            Dim imageBytes() As Byte = {}
             Try
                 For Each obj As [Object] In Me.Objects.Values()
                     If obj.StreamFilterType = FilterType.CCITTFaxDecode Then
-                        tmp = obj.Streams(1).DecodedBytes
+                        imageBytes = obj.Streams(1).DecodedBytes
                     End If
                 Next
             Catch ex As Exception
                 Diagnostics.ErrorReporting.ReportError(ex)
-                tmp = {}
+                imageBytes = {}
             End Try
-            Return tmp
+            Return imageBytes
         End Function
     End Class
 #End Region
