@@ -396,14 +396,14 @@ Public Class PDF
             End If
         End Function
         Public Shared Function GetKnownName(ByVal inFilterName As String) As String
-            Dim tmp As String = ""
+            Dim knownName As String = ""
             For Each Name As String In Names
                 If Name.ToLower.Equals(inFilterName.Trim.ToLower) Then
-                    tmp = Name
+                    knownName = Name
                     Exit For
                 End If
             Next
-            Return tmp
+            Return knownName
         End Function
         Public Shared Function GetFilterType(ByVal inFilterName As String) As FilterType
             Dim tmp As FilterType = FilterType.notSet
