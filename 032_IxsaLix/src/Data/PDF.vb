@@ -406,7 +406,6 @@ Public Class PDF
             Return knownName
         End Function
         Public Shared Function GetFilterType(ByVal inFilterName As String) As FilterType
-            Dim tmp As FilterType = FilterType.notSet
             If IsKnown(inFilterName) Then
                 Select Case GetKnownName(inFilterName)
                     Case "ASCIIHexDecode" : Return FilterType.ASCIIHexDecode
@@ -421,7 +420,7 @@ Public Class PDF
                     Case "Crypt" : Return FilterType.Crypt
                 End Select
             End If
-            Return tmp
+            Return FilterType.notSet
         End Function
         Public Sub New()
 
