@@ -1017,7 +1017,7 @@ Public Class XML
         End Function
 
         Private Shared Function FindXMLTag(ByRef str As StringBuilder, ByVal startAt As Integer, ByRef p1 As Integer, ByRef p2 As Integer) As Boolean
-            Dim retValue As Integer
+            Dim charCode As Integer
             Dim retOkay As Boolean
 
             retOkay = False
@@ -1026,12 +1026,12 @@ Public Class XML
             p2 = -1
 
             For indX As Integer = startAt To str.Length - 1
-                retValue = System.Convert.ToInt32(str(indX))
+                charCode = System.Convert.ToInt32(str(indX))
                 ' 60 is "<" and 62 is ">". A ">" with no "<" before it is skipped, and a "<" with
                 ' no later ">" makes the search return False.
-                If retValue = 60 Then
+                If charCode = 60 Then
                     p1 = indX
-                ElseIf retValue = 62 Then
+                ElseIf charCode = 62 Then
                     If p1 > -1 Then
                         p2 = indX + 1
                         retOkay = True
