@@ -113,11 +113,11 @@ Public Class IniFile
                         Else
                             If line.Contains("=") Then
                                 Dim splitChars() As Char = {"="c}
-                                Dim x() As String = line.Split(splitChars)
-                                If x.Length = 2 Then
-                                    Dim name As String = x(0)
+                                Dim parts() As String = line.Split(splitChars)
+                                If parts.Length = 2 Then
+                                    Dim name As String = parts(0)
                                     name = name.Trim()
-                                    Dim val As String = x(1)
+                                    Dim val As String = parts(1)
                                     val = val.Trim()
                                     Dim lval As Int64 = 0
                                     If Int64.TryParse(val, lval) Then
