@@ -145,9 +145,9 @@ Public Class INIFile
     ''' <param name="inFilePath">the ini path name</param>
     ''' <remarks>none</remarks>
     Private Sub InitValues(ByVal inFilePath As String)
-        Dim meValSeparator As Char
+        Dim valSeparator As Char
         Dim allLines() As String = GetFileLines(inFilePath)
-        Dim value As String
+        Dim line As String
 
         Dim sectionName As String = "no_section"
         Dim key As String = ""
@@ -155,22 +155,22 @@ Public Class INIFile
 
         ' One separator is chosen for the whole file. When ':' is chosen, lines using '=' become
         ' key-only entries.
-        meValSeparator = DetermineValueSeparator(allLines)
+        valSeparator = DetermineValueSeparator(allLines)
 
         ' Added first so that keys before any header have a section and GetValue(key) can find
         ' them.
         meSectionList.Add(sectionName, New INIFile.KeyValueList)
         For i As Integer = 0 To allLines.Length - 1
-            value = allLines(i)
-            If value.StartsWith("[") Then
-                sectionName = GetSectionName(value).ToLower
+            line = allLines(i)
+            If line.StartsWith("[") Then
+                sectionName = GetSectionName(line).ToLower
                 ' Section names are lower-cased, so a repeated header in any case, or
                 ' [no_section], continues the section already added.
                 If Not meSectionList.ContainsKey(sectionName) Then
                     meSectionList.Add(sectionName, New INIFile.KeyValueList)
                 End If
             Else ' get the key-value pair
-                GetKeyValue(value, meValSeparator, key, val)
+                GetKeyValue(line, valSeparator, key, val)
                 key = key.ToLower
                 ' When a key repeats within a section, the first value wins and later ones are
                 ' ignored. Keys are lower-cased; values keep their case.
