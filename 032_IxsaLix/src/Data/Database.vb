@@ -318,7 +318,7 @@ Namespace Data
                         Dim AbfragenTeil As String = Mid(actSql, InStr(1, LCase(actSql), " as ") + 4)
 
                         'davor: Ergebnisname, also der Name unter dem die Ergebnisse in der MDB gespeichert werdenIn -> Ergebnisname
-                        Dim posCrTabStart As Integer = actSql.ToLower.IndexOf("create table ") + Convert.ToString("create table ").Length
+                        Dim posCrTabStart As Integer = actSql.ToLower.IndexOf("create table ") + "create table ".Length
 
                         'Ende des Ergebnissnamens finden
                         Dim posSpaceEnd As Long = actSql.ToLower.IndexOf(" ", posCrTabStart)
