@@ -867,7 +867,7 @@ Namespace Data
                 Try
                     Dim RetVal As Boolean = False
                     For Each c As DataColumn In meDataRow.Table.Columns
-                        If c.ColumnName.ToString.Trim.ToLower.Equals(fieldName.Trim.ToLower) Then
+                        If c.ColumnName.Trim.ToLower.Equals(fieldName.Trim.ToLower) Then
                             RetVal = True
                             Exit For
                         End If
