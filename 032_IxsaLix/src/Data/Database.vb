@@ -1708,13 +1708,12 @@ Namespace Data
 
             Private Sub WriteToDb(ByRef db As Connector, ByRef x As XML.Manager)
                 Dim actRec As RecordSet
-                Dim lastId As Long
                 For Each actNode As System.Xml.XmlNode In x.RootNode.ChildNodes
                     If x.SetTable(actNode.Name) Then
                         actRec = db.GetRecordSet("select * from " & actNode.Name)
                         If actRec.LastQuerySuccessful Then
                             'hier faengt der Spass an
-                            lastId = WriteTabToDb(actRec, x)
+                            WriteTabToDb(actRec, x)
                         End If
                     End If
                 Next
