@@ -226,8 +226,8 @@ Public Class SipAeroForm
     ''' <param name="glowSize">the "intensivity" of the glow-effect - 10 is a good value</param>
     ''' <remarks></remarks>
     Public Sub DrawTextGlow(ByVal g As Graphics, ByVal inTxt As String, ByVal inFnt As Font, ByVal bounds As Rectangle, ByVal txtClr As Color, Optional ByVal glowSize As Long = 10, Optional ByVal flags As TextFormatFlags = CType(-90089, TextFormatFlags))
-        Dim bmp As IntPtr = IntPtr.Zero
-        Dim bmpOld As IntPtr = IntPtr.Zero
+        Dim oldBitmap As IntPtr = IntPtr.Zero
+        Dim oldFont As IntPtr = IntPtr.Zero
         Dim MemhFont As IntPtr = IntPtr.Zero
 
         Dim g_hDC As IntPtr = g.GetHdc
@@ -269,11 +269,11 @@ Public Class SipAeroForm
             bmpInfo.bmiHeader.biBitCount = 32
             m_hBitmap = Gdi32.CreateDIBSection(g_hDC, bmpInfo, CType(0, UInt32), 0, IntPtr.Zero, 0)
 
-            ' bmp receives the DC's original bitmap and bmpOld its original font. They are
+            ' oldBitmap receives the DC's original bitmap and oldFont its original font. They are
             ' restored in reverse order before DeleteDC, so the created font and bitmap are no
             ' longer selected when they are deleted.
-            bmp = Gdi32.SelectObject(m_dc, m_hBitmap)
-            bmpOld = Gdi32.SelectObject(m_dc, MemhFont)
+            oldBitmap = Gdi32.SelectObject(m_dc, m_hBitmap)
+            oldFont = Gdi32.SelectObject(m_dc, MemhFont)
 
 
             Dim uxFlags As New Structs.S_DTTOPTS()
@@ -289,8 +289,8 @@ Public Class SipAeroForm
         Catch ex As Exception
             ErrorReporting.ReportError(ex)
         Finally
-            If bmpOld <> IntPtr.Zero Then Gdi32.SelectObject(m_dc, bmpOld)
-            If bmp <> IntPtr.Zero Then Gdi32.SelectObject(m_dc, bmp)
+            If oldFont <> IntPtr.Zero Then Gdi32.SelectObject(m_dc, oldFont)
+            If oldBitmap <> IntPtr.Zero Then Gdi32.SelectObject(m_dc, oldBitmap)
             Gdi32.DeleteDC(m_dc)
 
             Gdi32.DeleteObject(MemhFont)
