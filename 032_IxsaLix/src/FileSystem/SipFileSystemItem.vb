@@ -55,15 +55,15 @@ Public Class SipFileSystemItem
     End Function
 
     Protected Sub SetIconFromShell32(ByVal icon As SystemIcons)
-        Dim hIcon As IntPtr
-        Dim hIconEx As IntPtr
-        hIcon = IntPtr.Zero
-        hIconEx = IntPtr.Zero
+        Dim hIconSmall As IntPtr
+        Dim hIconLarge As IntPtr
+        hIconSmall = IntPtr.Zero
+        hIconLarge = IntPtr.Zero
 
-        WindowsAPI.Shell32.ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", Convert.ToInt32(icon), hIconEx, hIcon, 1)
-        SetIcon(hIcon)
-        If hIcon <> IntPtr.Zero Then WindowsAPI.User32.DestroyIcon(hIcon)
-        If hIconEx <> IntPtr.Zero Then WindowsAPI.User32.DestroyIcon(hIconEx)
+        WindowsAPI.Shell32.ExtractIconEx("%SystemRoot%\system32\SHELL32.dll", Convert.ToInt32(icon), hIconLarge, hIconSmall, 1)
+        SetIcon(hIconSmall)
+        If hIconSmall <> IntPtr.Zero Then WindowsAPI.User32.DestroyIcon(hIconSmall)
+        If hIconLarge <> IntPtr.Zero Then WindowsAPI.User32.DestroyIcon(hIconLarge)
     End Sub
 
     Protected Sub SetIcon(ByVal path As String)
