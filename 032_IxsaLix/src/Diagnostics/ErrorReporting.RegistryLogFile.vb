@@ -9,11 +9,7 @@ Partial Public Class ErrorReporting
 
 
     Public Shared Function GetErrorDir() As String
-        Dim folder As String
-
-        folder = Registry.GetSetting(Registry.Classes.LOCAL_MACHINE, "Logging", "Directory")
-
-        Return folder
+        Return Registry.GetSetting(Registry.Classes.LOCAL_MACHINE, "Logging", "Directory")
     End Function
 
 
