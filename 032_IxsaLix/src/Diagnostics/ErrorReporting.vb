@@ -11,8 +11,8 @@ Public Class Log
         If meLogActive = True Then
             ' Each message gets its own thread, so lines may reach the file in a different order
             ' than Write was called.
-            Dim x As New Thread(AddressOf THREAD_Write)
-            x.Start(inMsg)
+            Dim writeThread As New Thread(AddressOf THREAD_Write)
+            writeThread.Start(inMsg)
         Else
             Return
         End If
