@@ -222,8 +222,8 @@ Partial Public Class RTF
         Dim index As Integer = 0
         If FindBlock(inText, inName, start, index) Then
             Dim firstPart As String = inText.Substring(0, start)
-            Dim endPort As String = inText.Substring(index)
-            inText = firstPart & endPort
+            Dim endPart As String = inText.Substring(index)
+            inText = firstPart & endPart
         End If
     End Sub
 	
