@@ -20,7 +20,7 @@ Partial Public Class RTF
         Dim bResult As Boolean
         Dim letterChars() As Char = inText.ToCharArray
         Dim bIsOp As Boolean = False
-        Dim hasTransposed As Boolean = False
+        Dim hasText As Boolean = False
         Dim word As String = ""
         Dim remainingText As String = ""
         Dim slashPos As Integer = 0
@@ -41,7 +41,7 @@ Partial Public Class RTF
                     End If
                     If bResult = True Then
                         ' A backslash first closes any open text run, then any open control word.
-                        If hasTransposed Then
+                        If hasText Then
                             remainingText = New String(letterChars, txtStartPos, i - txtStartPos)
                             AddTextObjToList(objList, remainingText, opList, txtStartPos, i)
                             txtStartPos = -99
@@ -50,7 +50,7 @@ Partial Public Class RTF
                             word = New String(letterChars, slashPos, i - slashPos)
                             AddToOpList(opList, word)
                         End If
-                        hasTransposed = False
+                        hasText = False
                         bIsOp = True
                         slashPos = i
                     Else
@@ -59,7 +59,7 @@ Partial Public Class RTF
                             AddToOpList(opList, word)
                         End If
                         bIsOp = False
-                        hasTransposed = True
+                        hasText = True
                         If txtStartPos = -99 Then
                             txtStartPos = i
                         End If
@@ -71,7 +71,7 @@ Partial Public Class RTF
                         AddToOpList(opList, word)
                     Else
                         ' Outside a control word, a space or line break belongs to the text run.
-                        hasTransposed = True
+                        hasText = True
                         If txtStartPos = -99 Then
                             txtStartPos = i
                         End If
@@ -80,7 +80,7 @@ Partial Public Class RTF
                 ElseIf [cChar].ToString = "{" Then
                     ' Braces end both the run and the control word. Formatting set inside a group
                     ' stays in force after the group closes.
-                    If hasTransposed Then
+                    If hasText Then
                         remainingText = New String(letterChars, txtStartPos, i - txtStartPos)
                         AddTextObjToList(objList, remainingText, opList, txtStartPos, i)
                         txtStartPos = -99
@@ -89,11 +89,11 @@ Partial Public Class RTF
                         word = New String(letterChars, slashPos, i - slashPos)
                         AddToOpList(opList, word)
                     End If
-                    hasTransposed= False
+                    hasText= False
                     txtStartPos = -99
                     bIsOp = False
                 ElseIf [cChar].ToString = "}" Then
-                    If hasTransposed Then
+                    If hasText Then
                         remainingText = New String(letterChars, txtStartPos, i - txtStartPos)
                         AddTextObjToList(objList, remainingText, opList, txtStartPos, i)
                         txtStartPos = -99
@@ -102,14 +102,14 @@ Partial Public Class RTF
                         word = New String(letterChars, slashPos, i - slashPos)
                         AddToOpList(opList, word)
                     End If
-                    hasTransposed = False
+                    hasText = False
                     txtStartPos = -99
                     bIsOp = False
                 Else
                     ' Characters that follow a backslash belong to the control word until a
                     ' delimiter is reached.
                     If Not bIsOp Then
-                        hasTransposed = True
+                        hasText = True
                         If txtStartPos = -99 Then
                             txtStartPos = i
                         End If
@@ -117,7 +117,7 @@ Partial Public Class RTF
                 End If
             Next
             ' Text still open at the end becomes the last run.
-            If hasTransposed Then
+            If hasText Then
                 remainingText = New String(letterChars, txtStartPos, letterChars.Length - txtStartPos)
                 AddTextObjToList(objList, remainingText , opList, txtStartPos, letterChars.Length)
             End If
