@@ -180,12 +180,11 @@ Partial Public Class RTF
 	End Function
     
     Private Shared Function GetColor(inRGB As String) As RTF.Color
-        Dim inText As String = inRGB
         Dim red As Integer
         Dim green As Integer
         Dim blue As Integer
         ' For example, "\red255\green0\blue0" splits into "", "red255", "green0", "blue0".
-        Dim keyPairs() As String = inText.Split(System.Char.Parse("\"))
+        Dim keyPairs() As String = inRGB.Split(System.Char.Parse("\"))
         
         red = 0
         green = 0
