@@ -233,7 +233,7 @@ Partial Public Class RTF
 	Public Shared Function FindBlock(inText As String, inName As String, ByRef p1 As Integer, ByRef p2 As Integer) As Boolean
         Dim letterChars() As Char = inText.ToCharArray
         Dim [cChar] As Char
-        Dim contCode As Integer = 0
+        Dim braceDepth As Integer = 0
         Dim found As Boolean = False
         
 		p1 = inText.IndexOf("\" & inName, 0, StringComparison.OrdinalIgnoreCase)
@@ -243,14 +243,14 @@ Partial Public Class RTF
 			For i As Integer = p1 to letterChars.Length - 1
 				[cChar] = letterChars(i)
 				If [cChar].ToString = "{" Then
-					contCode += 1
+					braceDepth += 1
 				ElseIf [cChar].ToString = "}" Then
-					If contCode = 0 Then
+					If braceDepth = 0 Then
 						p2 = i+1
 						found = True
 						Exit For
 					Else
-						contCode-=1
+						braceDepth-=1
 					End If
 				End If
 			Next
