@@ -26,18 +26,18 @@ Namespace Imaging
       ' top row, read right to left. For Width 3 the x values run 2,1,0 and then y moves to the
       ' next row.
       For i = bytes.Length - 1 To stride Step -4
-        Dim r As Integer = bytes(i)
-        Dim g As Integer = bytes(i - 1)
-        Dim b As Integer = bytes(i - 2)
-        Dim a As Integer = bytes(i - 3)
+        Dim alpha As Integer = bytes(i)
+        Dim red As Integer = bytes(i - 1)
+        Dim green As Integer = bytes(i - 2)
+        Dim blue As Integer = bytes(i - 3)
 
         ' Only pixels whose red, green and blue bytes (i-1, i-2, i-3) are all below 255 are
         ' recorded.
-        If g < 255 And b < 255 And a < 255 Then
-          color(th, tv, 0) = r
-          color(th, tv, 1) = g
-          color(th, tv, 2) = b
-          color(th, tv, 3) = a
+        If red < 255 And green < 255 And blue < 255 Then
+          color(th, tv, 0) = alpha
+          color(th, tv, 1) = red
+          color(th, tv, 2) = green
+          color(th, tv, 3) = blue
 
           lastgoodIndex = i
         End If
@@ -67,12 +67,12 @@ Namespace Imaging
       Dim lastgoodIndex As Integer = 0
 
       For i = bytes.Length - 1 To stride Step -4
-        Dim r As Integer = bytes(i)
-        Dim g As Integer = bytes(i - 1)
-        Dim b As Integer = bytes(i - 2)
-        Dim a As Integer = bytes(i - 3)
+        Dim alpha As Integer = bytes(i)
+        Dim red As Integer = bytes(i - 1)
+        Dim green As Integer = bytes(i - 2)
+        Dim blue As Integer = bytes(i - 3)
 
-        If g < 255 And b < 255 And a < 255 Then
+        If red < 255 And green < 255 And blue < 255 Then
           color(th, tv) = True
 
           lastgoodIndex = i
@@ -99,21 +99,21 @@ Namespace Imaging
       Dim tv As Integer = 0
 
       For i = bytes.Length - 1 To stride Step -4
-        Dim r As Integer = bytes(i)
-        Dim g As Integer = bytes(i - 1)
-        Dim b As Integer = bytes(i - 2)
-        Dim a As Integer = bytes(i - 3)
+        Dim alpha As Integer = bytes(i)
+        Dim red As Integer = bytes(i - 1)
+        Dim green As Integer = bytes(i - 2)
+        Dim blue As Integer = bytes(i - 3)
 
         ' Pixels whose three colour bytes match src are replaced. In a 32-bit BMP,
         ' i-1, i-2 and i-3 hold red, green and blue, so newClr lands in matching channels and the
         ' fourth byte is kept.
-        If g = src.R And b = src.G And a = src.B Then
-          g = newClr.R
-          b = newClr.G
-          a = newClr.B
-          bytes(i - 1) = g
-          bytes(i - 2) = b
-          bytes(i - 3) = a
+        If red = src.R And green = src.G And blue = src.B Then
+          red = newClr.R
+          green = newClr.G
+          blue = newClr.B
+          bytes(i - 1) = red
+          bytes(i - 2) = green
+          bytes(i - 3) = blue
         End If
         th -= 1
         If th = -1 Then
