@@ -16,11 +16,9 @@ Namespace Imaging
 
       ' Offset 10 of the BMP file header holds where pixel data starts; the loop stops there.
       Dim stride As Integer = GetBinaryValue(bytes, 10, 4)
-      Dim numofLines As Integer = GetBinaryValue(bytes, 22, 4)
 
       Dim th As Integer = bmp.Width - 1
       Dim tv As Integer = 0
-      Dim lastgoodIndex As Integer = 0
 
       ' Walks backwards in 4-byte pixels. BMP rows are stored bottom-up, so the last bytes are the
       ' top row, read right to left. For Width 3 the x values run 2,1,0 and then y moves to the
@@ -38,8 +36,6 @@ Namespace Imaging
           color(th, tv, 1) = red
           color(th, tv, 2) = green
           color(th, tv, 3) = blue
-
-          lastgoodIndex = i
         End If
         th -= 1
         If th = -1 Then
@@ -60,11 +56,9 @@ Namespace Imaging
       bytes = BitmapToByte(bmp)
 
       Dim stride As Integer = GetBinaryValue(bytes, 10, 4)
-      Dim numofLines As Integer = GetBinaryValue(bytes, 22, 4)
 
       Dim th As Integer = bmp.Width - 1
       Dim tv As Integer = 0
-      Dim lastgoodIndex As Integer = 0
 
       For i = bytes.Length - 1 To stride Step -4
         Dim alpha As Integer = bytes(i)
@@ -74,8 +68,6 @@ Namespace Imaging
 
         If red < 255 And green < 255 And blue < 255 Then
           color(th, tv) = True
-
-          lastgoodIndex = i
         End If
         th -= 1
         If th = -1 Then
@@ -88,12 +80,10 @@ Namespace Imaging
     End Function
 
     Public Shared Function ReplaceColor(ByVal bmp As Bitmap, ByVal src As Color, ByVal newClr As Color) As Bitmap
-      Dim color(bmp.Width, bmp.Height) As Boolean
       Dim bytes As Byte()
       bytes = BitmapToByte(bmp)
 
       Dim stride As Integer = GetBinaryValue(bytes, 10, 4)
-      Dim numofLines As Integer = GetBinaryValue(bytes, 22, 4)
 
       Dim th As Integer = bmp.Width - 1
       Dim tv As Integer = 0
