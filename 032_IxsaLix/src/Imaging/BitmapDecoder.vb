@@ -15,7 +15,7 @@ Namespace Imaging
       bytes = BitmapToByte(bmp)
 
       ' Offset 10 of the BMP file header holds where pixel data starts; the loop stops there.
-      Dim stride As Integer = GetBinaryValue(bytes, 10, 4)
+      Dim pixelDataOffset As Integer = GetBinaryValue(bytes, 10, 4)
 
       Dim th As Integer = bmp.Width - 1
       Dim tv As Integer = 0
@@ -23,7 +23,7 @@ Namespace Imaging
       ' Walks backwards in 4-byte pixels. BMP rows are stored bottom-up, so the last bytes are the
       ' top row, read right to left. For Width 3 the x values run 2,1,0 and then y moves to the
       ' next row.
-      For i = bytes.Length - 1 To stride Step -4
+      For i = bytes.Length - 1 To pixelDataOffset Step -4
         Dim alpha As Integer = bytes(i)
         Dim red As Integer = bytes(i - 1)
         Dim green As Integer = bytes(i - 2)
@@ -55,12 +55,12 @@ Namespace Imaging
       Dim bytes As Byte()
       bytes = BitmapToByte(bmp)
 
-      Dim stride As Integer = GetBinaryValue(bytes, 10, 4)
+      Dim pixelDataOffset As Integer = GetBinaryValue(bytes, 10, 4)
 
       Dim th As Integer = bmp.Width - 1
       Dim tv As Integer = 0
 
-      For i = bytes.Length - 1 To stride Step -4
+      For i = bytes.Length - 1 To pixelDataOffset Step -4
         Dim alpha As Integer = bytes(i)
         Dim red As Integer = bytes(i - 1)
         Dim green As Integer = bytes(i - 2)
@@ -83,12 +83,12 @@ Namespace Imaging
       Dim bytes As Byte()
       bytes = BitmapToByte(bmp)
 
-      Dim stride As Integer = GetBinaryValue(bytes, 10, 4)
+      Dim pixelDataOffset As Integer = GetBinaryValue(bytes, 10, 4)
 
       Dim th As Integer = bmp.Width - 1
       Dim tv As Integer = 0
 
-      For i = bytes.Length - 1 To stride Step -4
+      For i = bytes.Length - 1 To pixelDataOffset Step -4
         Dim alpha As Integer = bytes(i)
         Dim red As Integer = bytes(i - 1)
         Dim green As Integer = bytes(i - 2)
