@@ -8,15 +8,15 @@ Public Class Control
   Public Shared Sub SetControlHeight(ByVal inControl As System.Windows.Forms.Control, ByVal newHeight As Integer, Optional ByVal interval As Integer = 5)
     Dim from, change As Integer
     Dim incByValue, incDiff As Integer
-    Dim growing As Boolean
+    Dim shrinking As Boolean
     from = inControl.Height
 
     If from > newHeight Then
       change = from - newHeight
-      growing = True
+      shrinking = True
     ElseIf newHeight > from Then
       change = newHeight - from
-      growing = False
+      shrinking = False
     Else
       change = 0
     End If
@@ -27,7 +27,7 @@ Public Class Control
     If incByValue > 0 Then
       For z As Integer = 1 To interval
         System.Threading.Thread.Sleep(8)
-        If growing = True Then
+        If shrinking = True Then
           inControl.Height -= incByValue
         Else
           inControl.Height += incByValue
@@ -38,7 +38,7 @@ Public Class Control
 
     If incDiff > 0 Then
       System.Threading.Thread.Sleep(8)
-      If growing = True Then
+      If shrinking = True Then
         inControl.Height -= incDiff
       Else
         inControl.Height += incDiff
