@@ -103,14 +103,14 @@ Public Class ByteTools
 
   Public Shared Function FromStream(ByVal inStream As System.IO.Stream) As Byte()
     Dim Buffer() As Byte = {}
-    Dim Count As Integer
+    Dim nextByte As Integer
 
     If inStream.CanRead = True Then
-      Count = inStream.ReadByte
-      While Count > -1
+      nextByte = inStream.ReadByte
+      While nextByte > -1
         Array.Resize(Buffer, Buffer.Length + 1)
-        Buffer(Buffer.Length - 1) = Count
-        Count = inStream.ReadByte
+        Buffer(Buffer.Length - 1) = nextByte
+        nextByte = inStream.ReadByte
       End While
     End If
     Return Buffer
