@@ -227,27 +227,27 @@ Namespace Tools
         End Function
         ''' <summary>
         ''' Scans from startPos forward to the end, or backward to index 0. It returns the first
-        ''' index whose separator status equals searchSep, or -1 if there is none. startPosLoop
-        ''' holds the loop end and stopPosLoop the step. A forward scan starting at or past the end
-        ''' returns -1 without reading; a backward scan needs startPos inside the text.
+        ''' index whose separator status equals searchSep, or -1 if there is none. A forward scan
+        ''' starting at or past the end returns -1 without reading; a backward scan needs startPos
+        ''' inside the text.
         ''' </summary>
         Shared Function GetNextPos(ByRef inText As String, ByVal inSepArr() As Char, ByVal startPos As Integer, ByVal searchSep As Boolean, ByVal d As SearchDirection) As Integer
             Dim textAsChr() As Char = inText.ToCharArray
-            Dim stopPos, startPosLoop, stopPosLoop As Integer
+            Dim stopPos, loopEnd, loopStep As Integer
 
             stopPos = -1
-            startPosLoop = 0
-            stopPosLoop = 0
+            loopEnd = 0
+            loopStep = 0
 
             If d = SearchDirection.forward Then
-                startPosLoop = textAsChr.Length - 1
-                stopPosLoop = 1
+                loopEnd = textAsChr.Length - 1
+                loopStep = 1
             ElseIf d = SearchDirection.backward Then
-                startPosLoop = 0
-                stopPosLoop = -1
+                loopEnd = 0
+                loopStep = -1
             End If
 
-            For idx As Integer = startPos To startPosLoop Step stopPosLoop
+            For idx As Integer = startPos To loopEnd Step loopStep
                 If searchSep = IsSep(textAsChr(idx), inSepArr) Then
                     stopPos = idx
                     Exit For
