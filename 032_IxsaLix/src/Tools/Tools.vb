@@ -297,7 +297,6 @@ Namespace Tools
             Dim cnt As Integer = 0
             Try
                 Dim i As Integer = -1
-                Dim idx As Integer = 0
                 Do
                     ' Restarts one past the last hit, so overlapping hits count: "aa" occurs twice
                     ' in "aaa". IndexOf(String, Int32) compares culture-sensitively.
