@@ -49,22 +49,22 @@ Public Class SipNetworkLogo
     End Sub
 
     ''' <summary>
-    ''' Only the last "logo" row is kept. With no rows, url stays empty and TxtToImg returns
+    ''' Only the last "logo" row is kept. With no rows, logoTxt stays empty and TxtToImg returns
     ''' Nothing.
     ''' </summary>
     Private Function GetPicFromRes(ByVal resStr As String) As Image
         Dim xMan As New IxsaLix.Data.XML.Manager(resStr)
-        Dim url As String = ""
+        Dim logoTxt As String = ""
         Dim img As Image = Nothing
 
         If xMan.IsValid AndAlso xMan.SetTable("logo") Then
             While Not xMan.EOF
-                url = xMan.get_ValStr("logo")
+                logoTxt = xMan.get_ValStr("logo")
                 xMan.MoveNext()
             End While
         End If
 
-        img = TxtToImg(url)
+        img = TxtToImg(logoTxt)
 
         Return img
     End Function
