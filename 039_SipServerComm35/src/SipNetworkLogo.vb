@@ -55,7 +55,6 @@ Public Class SipNetworkLogo
     Private Function GetPicFromRes(ByVal resStr As String) As Image
         Dim xMan As New IxsaLix.Data.XML.Manager(resStr)
         Dim logoTxt As String = ""
-        Dim img As Image = Nothing
 
         If xMan.IsValid AndAlso xMan.SetTable("logo") Then
             While Not xMan.EOF
@@ -64,9 +63,7 @@ Public Class SipNetworkLogo
             End While
         End If
 
-        img = TxtToImg(logoTxt)
-
-        Return img
+        Return TxtToImg(logoTxt)
     End Function
 
     Private Function GetLogoXml(ByVal usr As IxsaLix.Types.User) As String
