@@ -201,19 +201,16 @@ Public Class ServerDocComment
     Public Function GetCmtStatForResultList(ByVal docIds() As Long, ByVal usrId As Long) As String
         ' Returns the raw reply unparsed; result list and patent view share one request builder
         ' and differ only in the action flag.
-        Dim resStr As String = meSimpleItf.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, usrId, True))
-        Return resStr
+        Return meSimpleItf.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, usrId, True))
     End Function
 
     Public Function ExecuteDocCmtSearch(ByVal xmlCond As String, ByVal usrId As Long) As String
         ' xmlCond travels as the string value of the cond field, for the server to interpret.
-        Dim resStr As String = meSimpleItf.GetServerResponse(ServerObject.Type.InDocComment, ExecuteDocCmtSearchXML(xmlCond, usrId))
-        Return resStr
+        Return meSimpleItf.GetServerResponse(ServerObject.Type.InDocComment, ExecuteDocCmtSearchXML(xmlCond, usrId))
     End Function
 
     Public Function GetCmtStatForPatentView(ByVal docIds() As Long, ByVal usrId As Long) As String
-        Dim resStr As String = meSimpleItf.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, usrId, False))
-        Return resStr
+        Return meSimpleItf.GetServerResponse(ServerObject.Type.InDocComment, GetCmtStatForResultListXML(docIds, usrId, False))
     End Function
 
     Public Function GetCmtStatusList(ByVal usrId As Long) As DocCmtStatusList
