@@ -21,29 +21,29 @@ Public Class ServerResultParser
         ' with memIds 5, 5, 7 give 5 rank 1 and 7 rank 3.
         Dim myResLst As New Dictionary(Of Long, SipPatentMember)
         Dim myXmlMan As New Manager(inXML)
-        Dim myTmp As SipPatentMember
+        Dim myMember As SipPatentMember
         Dim myRank As Long = 0
         Dim myClip As String = ""
         If myXmlMan.IsValid Then
             If myXmlMan.SetTable("Result") Then
                 While Not myXmlMan.EOF
                     myRank += 1
-                    myTmp = New SipPatentMember()
-                    myTmp.FamId = myXmlMan.ValNum("famId")
-                    myTmp.MemId = myXmlMan.ValNum("memId")
-                    myTmp.CC = myXmlMan.Value("CC")
-                    myTmp.DocNo = myXmlMan.Value("DocNo")
-                    myTmp.KD = myXmlMan.Value("KD")
-                    myTmp.Title = IxsaLix.Data.XML.EntityConverter.Convert(myXmlMan.Value("muTitle"), True)
-                    myTmp.StrFiled = myXmlMan.Value("muFiled")
-                    myTmp.Applicant = myXmlMan.Value("muAss")
-                    myTmp.Inventor = myXmlMan.Value("muInv")
-                    myTmp.StrServerVersion = myXmlMan.Value("muVSN")
+                    myMember = New SipPatentMember()
+                    myMember.FamId = myXmlMan.ValNum("famId")
+                    myMember.MemId = myXmlMan.ValNum("memId")
+                    myMember.CC = myXmlMan.Value("CC")
+                    myMember.DocNo = myXmlMan.Value("DocNo")
+                    myMember.KD = myXmlMan.Value("KD")
+                    myMember.Title = IxsaLix.Data.XML.EntityConverter.Convert(myXmlMan.Value("muTitle"), True)
+                    myMember.StrFiled = myXmlMan.Value("muFiled")
+                    myMember.Applicant = myXmlMan.Value("muAss")
+                    myMember.Inventor = myXmlMan.Value("muInv")
+                    myMember.StrServerVersion = myXmlMan.Value("muVSN")
                     ' Every parsed member starts with status new.
-                    myTmp.Status = SipPatentMember.MemberStatus.[new]
-                    myTmp.Rank = myRank
-                    If Not myResLst.ContainsKey(myTmp.MemId) Then
-                        myResLst.Add(myTmp.MemId, myTmp)
+                    myMember.Status = SipPatentMember.MemberStatus.[new]
+                    myMember.Rank = myRank
+                    If Not myResLst.ContainsKey(myMember.MemId) Then
+                        myResLst.Add(myMember.MemId, myMember)
                     End If
                     myXmlMan.MoveNext()
                 End While
