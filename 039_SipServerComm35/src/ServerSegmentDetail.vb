@@ -28,32 +28,32 @@ Public Class ServerSegmentDetail
         Dim returnXML As String = meSimpleItf.GetServerResponse(ServerObject.Type.InSgtDetail, myXml.GetAllUsrInGrpXML(usrId, usrPw, sgtId))
         Dim res As New List(Of User)
 
-        Dim myMch As User
+        Dim myUsr As User
         Dim myXmlManager As New IxsaLix.Data.XML.Manager(returnXML)
         If myXmlManager.IsValid Then
             If myXmlManager.SetTable("usr") Then
                 While Not myXmlManager.EOF
-                    myMch = New User(myXmlManager.ValNum("usrId"), myXmlManager.ValStr("usrNme"))
-                    myMch.Email = myXmlManager.ValStr("email")
-                    myMch.SurName = myXmlManager.ValStr("nme")
-                    myMch.PreName = myXmlManager.ValStr("preNme")
-                    res.Add(myMch)
+                    myUsr = New User(myXmlManager.ValNum("usrId"), myXmlManager.ValStr("usrNme"))
+                    myUsr.Email = myXmlManager.ValStr("email")
+                    myUsr.SurName = myXmlManager.ValStr("nme")
+                    myUsr.PreName = myXmlManager.ValStr("preNme")
+                    res.Add(myUsr)
                     myXmlManager.MoveNext()
                 End While
             End If
             'Zu ueberwachende Benutzer setzen
             If myXmlManager.SetTable("selusr") Then
                 While Not myXmlManager.EOF
-                    For Each myMch In res
+                    For Each myUsr In res
                         ' Marks the first user with a matching Id. selusr ids not found in usr are
                         ' ignored.
-                        If myMch.Id = myXmlManager.ValNum("usrid") Then
-                            myMch.FamObsActive = True
+                        If myUsr.Id = myXmlManager.ValNum("usrid") Then
+                            myUsr.FamObsActive = True
                             ' Mail is on only for emailflag 1. Any other value turns it off.
                             If myXmlManager.ValNum("emailflag") = 1 Then
-                                myMch.FamObsMailActive = True
+                                myUsr.FamObsMailActive = True
                             Else
-                                myMch.FamObsMailActive = False
+                                myUsr.FamObsMailActive = False
                             End If
                             Exit For
                         End If
