@@ -742,8 +742,7 @@ Public Class UserAss
 
     Private Function GetGroupsXMLFromServer(Optional ByVal withStatic As Boolean = True, Optional ByVal withUni As Boolean = True) As String
         Dim rtn As String = ""
-        Dim xmlstring As String = CreateGetGroupsXML(withStatic, withUni)
-        MyBase.m_svr.ExecuteProcess(ServerObject.Type.UserAss, xmlstring, rtn)
+        MyBase.m_svr.ExecuteProcess(ServerObject.Type.UserAss, CreateGetGroupsXML(withStatic, withUni), rtn)
 
         Return rtn
 
@@ -755,10 +754,9 @@ Public Class UserAss
     ''' <param name="atIds">list of atids for which the assterms are searched. This list restricts the search result. For a special case of the list {0} a complete search in the terms without a restriction is carried out.</param>
     Private Function SvrSearch(ByVal srchExp As String, ByVal atIds() As Int64, ByVal action As Integer) As String
         Dim rtn As String = ""
-        Dim xmlstring As String = CreateSearchXml(srchExp, atIds, action)
 
         ' Searches go to the SBOAssCls server object, not to UserAss like the other requests.
-        MyBase.m_svr.ExecuteProcess(ServerObject.Type.SBOAssCls, xmlstring, rtn)
+        MyBase.m_svr.ExecuteProcess(ServerObject.Type.SBOAssCls, CreateSearchXml(srchExp, atIds, action), rtn)
 
         Return rtn
 
@@ -767,9 +765,8 @@ Public Class UserAss
 
     Private Function GetAppResultSet(ByVal resultSetId As Int64, ByVal onlyrelated As Boolean, ByVal maxCnt As Int64) As String
         Dim rtn As String = ""
-        Dim xmlstring As String = CreateGetResultXml(resultSetId, onlyrelated, maxCnt)
 
-        MyBase.m_svr.ExecuteProcess(ServerObject.Type.UserAss, xmlstring, rtn)
+        MyBase.m_svr.ExecuteProcess(ServerObject.Type.UserAss, CreateGetResultXml(resultSetId, onlyrelated, maxCnt), rtn)
         Return rtn
 
     End Function
