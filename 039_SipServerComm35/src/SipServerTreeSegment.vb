@@ -76,9 +76,8 @@ Public Class SipServerTreeSegment
     Public Function GetSegmentList(ByVal usrId As Long, ByVal sgtId As Long, ByVal ignorePms As Boolean) As Dictionary(Of Long, SipServerSegment)
 
         Dim xmlreq As String = SipServerComm.SipServerTreeAssign.CreateXMLRequest(usrId, sgtId, False, ignorePms)
-        Dim xmlre As String = meSimpleItf.GetServerResponse(ServerObject.Type.InGetSgtTree, xmlreq)
 
-        Return CreateSegmentList(xmlre)
+        Return CreateSegmentList(meSimpleItf.GetServerResponse(ServerObject.Type.InGetSgtTree, xmlreq))
 
     End Function
 
