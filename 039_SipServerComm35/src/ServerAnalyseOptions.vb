@@ -36,7 +36,7 @@ Public Class ServerAnalyseOptions
         inxml.AddNew()
         inxml.ValNum("UserId") = userId
         ' Action 1 marks a read request; CreateSetOptionsXML sends 2 for a write.
-        inxml.ValNum("Action") = 1
+        inxml.ValNum("Action") = ServerObject.Action.GetOptions
         myRes = inxml.Source()
 
         Return myRes
@@ -61,7 +61,7 @@ Public Class ServerAnalyseOptions
         inxml.AddField("EvalCnt")
         inxml.AddNew()
         inxml.ValNum("UserId") = userId
-        inxml.ValNum("Action") = 2
+        inxml.ValNum("Action") = ServerObject.Action.SetOptions
         inxml.ValNum("AppCnt") = appLst.Count
         inxml.ValNum("CtyCnt") = ctyLst.Count
         inxml.ValNum("EvalCnt") = evalLst.Count
