@@ -27,8 +27,6 @@ Public Class ServerAnalyseOptions
     End Function
 
     Private Function CreateGetOptionsXML(ByVal userId As Long) As String
-        Dim myRes As String = ""
-
         Dim inxml As New IxsaLix.Data.XML.Manager
         inxml.AddTable("par")
         inxml.AddField("UserId")
@@ -37,17 +35,14 @@ Public Class ServerAnalyseOptions
         inxml.ValNum("UserId") = userId
         ' Action 1 marks a read request; CreateSetOptionsXML sends 2 for a write.
         inxml.ValNum("Action") = ServerObject.Action.GetOptions
-        myRes = inxml.Source()
 
-        Return myRes
+        Return inxml.Source()
     End Function
 
     Private Function CreateSetOptionsXML(ByVal userId As Long, _
     ByVal appLst As System.Collections.Generic.List(Of IxsaLix.Types.Analise.Options), _
     ByVal ctyLst As System.Collections.Generic.List(Of IxsaLix.Types.Analise.Options), _
     ByVal evalLst As System.Collections.Generic.List(Of IxsaLix.Types.Analise.Options)) As String
-
-        Dim myRes As String = ""
 
         ''init parameter
         Dim inxml As New IxsaLix.Data.XML.Manager
@@ -71,8 +66,7 @@ Public Class ServerAnalyseOptions
         CreateColorList(inxml, ctyLst, "CtyOpt")
         CreateColorList(inxml, evalLst, "EvalOpt")
 
-        myRes = inxml.Source()
-        Return myRes
+        Return inxml.Source()
     End Function
 
     Private Sub CreateColorList(ByRef x As IxsaLix.Data.XML.Manager, _
