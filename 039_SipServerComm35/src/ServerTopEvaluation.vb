@@ -99,7 +99,6 @@ Public Class ServerTopEvaluation
     ''' selMem table is added.
     ''' </summary>
     Private Function CreateEvaluationXml(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal treeId As Int64, ByVal evalPerYear As Boolean, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal memLst As Long(), Optional ByVal startYear As Int16 = 0, Optional ByVal endYear As Int16 = 0) As String
-        Dim xmlStr As String = ""
         Dim xmlMan As New IxsaLix.Data.XML.Manager
 
         xmlMan.AddTable("par")
@@ -150,16 +149,13 @@ Public Class ServerTopEvaluation
             AnalyseTools.SetXMLDate(xmlMan, dteType)
         End If
 
-        xmlStr = xmlMan.Source
-
-        Return xmlStr
+        Return xmlMan.Source
     End Function
     ''' <summary>
     ''' Same shape as CreateEvaluationXml but without treeId. getMemIds is always True here, so the
     ''' server answers with a "fams" table that BuildFamPrio or BuildFam reads.
     ''' </summary>
     Private Function CreateFamYearXml(ByVal svrTabId As Int64, ByVal usrId As Int64, ByVal startYear As Int16, ByVal endYear As Int16, ByVal dteType As IxsaLix.Types.Analyse.AnalyseDate, ByVal memLst As Long(), ByVal isYear As Boolean) As String
-        Dim xmlStr As String = ""
         Dim xmlMan As New IxsaLix.Data.XML.Manager
 
         xmlMan.AddTable("par")
@@ -202,15 +198,12 @@ Public Class ServerTopEvaluation
             AnalyseTools.SetXMLDate(xmlMan, dteType)
         End If
 
-        xmlStr = xmlMan.Source
-
-        Return xmlStr
+        Return xmlMan.Source
     End Function
     ''' <summary>
     ''' isYear tells the server which of the two child tables to expect, "famPrio" or "fam".
     ''' </summary>
     Private Function CreateUserServerXml(ByVal usrId As Int64, ByVal famPrio As FamYear()) As String
-        Dim xmlStr As String = ""
         Dim xmlMan As New IxsaLix.Data.XML.Manager
 
         xmlMan.AddTable("par")
@@ -232,13 +225,10 @@ Public Class ServerTopEvaluation
             xmlMan.ValNum("prio") = famPrio(i).PrioYear
         Next
 
-        xmlStr = xmlMan.Source
-
-        Return xmlStr
+        Return xmlMan.Source
     End Function
 
     Private Function CreateUserServerXml(ByVal usrId As Int64, ByVal fam As Int64()) As String
-        Dim xmlStr As String = ""
         Dim xmlMan As New IxsaLix.Data.XML.Manager
 
         xmlMan.AddTable("par")
@@ -257,9 +247,7 @@ Public Class ServerTopEvaluation
             xmlMan.ValNum("famId") = fam(i)
         Next
 
-        xmlStr = xmlMan.Source
-
-        Return xmlStr
+        Return xmlMan.Source
     End Function
 
     ''' <summary>
