@@ -83,8 +83,6 @@ Public Class ServerTopClassification
                                     ByVal dteType As Analyse.AnalyseDate, ByVal range As Long, _
                                     ByVal memLst() As Long _
                                     ) As String
-        Dim res As String = ""
-
         Dim xml As New IxsaLix.Data.XML.Manager
         xml.AddTable("par")
         xml.AddField("svrtabid")
@@ -133,8 +131,7 @@ Public Class ServerTopClassification
         End If
         ' Date settings for dteType are added last, after both tables are filled.
         IxsaLix.Analyse.AnalyseTools.SetXMLDate(xml, dteType)
-        res = xml.Source
-        Return res
+        Return xml.Source
     End Function
 
     ''' <summary>
@@ -149,7 +146,6 @@ Public Class ServerTopClassification
                                     ByVal range As Long, _
                                     ByVal memLst() As Long _
                                     ) As String
-        Dim res As String = ""
         Dim xml As New IxsaLix.Data.XML.Manager
         Dim x As New SimpleInterface()
 
@@ -194,8 +190,7 @@ Public Class ServerTopClassification
                 xml.ValNum("memId") = memLst(i)
             Next
         End If
-        res = xml.Source
-        Return res
+        Return xml.Source
     End Function
 
 End Class
