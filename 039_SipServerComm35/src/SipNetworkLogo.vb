@@ -68,7 +68,6 @@ Public Class SipNetworkLogo
 
     Private Function GetLogoXml(ByVal usr As IxsaLix.Types.User) As String
         Dim xmlMan As New IxsaLix.Data.XML.Manager
-        Dim xml As String = ""
 
         xmlMan.AddTable("info")
         xmlMan.AddField("action")
@@ -78,13 +77,11 @@ Public Class SipNetworkLogo
         xmlMan.set_ValNum("action", 1)
         xmlMan.set_ValNum("treeid", usr.TreeId)
 
-        xml = xmlMan.Source
-        Return xml
+        Return xmlMan.Source
     End Function
 
     Private Function SetLogoXml(ByVal usr As IxsaLix.Types.User, ByVal logoStr As String) As String
         Dim xmlMan As New IxsaLix.Data.XML.Manager
-        Dim xml As String = ""
 
         xmlMan.AddTable("info")
         xmlMan.AddField("action")
@@ -96,8 +93,7 @@ Public Class SipNetworkLogo
         xmlMan.set_ValNum("treeid", usr.TreeId)
         xmlMan.set_ValStr("logo", logoStr)
 
-        xml = xmlMan.Source
-        Return xml
+        Return xmlMan.Source
     End Function
 
     Private Function ImgToTxt(ByVal img As Image) As String
