@@ -19,11 +19,7 @@ Public Class SipResultSetLoader
     ''' 0, so the request asks for 0 rows.
     ''' </summary>
     Public Function Load(ByVal usrId As Long, ByVal inResSet As SipResultSet) As String
-        Dim retStr As String = ""
-
-        retStr = LoadPatents(usrId, inResSet, 0, inResSet.Count)
-
-        Return retStr
+        Return LoadPatents(usrId, inResSet, 0, inResSet.Count)
     End Function
     ''' <summary>
     ''' min is the zero-based start and cnt is the row count. For example, start 100 and count 50
@@ -31,7 +27,6 @@ Public Class SipResultSetLoader
     ''' </summary>
     Public Function LoadPatents(ByVal usrId As Long, ByVal inResSet As SipResultSet, ByVal start As Long, ByVal count As Long) As String
         Dim xMan As New Manager
-        Dim retStr As String = ""
 
         xMan.AddTable("info")
         xMan.AddField("usrId")
@@ -57,8 +52,7 @@ Public Class SipResultSetLoader
         xMan.set_ValNum("usrid", usrId)
         xMan.set_ValBool("content", True)
 
-        retStr = meSimpleItf.GetServerResponseF(ServerObject.Type.SBODbSearchMore, xMan.Source, False)
-        Return retStr
+        Return meSimpleItf.GetServerResponseF(ServerObject.Type.SBODbSearchMore, xMan.Source, False)
     End Function
 #End Region
 End Class
