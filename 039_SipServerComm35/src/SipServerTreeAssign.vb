@@ -150,7 +150,6 @@ Public Class SipServerTreeAssign
         Dim xmlManager As New Manager
 
         Dim i As Long = 0
-        Dim retVal As Boolean
 
         xmlManager.AddTable("info")
         xmlManager.AddField("usrid")
@@ -173,9 +172,7 @@ Public Class SipServerTreeAssign
             xmlManager.ValNum("memId") = ids(i)
         Next
 
-        retVal = meSimpleItf.ExecuteProcess(ServerObject.Type.InMembasedSgt, xmlManager.Source, resStr)
-
-        Return retVal
+        Return meSimpleItf.ExecuteProcess(ServerObject.Type.InMembasedSgt, xmlManager.Source, resStr)
 
     End Function
 
