@@ -43,7 +43,6 @@ Public Class WordList
     End Function
     Private Function AddInfoValues(ByVal inStr As String, Optional ByVal isSubSearch As Boolean = False) As String
         Dim objXML As New Manager
-        Dim strInXML As String
 
         ' Valid input XML is extended; anything else starts a fresh document.
         objXML.Source = inStr
@@ -95,8 +94,7 @@ Public Class WordList
         objXML.AddTable("par")
         objXML.AddField("cnt")
         objXML.AddNew()
-        strInXML = objXML.Source
-        Return strInXML
+        Return objXML.Source
     End Function
 
     Public Shared Function GetWordlist(ByRef inStrWordList As String) As String()
