@@ -109,12 +109,12 @@ Public Class WordList
     ''' </summary>
     Public Shared Function GetWordlist(ByRef inStrWordList As String, ByRef outCount As Long) As String()
         Dim charWordList() As Char
-        Dim wordCount As Long
-        Dim wordLen As Long
+        Dim lWordIdx As Long
+        Dim lOffSet As Long
         Dim returnValue As String() = Nothing
         Dim tempStr As String
         tempStr = inStrWordList
-        Dim strWrdLst As String
+        Dim sWordCnt As String
         Dim countStr As String
         Dim wpos As Long
         Dim count As Long
@@ -123,14 +123,14 @@ Public Class WordList
             wpos = tempStr.IndexOf("###")
             ' -1 means no marker; 0 means no count before it.
             If wpos >= 1 Then
-                strWrdLst = tempStr.Substring(0, wpos)
-                If IsNumeric(strWrdLst) Then
-                    count = CLng(strWrdLst)
+                sWordCnt = tempStr.Substring(0, wpos)
+                If IsNumeric(sWordCnt) Then
+                    count = CLng(sWordCnt)
                     charWordList = tempStr.ToCharArray()
-                    ' wordLen is the index of the next length prefix; wordCount starts at -1 so
+                    ' lOffSet is the index of the next length prefix; lWordIdx starts at -1 so
                     ' the first prefix selects slot 0.
-                    wordLen = wpos + 3
-                    wordCount = -1
+                    lOffSet = wpos + 3
+                    lWordIdx = -1
 
                     If count = 0 Then
                         returnValue = Nothing
@@ -138,7 +138,7 @@ Public Class WordList
                         ' Slots for words missing from the input stay Nothing.
                         ReDim returnValue(count - 1)
                         For i As Integer = wpos + 3 To charWordList.Length - 1
-                            If wordLen = i Then
+                            If lOffSet = i Then
                                 ' A second digit makes a two-digit length, so lengths above 99
                                 ' cannot be encoded.
                                 If i + 1 <= charWordList.Length - 1 Then
@@ -155,23 +155,23 @@ Public Class WordList
                                 If IsNumeric(countStr) Then
                                     ' Skip prefix and word: prefix "3" at index 4 puts the next
                                     ' prefix at 4+1+3=8.
-                                    wordLen = wordLen + (countStr.Length + CLng(countStr))
-                                    wordCount = wordCount + 1
+                                    lOffSet = lOffSet + (countStr.Length + CLng(countStr))
+                                    lWordIdx = lWordIdx + 1
                                 Else
                                     returnValue = Nothing
                                     Exit For
                                 End If
                             Else
                                 ' A word beyond count discards the whole list.
-                                If wordCount > count - 1 Then
+                                If lWordIdx > count - 1 Then
                                     returnValue = Nothing
                                     Exit For
                                 Else
-                                    If wordLen > charWordList.Length Then
+                                    If lOffSet > charWordList.Length Then
                                         returnValue = Nothing
                                         Exit For
                                     Else
-                                        returnValue(wordCount) = returnValue(wordCount) + charWordList(i).ToString
+                                        returnValue(lWordIdx) = returnValue(lWordIdx) + charWordList(i).ToString
                                     End If
                                 End If
                             End If
