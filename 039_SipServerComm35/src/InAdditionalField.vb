@@ -153,15 +153,13 @@ Public Class InAdditionalField
 
     Public Function ExecuteAddFldSearch(ByVal xmlCond As String, ByVal usrId As Long) As String
         Dim sMsg As String = Me.GetAddFldSrchXml(xmlCond, usrId)
-        Dim sResp As String = Me.meSimpleItf.GetServerResponse(ServerObject.Type.InAddFldNew, sMsg)
         ' Returned raw. The caller must parse the search result.
-        Return sResp
+        Return Me.meSimpleItf.GetServerResponse(ServerObject.Type.InAddFldNew, sMsg)
     End Function
 
     Public Function AppendAddFldToCSV(ByVal csvStr As String, ByVal sep As String, ByVal usrId As Long) As String
         Dim sMsg As String = Me.GetAppendAddFldToCSVXML(csvStr, sep, usrId)
-        Dim sResp As String = Me.meSimpleItf.GetServerResponse(ServerObject.Type.InAddFldNew, sMsg)
-        Return sResp
+        Return Me.meSimpleItf.GetServerResponse(ServerObject.Type.InAddFldNew, sMsg)
     End Function
 
     Public Sub DeleteDistinctVal(ByVal fldId As Long, ByVal fldVal As String)
