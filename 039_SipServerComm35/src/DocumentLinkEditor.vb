@@ -160,7 +160,7 @@ Public Class DocumentLinkEditor
 
     Protected Sub ParseDetails(ByVal xml As String)
         Dim docManager As New Manager(xml)
-        Dim strtmp As String
+        Dim docNo As String
         Dim d As Integer
         Dim u As SipUser
 
@@ -172,8 +172,8 @@ Public Class DocumentLinkEditor
             m_docNoDict = New Generic.Dictionary(Of Integer, String)
             While docManager.EOF = False
                 d = CInt(docManager.ValNum("docid"))
-                strtmp = docManager.ValStr("cc") & " " & docManager.ValStr("docno") & " " & docManager.ValStr("kd")
-                m_docNoDict.Add(d, strtmp)
+                docNo = docManager.ValStr("cc") & " " & docManager.ValStr("docno") & " " & docManager.ValStr("kd")
+                m_docNoDict.Add(d, docNo)
                 docManager.MoveNext()
             End While
 
