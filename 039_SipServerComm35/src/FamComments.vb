@@ -206,13 +206,13 @@ Public Class DocCmtStatus
     ''' entries 1 and 3 give 3; with no matching entries it is the enum value 0.
     ''' </summary>
     Private Sub UpdatePms()
-        Dim hmpPms As Integer = 0
+        Dim newPms As Integer = 0
         For Each g As DocCmtStatGrpPms In GroupPmsList
             If g.StatId = Id Then
-                If hmpPms < g.Pms Then hmpPms = g.Pms
+                If newPms < g.Pms Then newPms = g.Pms
             End If
         Next
-        Pms = CType(hmpPms, DocCmtStatPms)
+        Pms = CType(newPms, DocCmtStatPms)
     End Sub
 
     Private Sub GroupPmsList_SomethingChanged() Handles GroupPmsList.SomethingChanged
