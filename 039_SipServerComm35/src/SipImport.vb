@@ -17,15 +17,15 @@ Public Class SipImport
     ''' spaces.
     ''' </summary>
     Public Function GetMemIdDocIds(ByRef memids As Dictionary(Of Long, String), ByRef docids As Dictionary(Of Long, String), ByVal res As String) As Boolean
-        Dim men As New IxsaLix.Data.XML.Manager(res)
+        Dim resMng As New IxsaLix.Data.XML.Manager(res)
 
         GetMemIdDocIds = False
-        If men.IsValid Then
-            If men.SetTable("Result") Then
-                While Not men.EOF
-                    memids.Add(Convert.ToInt64(men.get_ValStr("memId")), men.get_ValStr("cc") & " " & men.get_ValStr("docno") & " " & men.get_ValStr("kd"))
-                    docids.Add(Convert.ToInt64(men.get_ValStr("docId")), men.get_ValStr("cc") & " " & men.get_ValStr("docno") & " " & men.get_ValStr("kd"))
-                    men.MoveNext()
+        If resMng.IsValid Then
+            If resMng.SetTable("Result") Then
+                While Not resMng.EOF
+                    memids.Add(Convert.ToInt64(resMng.get_ValStr("memId")), resMng.get_ValStr("cc") & " " & resMng.get_ValStr("docno") & " " & resMng.get_ValStr("kd"))
+                    docids.Add(Convert.ToInt64(resMng.get_ValStr("docId")), resMng.get_ValStr("cc") & " " & resMng.get_ValStr("docno") & " " & resMng.get_ValStr("kd"))
+                    resMng.MoveNext()
                 End While
                 GetMemIdDocIds = True
             End If
