@@ -397,7 +397,7 @@ Public Class ServerDocComment
             xml.ValNum("statid") = g.StatId
             xml.ValNum("grpid") = g.GrpId
             ' The enum goes out as its integer value.
-            xml.ValNum("pms") = Convert.ToInt32(CInt(g.Pms))
+            xml.ValNum("pms") = CInt(g.Pms)
         Next
 
         Return xml.Source()
