@@ -580,33 +580,33 @@ Public Class Permissions
 		''' and user 2 give 7.
 		''' </summary>
 		Public Function GetEffectivePermissionsUser(Optional ByVal createEmpty As Boolean = False) As Permission()
-			Dim tmpPms As New Dictionary(Of Long, Long)
-			Dim usrPms As New Dictionary(Of Long, User)
+			Dim effPms As New Dictionary(Of Long, Long)
+			Dim usrById As New Dictionary(Of Long, User)
 			For Each u As User In m_user
-				tmpPms.Add(u.ID, 0)
-				usrPms.Add(u.ID, u)
+				effPms.Add(u.ID, 0)
+				usrById.Add(u.ID, u)
 			Next
 
 			' Network permissions reach only users linked directly through "treerel".
 			' Network.GetUser does not include members of the network's groups.
 			For Each p As KeyValuePair(Of Long, Permission) In m_netwPms
-				ApplPms(p.Value, tmpPms)
+				ApplPms(p.Value, effPms)
 			Next
 			For Each p As KeyValuePair(Of Long, Permission) In m_grpPms
-				ApplPms(p.Value, tmpPms)
+				ApplPms(p.Value, effPms)
 			Next
 			For Each p As KeyValuePair(Of Long, Permission) In m_userPms
-				ApplPms(p.Value, tmpPms)
+				ApplPms(p.Value, effPms)
 			Next
 
 			Dim allPms As New List(Of Permission)
-			For Each p As KeyValuePair(Of Long, Long) In tmpPms
+			For Each p As KeyValuePair(Of Long, Long) In effPms
 				' Users whose combined rights are 0 are left out unless createEmpty is set.
 				If createEmpty OrElse p.Value > 0 Then
 					Dim n As New Permission
 					n.ID = Me.m_objectid
 					n.PMS = p.Value
-					n.C = usrPms(p.Key)
+					n.C = usrById(p.Key)
 					allPms.Add(n)
 				End If
 			Next
