@@ -33,9 +33,8 @@ Public Class InEval2
     Protected Function GetResponse(ByVal xml As IxsaLix.Data.XML.Manager) As IxsaLix.Data.XML.Manager
         Dim pmsout As Long
         Dim resp As String = ""
-        Dim src As String = xml.Source
 
-        m_svr.ExecuteProcess(ServerObject.Type.InEvaluation2, src, resp, pmsout)
+        m_svr.ExecuteProcess(ServerObject.Type.InEvaluation2, xml.Source, resp, pmsout)
 
         Return New IxsaLix.Data.XML.Manager(resp)
     End Function
