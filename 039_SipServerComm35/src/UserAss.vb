@@ -965,12 +965,12 @@ Public Class UserAss
                 Dim name As String = xmlMngr.ValStr("name")
                 Dim cnt As Int32 = xmlMngr.ValNum("cnt")
                 Dim rcnt As Int32 = xmlMngr.ValNum("rcnt")
-                Dim atId_ As New SipStdTerm(Me, atid, name, cnt, rcnt)
-                atId_.Rank = rank
-                termLst.Add(atId_)
+                Dim term_ As New SipStdTerm(Me, atid, name, cnt, rcnt)
+                term_.Rank = rank
+                termLst.Add(term_)
                 ' A repeated atid makes Dictionary.Add throw, so each atid may appear only once in
                 ' Terms.
-                tidLst.Add(atid, atId_)
+                tidLst.Add(atid, term_)
                 rank += 1
                 xmlMngr.MoveNext()
             End While
