@@ -229,14 +229,14 @@ Public Class ServerOptionList
     End Function
 
     Private Sub SetFromList(ByVal lst() As SvrOpt)
-        Dim resStr As String = ""
+        Dim newStr As String = ""
         Dim oOpt As SvrOpt
         For Each oOpt In lst
-            resStr &= ";" & oOpt.Val1.ToString
-            resStr &= "," & oOpt.Val2.ToString
+            newStr &= ";" & oOpt.Val1.ToString
+            newStr &= "," & oOpt.Val2.ToString
         Next
         ' Trim removes the leading semicolon left by the loop. An empty list writes an empty
         ' string.
-        mOptions.ValStr(meOptionName) = resStr.Trim(";"c)
+        mOptions.ValStr(meOptionName) = newStr.Trim(";"c)
     End Sub
 End Class
