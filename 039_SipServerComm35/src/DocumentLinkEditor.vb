@@ -221,8 +221,6 @@ Public Class DocumentLinkEditor
                 Optional ByVal href As String = "", Optional ByVal info As String = "") As String
         'This string is first sent to the server
         'Server responds with another to be parsed as XML (see below)
-        Dim xml As String
-
         Dim infoManager As New Manager
         infoManager.AddTable("info")
         infoManager.AddField("usrid")
@@ -241,8 +239,7 @@ Public Class DocumentLinkEditor
         infoManager.AddNew()
         infoManager.ValStr("usrid") = usrId.ToString
         ' The action goes out as its integer text, for example AddLink becomes "3".
-        xml = CInt(act).ToString
-        infoManager.ValStr("action") = xml
+        infoManager.ValStr("action") = CInt(act).ToString
         If act = Action.ViewLinksForDocument Or act = Action.AddLink Then infoManager.ValStr("docid") = docId.ToString
         If act = Action.AddLink Or act = Action.UpdateLink Then
             infoManager.ValStr("title") = title
