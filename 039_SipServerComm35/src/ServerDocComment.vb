@@ -339,9 +339,9 @@ Public Class ServerDocComment
         xml.AddField("docid")
 
         'fill the doclist
-        For Each m As Long In docIds
+        For Each docId As Long In docIds
             xml.AddNew()
-            xml.ValNum("docid") = m
+            xml.ValNum("docid") = docId
         Next
 
         Return xml.Source()
