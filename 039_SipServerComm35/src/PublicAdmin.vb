@@ -61,7 +61,7 @@ ByVal phone As String, ByVal fax As String, ByVal email As String, ByVal passwor
 		Return resXml
 	End Function
 	Public Function UserNameExists(ByVal usrName As String) As Boolean
-		Dim ex As Boolean = False
+		Dim exists As Boolean = False
 		Dim resxml As String = ""
 		Dim xmlMng As New IxsaLix.Data.XML.Manager
 
@@ -84,14 +84,14 @@ ByVal phone As String, ByVal fax As String, ByVal email As String, ByVal passwor
 		' so False alone does not prove the name is free.
 		If resMng.IsValid Then
 			If resMng.SetTable("UserExists") Then
-				ex = resMng.ValBool("exists")
+				exists = resMng.ValBool("exists")
 			End If
 		End If
-		Return ex
+		Return exists
 	End Function
 
 	Public Function EmailExists(ByVal email As String) As Boolean
-		Dim ex As Boolean = False
+		Dim exists As Boolean = False
 		Dim resxml As String = ""
 		Dim xmlMng As New IxsaLix.Data.XML.Manager
 
@@ -113,11 +113,11 @@ ByVal phone As String, ByVal fax As String, ByVal email As String, ByVal passwor
 		' as False.
 		If resMng.IsValid Then
 			If resMng.SetTable("EmailExists") Then
-				ex = resMng.ValBool("exists")
+				exists = resMng.ValBool("exists")
 			End If
 		End If
 
-		Return ex
+		Return exists
 	End Function
 
 #End Region
