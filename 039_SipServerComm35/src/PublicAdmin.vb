@@ -53,10 +53,9 @@ ByVal phone As String, ByVal fax As String, ByVal email As String, ByVal passwor
 		' credentials.
 		xmlMng.ValStr("passwd") = password
 
-		Dim xml As String = xmlMng.Source
 		Dim resXml As String = Nothing
 		Dim objId As Long = 0
-		m_svr.ExecuteProcess(ServerObject.Type.PublicAdmin, xml, resXml, objId) 'PROC PublicAdmin 
+		m_svr.ExecuteProcess(ServerObject.Type.PublicAdmin, xmlMng.Source, resXml, objId) 'PROC PublicAdmin 
 		' The raw response is returned unparsed, so the caller must read it.
 		Return resXml
 	End Function
