@@ -655,10 +655,10 @@ Public Class ViewHandler
     End Sub
 
     Private Sub SetDocNo(inControl As String, inPat As SipPatentMember)
-        Dim fam As String = inPat.LegalStatusName
+        Dim lsText As String = inPat.LegalStatusName
         ' LSType.NotSet shows no status name, but the color and value are still passed.
-        If inPat.LegalStatus = LSType.NotSet Then fam = ""
-        DoRaiseEvent(New DocNoValue(inControl, inPat.FullName, fam, inPat.LegalStatusColor, inPat.LegalStatus, inPat.DocId), EventType.DocNo)
+        If inPat.LegalStatus = LSType.NotSet Then lsText = ""
+        DoRaiseEvent(New DocNoValue(inControl, inPat.FullName, lsText, inPat.LegalStatusColor, inPat.LegalStatus, inPat.DocId), EventType.DocNo)
     End Sub
 
     Private Sub SetIPCCPCList(lst As List(Of Long))
