@@ -63,8 +63,7 @@ Public Class ViewHandler
             If vp.Patent.FamId = meViewParameter.Patent.FamId Then
                 'when switching in the same family, the FamilyRTFTable is rebuilt, but the description, claim, assigne and classification informations are already correct 
                 Dim famTab As New FamilyRTFTable()
-                Dim rtfStr As String = famTab.CreateRTF(meDocId, meFamily, Column.Doc, SortOrder.Ascending)
-                meFullText.SetText(rtfStr, FullTextType.Family)
+                meFullText.SetText(famTab.CreateRTF(meDocId, meFamily, Column.Doc, SortOrder.Ascending), FullTextType.Family)
                 sameFam = True
             End If
         End If
@@ -407,8 +406,7 @@ Public Class ViewHandler
     Public Sub UpdateFamilyTable(sortId As Integer, order As System.Windows.Forms.SortOrder, force As Boolean)
         Try
             Dim famTab As New FamilyRTFTable()
-            Dim rtfStr As String = famTab.CreateRTF(meDocId, meFamily, sortId, order)
-            meFullText.SetText(rtfStr, FullTextType.Family)
+            meFullText.SetText(famTab.CreateRTF(meDocId, meFamily, sortId, order), FullTextType.Family)
             ' The text is stored in every case, so expanding the family section later shows it. It
             ' is only pushed now when expanded or forced.
             If meFullText.GetExpanded(FullTextType.Family) = True Or force = True Then
@@ -742,8 +740,7 @@ Public Class ViewHandler
 
     Private Sub SetListControl(inControl As String, lst As Dictionary(Of Long, String), selItm As Long)
         If lst.Count > 0 Then
-            Dim text As New ListAddValue(inControl, lst, selItm)
-            DoRaiseEvent(text, EventType.List)
+            DoRaiseEvent(New ListAddValue(inControl, lst, selItm), EventType.List)
         End If
     End Sub
 
@@ -774,8 +771,7 @@ Public Class ViewHandler
     End Sub
 
     Private Sub SetControlText(inControl As String, inText As String, inColor As System.Drawing.Color)
-        Dim text As New TextChangeValue(inText, inControl, inColor)
-        DoRaiseEvent(text, EventType.TextChange)
+        DoRaiseEvent(New TextChangeValue(inText, inControl, inColor), EventType.TextChange)
     End Sub
 
     Private Sub ClearControl(inControl As String)
