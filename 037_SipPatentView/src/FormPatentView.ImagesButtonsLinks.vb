@@ -47,8 +47,7 @@ Partial Public Class FormPatentView
                 ' The tooltip is set only for members known in meFamily. Links for other IDs still
                 ' get their links, without a tooltip.
                 If Me.meFamily.ContainsKey(lnkDocId.DocId) Then
-                    Dim myLs As String = SipPatentMember.GetLsName(Me.meFamily.Item(lnkDocId.DocId).LegalStatus)
-                    myIcoLnk.ToolTip = myLs
+                    myIcoLnk.ToolTip = SipPatentMember.GetLsName(Me.meFamily.Item(lnkDocId.DocId).LegalStatus)
                 End If
 
                 ' The status marker sits before the document link: 4 characters back when the
@@ -102,8 +101,7 @@ Partial Public Class FormPatentView
         Try
             If Me.meFamily.ContainsKey(meDocId) Then
                 ' The family full name is marked in blue, section captions in black.
-                Dim cc As New SipFlatTextBox.AddMarker(meFamily(meDocId).FullName, Color.Blue)
-                txtPatentInfo.AdditionalMarker.Add(cc)
+                txtPatentInfo.AdditionalMarker.Add(New SipFlatTextBox.AddMarker(meFamily(meDocId).FullName, Color.Blue))
             End If
 
             ' Section numbers run from 1 to Count. Numbers not present in meFullText are skipped.
@@ -111,8 +109,7 @@ Partial Public Class FormPatentView
             For i As Integer = 1 To meFullText.Count
                 If meFullText.Contains(i) AndAlso meFullText.GetSection(i).ShowCaption Then
                     Dim s As String = meFullText.GetSection(i).Caption & IIf(meFullText.GetSection(i).Expanded, "[-]", "[+]")
-                    Dim add As New SipFlatTextBox.AddMarker(s, Color.Black)
-                    txtPatentInfo.AdditionalMarker.Add(add)
+                    txtPatentInfo.AdditionalMarker.Add(New SipFlatTextBox.AddMarker(s, Color.Black))
                 End If
             Next
 
