@@ -728,24 +728,24 @@ Partial Public Class FormPatentView
 
         'id clicked is a sip specific link
         If TypeOf l Is DocIdLink Then
-            Dim z As DocIdLink = CType(l, DocIdLink)
+            Dim docLnk As DocIdLink = CType(l, DocIdLink)
 
-            If z.IsLs Then
-                ShowLegalStatus(meFamily.Item(z.DocId).MemId)
-            ElseIf z.IsPdf Then
+            If docLnk.IsLs Then
+                ShowLegalStatus(meFamily.Item(docLnk.DocId).MemId)
+            ElseIf docLnk.IsPdf Then
 
                 Dim downlFile As String
 
-                Dim pat As SipPatentMember = meFamily.Item(z.DocId)
+                Dim pat As SipPatentMember = meFamily.Item(docLnk.DocId)
 
                 Dim myTmp As New INavOptions.TempDirectory
                 'set file and download pdf from server
                 downlFile = myTmp.ImageDirectory & "\" & pat.CC & pat.DocNo & pat.KD & ".pdf"
-                Dim myThread As New SipImageDownload.ImageDownload(pat.CC, pat.DocNo, pat.KD)
-                myThread.StartDownloadPDF(downlFile, True)
+                Dim pdfDownload As New SipImageDownload.ImageDownload(pat.CC, pat.DocNo, pat.KD)
+                pdfDownload.StartDownloadPDF(downlFile, True)
 
-            ElseIf z.IsDocLink Then
-                ShowDocLinks(z.DocId)
+            ElseIf docLnk.IsDocLink Then
+                ShowDocLinks(docLnk.DocId)
             Else
                 ' The search buttons are disabled while the newly clicked document loads.
                 SetSearchButtonEnabled(False, btnInvToSarch)
@@ -753,7 +753,7 @@ Partial Public Class FormPatentView
                 SetSearchButtonEnabled(False, btnIPCToSarch)
 
                 'get infos of clicked patent and start new search
-                meDocId = z.DocId
+                meDocId = docLnk.DocId
                 ' The ID is bumped before SwitchPatent, so pages that still arrive for the
                 ' previous document carry the old ID and are dropped in INV_SetImagePage.
                 meViewHandlerID += 1
