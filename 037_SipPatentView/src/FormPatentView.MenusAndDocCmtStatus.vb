@@ -216,8 +216,6 @@ Partial Public Class FormPatentView
     Private Sub InitAddFldTab(addFld As AdditionalFieldList)
         ' With an empty list the loop adds nothing and lastId stays 0 for SetColDock.
         Dim lastId As Long
-        'Create new list for docLabels
-        Dim docFieldLabelList As New List(Of Object)
         lastId = 0
         For Each fld As AdditionalField In addFld.Values
             ' Columns share the panel width equally, for example 600 / 4 = 150 per column. The
