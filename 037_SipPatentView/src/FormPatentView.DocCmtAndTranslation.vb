@@ -30,9 +30,9 @@ Partial Public Class FormPatentView
             Dim t As New LngSelect.LocalisedControls.Label()
             Dim stat As DocCmtStatus = New DocCmtStatus(0, "")
 
-            Dim b = GetSelDocCmtStat()
-            If meStatList.ContainsKey(b) Then
-                stat = meStatList(b)
+            Dim statId = GetSelDocCmtStat()
+            If meStatList.ContainsKey(statId) Then
+                stat = meStatList(statId)
             End If
 
             pnl.Height = 20
