@@ -194,8 +194,7 @@ Partial Public Class FormPatentView
     End Sub
 
     Private Sub InitLngLst()
-        Dim str As String = SipServerComm.ServerUserOptions.UserOptions.ValStr("G_Trans_Lng")
-        Dim lstLng As List(Of String) = SplitLanguage(str)
+        Dim lstLng As List(Of String) = SplitLanguage(SipServerComm.ServerUserOptions.UserOptions.ValStr("G_Trans_Lng"))
         ' Keys are the positions 0..n-1 in the user's language option.
         For i As Long = 0 To lstLng.Count - 1
             meLngLst.Add(i, lstLng(i))
@@ -203,7 +202,6 @@ Partial Public Class FormPatentView
     End Sub
     Private Function SplitLanguage(ByVal lngStr As String) As List(Of String)
         Dim res As New List(Of String)
-        Dim i As Long = 0
         ' Reads two-character codes separated by one character, e.g. "de,en,fr" gives de, en, fr.
         ' Spaces after a separator are trimmed, but a code of any other length shifts every code
         ' after it.
