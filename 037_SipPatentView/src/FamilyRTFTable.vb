@@ -147,7 +147,7 @@ Public Class FamilyRTFTable
         ' Every shown field gets a cell, even for a member whose AddFldList lacks the id. A
         ' missing value yields an empty cell.
         For Each fldId As Integer In mShownCols
-            If Not (fldId = 20 Or fldId = 35 Or fldId = 40 Or fldId = 50) Then
+            If Not (fldId = Column.LS Or fldId = Column.AppNo Or fldId = Column.Pub Or fldId = Column.Filed) Then
                 Dim val As String = GetFieldValue(pat.DocId, fldId, pat.AddFldData)
                 Dim rVal As New Text(val)
                 row.Cells.Add(New Table.Cell(rVal))
