@@ -100,7 +100,6 @@ Public Class FamilyRTFTable
             cValLst.Add(New Text(" "))
         End If
 
-        Dim e As New Text(pat.FullName, isAct)
         ' GetCellTextSize strips these markers, so they do not count toward the measured
         ' column width.
         cValLst.Add(New Text("\##clrB1##" & pat.FullName & "\##clrB0##", isAct))
@@ -148,9 +147,7 @@ Public Class FamilyRTFTable
         ' missing value yields an empty cell.
         For Each fldId As Integer In mShownCols
             If Not (fldId = Column.LS Or fldId = Column.AppNo Or fldId = Column.Pub Or fldId = Column.Filed) Then
-                Dim val As String = GetFieldValue(pat.DocId, fldId, pat.AddFldData)
-                Dim rVal As New Text(val)
-                row.Cells.Add(New Table.Cell(rVal))
+                row.Cells.Add(New Table.Cell(New Text(GetFieldValue(pat.DocId, fldId, pat.AddFldData))))
             End If
         Next
 
