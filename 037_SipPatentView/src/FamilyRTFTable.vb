@@ -404,20 +404,20 @@ Public Class FamilyRTFTable
         Next
         ' Rows, columns and cells are 1-based here.
         For r As Long = 1 To rtfTab.Rows.Count
-            Dim sVal2 As String
-            Dim sVal As String
+            Dim sText As String
+            Dim sRtf As String
             For c As Long = 1 To rtfTab.Columns.Count
-                sVal2 = GetCellText(rtfTab.Rows(r).Cells(c))
+                sText = GetCellText(rtfTab.Rows(r).Cells(c))
 
-                sVal = rtfTab.Rows(r).Cells(c).RTF
+                sRtf = rtfTab.Rows(r).Cells(c).RTF
                 If c > 1 Then sb.Append("\tab ")
 
                 ' When shown, the combined icon cell is column 2. It is appended unpadded
                 ' because its width is mostly images.
                 If c = 2 And mShownCols.Contains(Column.LS) Then
-                    sb.Append(sVal)
+                    sb.Append(sRtf)
                 Else
-                    sb.Append(AccumulateText(sVal2, sVal, maxCellSze(c)))
+                    sb.Append(AccumulateText(sText, sRtf, maxCellSze(c)))
                 End If
             Next
             sb.Append("\line")
