@@ -197,10 +197,10 @@ Public Class DataDownload
         par = DocDataDownload.DownloadParameter.Family
 
         If (doc.Parameter And par) = par And doc.Values.ContainsKey(par) Then
-            Dim lgv As DocDataDownload.FamilyValue = doc.Values(par)
+            Dim famVal As DocDataDownload.FamilyValue = doc.Values(par)
             ' When the reply belongs to DownloadComplete, updateRtf is False. Listeners can then
             ' wait for CompleteDownloadReady instead of redrawing once per part.
-            RaiseEvent FamilyReady(lgv.List, Not doc.CompleteDownload)
+            RaiseEvent FamilyReady(famVal.List, Not doc.CompleteDownload)
         End If
     End Sub
 
@@ -210,8 +210,8 @@ Public Class DataDownload
         par = DocDataDownload.DownloadParameter.Image
 
         If (doc.Parameter And par) = par And doc.Values.ContainsKey(par) Then
-            Dim lgv As DocDataDownload.ImageValue = doc.Values(par)
-            RaiseEvent ImageReady(lgv.Image)
+            Dim imgVal As DocDataDownload.ImageValue = doc.Values(par)
+            RaiseEvent ImageReady(imgVal.Image)
         End If
     End Sub
 
