@@ -58,7 +58,7 @@ Public Class FormTranslation
 
     Private Sub cmbLng_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbLng.SelectedIndexChanged
 
-        Dim inTransNav As String = CStr(cmbLng.Items(cmbLng.SelectedIndex))
+        Dim selLng As String = CStr(cmbLng.Items(cmbLng.SelectedIndex))
         Dim key As String
         chkTitle.Enabled = True
         chkAbst.Enabled = True
@@ -72,7 +72,7 @@ Public Class FormTranslation
             For Each key In _availTrans.Keys
                 ' Keys are matched against the displayed language name, not the Long key of the
                 ' language list.
-                If key = inTransNav Then
+                If key = selLng Then
                     chkTitle.Enabled = Not _availTrans(key).Title
                     chkAbst.Enabled = Not _availTrans(key).Abst
                     chkClaim.Enabled = Not _availTrans(key).Clm
