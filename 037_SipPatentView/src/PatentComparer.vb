@@ -33,9 +33,7 @@ Public Class PatentComparer
             Return px.Filed.CompareTo(py.Filed)
         Else
             ' A member without the field compares as "".
-            Dim xFldVal As String = GetPatAddFldVal(px), yFldVal As String = GetPatAddFldVal(py)
-
-            Return xFldVal.CompareTo(yFldVal)
+            Return GetPatAddFldVal(px).CompareTo(GetPatAddFldVal(py))
         End If
     End Function
 
