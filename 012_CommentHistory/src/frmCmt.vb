@@ -414,8 +414,8 @@ Public Class frmCmt
             Dim newStatId As Integer = CInt(cmboBoxStat.SelectedKey)
             Dim selectedRow As Integer = dataGridVwPatCmt.SelectedRows(0).Index
             ' The hidden clmnCmtId cell links the grid row to its entry in CommentList.
-            Dim tmpCmtId As Long = dataGridVwPatCmt.RowsOrg(selectedRow).Cells("clmnCmtId").Value
-            Dim cmt As DocumentComment = CommentList(tmpCmtId)
+            Dim cmtId As Long = dataGridVwPatCmt.RowsOrg(selectedRow).Cells("clmnCmtId").Value
+            Dim cmt As DocumentComment = CommentList(cmtId)
             ' The permission check uses the comment's current status, not the newly chosen one.
             If CmtStatusList(cmt.StatId).Pms > DocCmtStatPms.add Then
                 cmt.Comment = rTxtBxCmt.Text
