@@ -600,8 +600,8 @@ Public Class frmCmt
                 Exit Sub
             End If
 
-            Dim newRow As IxsaLix.Controls.SipViewRow = dataGridVwPatCmt.SelectedRows(0)
-            Dim cmtId As Long = newRow.Cells("clmnCmtId").Value
+            Dim selRow As IxsaLix.Controls.SipViewRow = dataGridVwPatCmt.SelectedRows(0)
+            Dim cmtId As Long = selRow.Cells("clmnCmtId").Value
 
             ' Rows without a positive comment id, such as the placeholder, are not edited.
             If cmtId <= 0 Then
@@ -612,17 +612,17 @@ Public Class frmCmt
             If cmtId > 0 Then
                 rTxtBxCmt.Enabled = True
                 cmboBoxStat.Enabled = True
-                If newRow.Cells("clmnPatNo").Value = "" Then
+                If selRow.Cells("clmnPatNo").Value = "" Then
                     Exit Sub
                 End If
-                rTxtBxPatNo.Text = CStr(newRow.Cells("clmnPatNo").Value)
-                rTxtBxDte.Text = CStr(newRow.Cells("clmnDate").Value)
+                rTxtBxPatNo.Text = CStr(selRow.Cells("clmnPatNo").Value)
+                rTxtBxDte.Text = CStr(selRow.Cells("clmnDate").Value)
                 rTxtBxName.Text = cmt.LModUsr.PreName + " " + cmt.LModUsr.SurName + IIf(cmt.LModUsr.Email.Length > 0, " (" + cmt.LModUsr.Email + ")", "")
 
                 ' The flag stops rTxtBxCmt_TextChanged from treating text loaded from the list as
                 ' a user edit.
                 docCmtIsFromLst = True
-                rTxtBxCmt.Text = CStr(newRow.Cells("clmnCmt").Value)
+                rTxtBxCmt.Text = CStr(selRow.Cells("clmnCmt").Value)
                 docCmtIsFromLst = False
 
                 cmboBoxStat.SelectedKey = CStr(s.Id)
