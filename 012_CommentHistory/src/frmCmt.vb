@@ -843,16 +843,16 @@ Public Class frmCmt
         End SyncLock
     End Sub
     Private Sub InitAddFldColumns(ByVal fldLst As AdditionalFieldList)
-        Dim maxId As Long = 0
+        Dim lastId As Long = 0
         For Each fld As AdditionalField In fldLst.Values
             ' Each column gets an equal share of the form width, for example 1107 / 3 = 369. With
             ' no fields the loop does not run, so there is no division.
             addFldTab.AddColumn(fld.Id.ToString(), fld.Name, CInt(Me.Width / fldLst.Count))
-            ' maxId keeps the id of the last field enumerated. That column gets Fill docking.
-            maxId = fld.Id
+            ' lastId keeps the id of the last field enumerated. That column gets Fill docking.
+            lastId = fld.Id
         Next
 
-        addFldTab.SetColDock(maxId, DockStyle.Fill)
+        addFldTab.SetColDock(lastId, DockStyle.Fill)
 
         addFldTab.InitItems()
     End Sub
