@@ -60,7 +60,7 @@ Public Class DataDownload
     ''' is still reported.
     ''' </summary>
     Private Sub DownloadAll(ByVal usrId As Int64, ByVal docId As Int64, ByVal memId As Int64)
-        Dim lCmtStatList As New DocCmtStatusList, lTmpCmtList As New DocCommentList
+        Dim lCmtStatList As New DocCmtStatusList, lCmtList As New DocCommentList
         Dim lCmt As String = ""
 
         Dim lAddFld As New InAdditionalField
@@ -101,7 +101,7 @@ Public Class DataDownload
             lXml = ""
             If lSrvResp.Contains("1") Then
                 lXml = lSrvResp.Item("1").xml
-                lTmpCmtList = ServerDocComment.CreateCommentListFromXML(New IxsaLix.Data.XML.Manager(lXml))
+                lCmtList = ServerDocComment.CreateCommentListFromXML(New IxsaLix.Data.XML.Manager(lXml))
             End If
             If lSrvResp.Contains("2") Then
                 lXml = lSrvResp.Item("2").xml
@@ -123,7 +123,7 @@ Public Class DataDownload
         If meCancelled Then Exit Sub
 
         RaiseEvent FamCmtReady(lCmt)
-        RaiseEvent DocCmtReady(lCmtStatList, lTmpCmtList)
+        RaiseEvent DocCmtReady(lCmtStatList, lCmtList)
         RaiseEvent AddFldReady(lXMLFieldList)
     End Sub
 
@@ -133,7 +133,7 @@ Public Class DataDownload
     Private Sub DownloadSeparate(ByVal usrId As Int64, ByVal docId As Int64, ByVal memId As Int64)
 
         Dim lCmtStatList As DocCmtStatusList = ServerDocComment.GetCmtStatusList(usrId)
-        Dim lTmpCmtList As DocCommentList = ServerDocComment.GetCommentList(docId, memId, usrId)
+        Dim lCmtList As DocCommentList = ServerDocComment.GetCommentList(docId, memId, usrId)
         Dim lCmt As String = ServerFamComment.GetComment(usrId, memId)
 
         Dim lAddFld As New InAdditionalField
@@ -144,7 +144,7 @@ Public Class DataDownload
         If meCancelled Then Exit Sub
 
         RaiseEvent FamCmtReady(lCmt)
-        RaiseEvent DocCmtReady(lCmtStatList, lTmpCmtList)
+        RaiseEvent DocCmtReady(lCmtStatList, lCmtList)
         RaiseEvent AddFldReady(lXMLFieldList)
 
     End Sub
