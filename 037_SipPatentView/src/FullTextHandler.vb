@@ -89,14 +89,14 @@ Public Class FullTextHandler
         If ft.Expanded Then
             If ft.Type = FullTextType.Family Then
                 ' special patent family type.
-                Dim t2 As String = ft.Text
+                Dim rtfText As String = ft.Text
                 Dim clrIdx As Integer
 
                 ' The family RTF is remapped to this document's colour table before the
                 ' placeholders are resolved. "##clrB1##" and "##clrGRAY1##" become \cf with the
                 ' index of blue or gray, which are added when missing. The "0" forms reset to the
                 ' default colour \cf0.
-                ReplaceRTFColor(t2, rtfDoc)
+                ReplaceRTFColor(rtfText, rtfDoc)
                 clrIdx = rtfDoc.ColorTable.GetColorIndex(Color.Blue)
                 Dim clrIdx2 As Integer = rtfDoc.ColorTable.GetColorIndex(Color.Gray)
 
@@ -111,11 +111,11 @@ Public Class FullTextHandler
                     clrIdx2 = rtfDoc.ColorTable.GetColorIndex(Color.Gray)
                 End If
 
-                t2 = t2.Replace("\##clrB1##", "\cf" & clrIdx.ToString).Replace("\##clrB0##", "\cf0")
-                t2 = t2.Replace("\##clrGRAY1##", "\cf" & clrIdx2.ToString).Replace("\##clrGRAY0##", "\cf0")
+                rtfText = rtfText.Replace("\##clrB1##", "\cf" & clrIdx.ToString).Replace("\##clrB0##", "\cf0")
+                rtfText = rtfText.Replace("\##clrGRAY1##", "\cf" & clrIdx2.ToString).Replace("\##clrGRAY0##", "\cf0")
 
                 rtfDoc.Elements.Add(New IxsaLix.Data.RTF.Text(Environment.NewLine))
-                rtfDoc.Elements.Add(New IxsaLix.Data.RTF.RTFSource(t2))
+                rtfDoc.Elements.Add(New IxsaLix.Data.RTF.RTFSource(rtfText))
 
                 ' These family table headers become sort links, with the number as the sort key.
                 ' Additional fields use their own Id as the key.
@@ -132,18 +132,18 @@ Public Class FullTextHandler
                 ' Highlighting applies only when the server option is set and the section is not a
                 ' grayed "not available" text.
                 If GlobMain.Glob.ServerOptions.ValBool("DownAreaMarkSrchWords") And (Not ft.MakeGray) Then
-                    Dim t2 As String = MarkSearchWords(ft.Text)
-                    ReplaceRTFColor(t2, rtfDoc)
+                    Dim rtfText As String = MarkSearchWords(ft.Text)
+                    ReplaceRTFColor(rtfText, rtfDoc)
                     If ft.Bold Then
                         ' In bold sections, bold is forced after every \fs18 and \b0. The closing
                         ' "\par}" becomes "\b0}", which ends bold and drops the final paragraph
                         ' break. Otherwise only that trailing break is removed.
-                        t2 = t2.Replace("\fs18", "\fs18\b").Replace("\b0", "\b").Replace("\par}", "\b0}")
+                        rtfText = rtfText.Replace("\fs18", "\fs18\b").Replace("\b0", "\b").Replace("\par}", "\b0}")
                     Else
-                        t2 = t2.Replace("\par}", "}")
+                        rtfText = rtfText.Replace("\par}", "}")
                     End If
                     rtfDoc.Elements.Add(New IxsaLix.Data.RTF.Text(Environment.NewLine))
-                    rtfDoc.Elements.Add(New IxsaLix.Data.RTF.RTFSource(t2))
+                    rtfDoc.Elements.Add(New IxsaLix.Data.RTF.RTFSource(rtfText))
                 Else
                     ' Every line-break form becomes one RTF paragraph. Pairs are replaced before
                     ' single characters, so CRLF yields one \par, not two.
