@@ -234,8 +234,7 @@ Public Class ViewHandler
         Dim tmpDir As New INavOptions.TempDirectory
         ' For example, CC "EP", DocNo "1234567" and KD "A1" give EP1234567A1.pdf in the image
         ' directory.
-        Dim savePath As String = tmpDir.ImageDirectory & "\" + meViewParameter.Patent.CC + meViewParameter.Patent.DocNo + meViewParameter.Patent.KD + ".pdf"
-        mePDFDownload.StartDownloadPDF(savePath, startPDF)
+        mePDFDownload.StartDownloadPDF(tmpDir.ImageDirectory & "\" + meViewParameter.Patent.CC + meViewParameter.Patent.DocNo + meViewParameter.Patent.KD + ".pdf", startPDF)
     End Sub
 
     Private Sub ImgDwnlad_DocumentAvailable(isAvailable As Boolean) Handles meImageDownload.DocumentAvailable
