@@ -212,7 +212,7 @@ namespace InAdmin
         /// and deduplicated in writePersonsToFile.
         /// </summary>
         private static void writeGrpsToFile(ArrayList groups, 
-            String grpName, String lvlstr, bool excl)
+            String pmsName, String lvlstr, bool excl)
         {
             if(groups != null && groups.Count > 0)
             {
@@ -239,11 +239,11 @@ namespace InAdmin
                     // Labels are padded to ten characters; a label longer than that gets no
                     // padding because GetSpaceString returns "" for a negative length.
                     if(excl == true)
-                        writeTextToFile(lvlstr + "! " + grpName + ":" + 
-                            GetSpaceString(10-grpName.Length));
+                        writeTextToFile(lvlstr + "! " + pmsName + ":" + 
+                            GetSpaceString(10-pmsName.Length));
                     else
-                        writeTextToFile(lvlstr + "- " + grpName + ":" + 
-                            GetSpaceString(10-grpName.Length));
+                        writeTextToFile(lvlstr + "- " + pmsName + ":" + 
+                            GetSpaceString(10-pmsName.Length));
     
                     grpToWrite.Sort();
                     int i = 0;
@@ -261,21 +261,21 @@ namespace InAdmin
                     writeTextToFile("\n");
                 }
                 if(showUsr)
-                    writePersonsToFile(psnToWrite, grpName, lvlstr, excl);
+                    writePersonsToFile(psnToWrite, pmsName, lvlstr, excl);
             }
         }
 
         private static void writePersonsToFile(ArrayList persons, 
-            String grpName, String lvlstr, bool excl)
+            String pmsName, String lvlstr, bool excl)
         {
             if(persons != null && persons.Count > 0)
             {
                 if(excl == true)
-                    writeTextToFile(lvlstr + "! " + grpName + ":" + 
-                        GetSpaceString(10-grpName.Length));
+                    writeTextToFile(lvlstr + "! " + pmsName + ":" + 
+                        GetSpaceString(10-pmsName.Length));
                 else
-                    writeTextToFile(lvlstr + "- " + grpName + ":" + 
-                        GetSpaceString(10-grpName.Length));
+                    writeTextToFile(lvlstr + "- " + pmsName + ":" + 
+                        GetSpaceString(10-pmsName.Length));
 
                 ArrayList psnToWrite = new ArrayList();
                 foreach(Person psn in persons)
@@ -308,7 +308,7 @@ namespace InAdmin
         /// topSgt is not an ancestor. Ancestors are shown by name alone, the segment itself with
         /// its full format, e.g. "Root / Dept / Team (3)".
         /// </summary>
-        private static void writeGrpsToCsv(Segment sgt, ArrayList groups, String grpName)
+        private static void writeGrpsToCsv(Segment sgt, ArrayList groups, String pmsName)
         {
             if(groups != null)
             {
@@ -335,7 +335,7 @@ namespace InAdmin
                                 if(showGrp)
                                     writeTextToFile(expCsvQuot+grp.ToString()+expCsvQuot+expCsvSep);
                                 writeTextToFile(expCsvQuot+prs.ToString()+expCsvQuot+expCsvSep);
-                                writeTextToFile(expCsvQuot+grpName+expCsvQuot+expCsvSep+"\n");
+                                writeTextToFile(expCsvQuot+pmsName+expCsvQuot+expCsvSep+"\n");
                             }
                         }
                     }
@@ -343,7 +343,7 @@ namespace InAdmin
                     {
                         writeTextToFile(expCsvQuot+treepath+expCsvQuot+expCsvSep);
                         writeTextToFile(expCsvQuot+grp.ToString()+expCsvQuot+expCsvSep);
-                        writeTextToFile(expCsvQuot+grpName+expCsvQuot+expCsvSep+"\n");
+                        writeTextToFile(expCsvQuot+pmsName+expCsvQuot+expCsvSep+"\n");
                     }
                 }
             }
