@@ -222,9 +222,9 @@ namespace InAdmin
                 {
                     if(showGrp)
                     {
-                        String tmpStr = gp.ToString();
-                        if(!grpToWrite.Contains(tmpStr))
-                            grpToWrite.Add(tmpStr);
+                        String grpStr = gp.ToString();
+                        if(!grpToWrite.Contains(grpStr))
+                            grpToWrite.Add(grpStr);
                     }
                     if(showUsr)
                     {
@@ -283,9 +283,9 @@ namespace InAdmin
                     if(psn.IsUnknown())
                             continue;
 
-                    String tmpStr = psn.ToString();
-                    if(!psnToWrite.Contains(tmpStr))
-                        psnToWrite.Add(tmpStr);
+                    String psnStr = psn.ToString();
+                    if(!psnToWrite.Contains(psnStr))
+                        psnToWrite.Add(psnStr);
                 }
                 psnToWrite.Sort();
 
