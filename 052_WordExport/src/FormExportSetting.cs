@@ -111,8 +111,7 @@ namespace WordExport
             if (srv.GetResponse(ref col) && col.Contains("1"))
             {
                 ServerRequestManager.ServerResponse resp = (ServerRequestManager.ServerResponse)col["1"];
-                string xmlStr = resp.xml;
-                SipServerComm.DocCmtStatusList statList = SipServerComm.ServerDocComment.CreateCmtStatusListFromXML(new IxsaLix.Data.XML.Manager(xmlStr));
+                SipServerComm.DocCmtStatusList statList = SipServerComm.ServerDocComment.CreateCmtStatusListFromXML(new IxsaLix.Data.XML.Manager(resp.xml));
                 foreach (SipServerComm.DocCmtStatus status in statList.Values)
                 {
                     // Statuses without text are skipped, because entries are matched and saved by
