@@ -269,9 +269,8 @@ namespace InAdmin
         //Rename the selected Group
         private void grpLst_KeyDown(object sender, KeyEventArgs e)
         {
-            // 113 is the key code of F2. The current name is saved first so it can be restored if
-            // the edit is rejected.
-            if (e.KeyValue == 113)
+            // The current name is saved first so it can be restored if the edit is rejected.
+            if (e.KeyValue == (int)Keys.F2)
             { // Hit f2  
                 if (grpLst.SelectedRows.Count > 0)
                 {
