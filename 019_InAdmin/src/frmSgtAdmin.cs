@@ -251,8 +251,7 @@ namespace InAdmin
 
         private void txtFindSgt_KeyDown(object sender, KeyEventArgs e)
         {
-            // 13 is the Enter key.
-            if(e.KeyValue == 13)
+            if(e.KeyValue == (int)Keys.Enter)
                 this.usrGrp.FindSegment(txtFindSgt.Text);
         }
 
