@@ -438,8 +438,7 @@ namespace WordExport.CreateWordDocument
         #region Page/Line Break
         private Word.Paragraph BreakPage()//page break
         {
-            Word.Paragraph para = new Word.Paragraph(new Word.Run(new Word.Break() { Type = Word.BreakValues.Page }));
-            return para;
+            return new Word.Paragraph(new Word.Run(new Word.Break() { Type = Word.BreakValues.Page }));
         }
         private Word.Paragraph BreakLine()//linebreak
         {
