@@ -129,12 +129,12 @@ namespace WordExport.CreateWordDocument
                 foreach (AdditionalField AdFi in Options.Word.exportFields)
                 {
 
-                    SipPatentMember[] TestArray = dsRead.GetMembersWithAddFieldValue(AdFi);
-                    if (TestArray.Length > 0)
+                    SipPatentMember[] membersWithValue = dsRead.GetMembersWithAddFieldValue(AdFi);
+                    if (membersWithValue.Length > 0)
                     {
                         body.Append(BreakLine());
                         body.Append(para.ParaNormalText(AdFi.Name, false, true));
-                        foreach (SipPatentMember Mitglied in TestArray)
+                        foreach (SipPatentMember Mitglied in membersWithValue)
                         {
                             // Identifiers shorter than 13 characters get two tabs and longer ones
                             // one, so the values line up in the same column. For example, "EP" +
