@@ -154,15 +154,15 @@ namespace WordExport.CreateWordDocument
 
                 #region Comments
                 DocumentComment[] AllCmts;
-                // firstCmt is false for the first comment table written and true afterwards.
+                // cmtWritten is false for the first comment table written and true afterwards.
                 // table.Comments receives it, so only the first selected comment is treated
                 // differently.
-                bool firstCmt = false;
+                bool cmtWritten = false;
 
                 if (Options.Word.ExportDocumentComment)
                 {
                     AllCmts = dsRead.Comments;
-                    firstCmt = false;
+                    cmtWritten = false;
 
                     if (AllCmts.Length > 0)
                     {
@@ -185,8 +185,8 @@ namespace WordExport.CreateWordDocument
                                 || (Options.Word.LastDocCmt && cmt.Comment == dsRead.lastFamCmtComment)
                                 || (Options.Word.LastDocCmt && cmt.Comment == dsRead.highValCmtComment))
                             {
-                                body.Append(table.Comments(dsRead, cmt, firstCmt));
-                                firstCmt = true;
+                                body.Append(table.Comments(dsRead, cmt, cmtWritten));
+                                cmtWritten = true;
                             }
 
                         }
