@@ -456,7 +456,7 @@ namespace WordExport.CreateWordDocument
         /// abstPic is passed to GenerateImagePart and can change how the size is computed. The
         /// width and height it returns are then used for the drawing in the paragraph.
         /// </summary>
-        private Word.Paragraph ImageSettings(string imageFileFolder, MainDocumentPart mdp, string text = null, bool abstPic = false)
+        private Word.Paragraph ImageSettings(string imageFilePath, MainDocumentPart mdp, string text = null, bool abstPic = false)
         {
             Paragraph paragraphPicture = new Paragraph();
             Pictures pictures = new Pictures();
@@ -466,8 +466,8 @@ namespace WordExport.CreateWordDocument
             // exist in mdp, which holds as long as m_picId values are not reused on the same
             // package.
             ImagePart imagePart = mdp.AddNewPart<ImagePart>("image/jpg", "rIdP" + m_picId.ToString());
-            pictures.GenerateImagePart(imagePart, imageFileFolder, ref width, ref height, abstPic);
-            paragraphPicture = pictures.GenerateMainDocumentPart(imageFileFolder, width, height, m_picId, text);
+            pictures.GenerateImagePart(imagePart, imageFilePath, ref width, ref height, abstPic);
+            paragraphPicture = pictures.GenerateMainDocumentPart(imageFilePath, width, height, m_picId, text);
             m_picId++;
             return paragraphPicture;
         }
