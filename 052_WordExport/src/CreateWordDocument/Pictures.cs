@@ -76,8 +76,7 @@ namespace WordExport.CreateWordDocument
             Text text = new Text {
                 Text = txt
             };
-            OpenXmlElement[] elementArray1 = new OpenXmlElement[] { new Run(new OpenXmlElement[] { text }) };
-            return new Paragraph(elementArray1);
+            return new Paragraph(new OpenXmlElement[] { new Run(new OpenXmlElement[] { text }) });
         }
 
         /// <summary>
