@@ -246,11 +246,11 @@ namespace WordExport.CreateWordDocument
         /// Preserve keeps leading and trailing spaces, such as the one added before the alternative
         /// text, which would otherwise be dropped.
         /// </summary>
-        private Text GetText(String docNo)
+        private Text GetText(String txt)
         {
-            Text txtDocNo = new Text(docNo);
-            txtDocNo.Space = SpaceProcessingModeValues.Preserve;
-            return txtDocNo;
+            Text text = new Text(txt);
+            text.Space = SpaceProcessingModeValues.Preserve;
+            return text;
         }
     }
 }
