@@ -203,7 +203,7 @@ namespace WordExport.CreateWordDocument
       //Translate SIP FormatSection to OpenXml RunProperties
       RunProperties PropsConverter(FormatSection section)
       {
-          RunProperties run = new  RunProperties();
+          RunProperties runPro = new  RunProperties();
 
           // Each run carries the full set of properties. Without a template, it needs the same
           // default font as the plain runs, otherwise the highlighted text would use Word's
@@ -212,8 +212,8 @@ namespace WordExport.CreateWordDocument
           {
               RunFonts runFon = new RunFonts() { Ascii = "Verdana", HighAnsi = "Verdana" };
               FontSize fontSize = new FontSize() { Val = "18" };
-              run.Append(runFon);
-              run.Append(fontSize);
+              runPro.Append(runFon);
+              runPro.Append(fontSize);
           }
 
           FormatStyle style = section.Style;
@@ -221,25 +221,25 @@ namespace WordExport.CreateWordDocument
           if (style.Bold)
           {
               Bold bold = new Bold();
-              run.Append(bold);
+              runPro.Append(bold);
           }
 
           if (style.Italic)
           {
               Italic italic = new Italic();
-              run.Append(italic);
+              runPro.Append(italic);
           }
 
           if (style.Underlined)
           {
               Underline underline = new Underline();
-              run.Append(underline);
+              runPro.Append(underline);
           }
 
           if (style.StrikeOut)
           {
               Strike strike = new Strike();
-              run.Append(strike);
+              runPro.Append(strike);
           }
 
           //The color values must be given in hex
@@ -248,10 +248,10 @@ namespace WordExport.CreateWordDocument
           // affects the pattern, which is unused.
           Shading backColor = new Shading() {Val=ShadingPatternValues.Clear, Color="auto", Fill=style.BackColor.ToInt32().ToString("X6") };
           
-          run.Append(foreColor);
-          run.Append(backColor);
+          runPro.Append(foreColor);
+          runPro.Append(backColor);
 
-          return run;
+          return runPro;
       }
 
 
