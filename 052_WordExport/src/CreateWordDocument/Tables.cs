@@ -33,25 +33,25 @@ namespace WordExport.CreateWordDocument
 
             long marginHeight;
             long tblCeLWidth;
-            int HyperLw;
+            int valueWidth;
 
 
             // The margin rows are 80 twips high.
             marginHeight = 80;
             tblCeLWidth = 2369;
 
-            // HyperLw is the width of the value column. With a PDF link the value cell shrinks to
+            // valueWidth is the width of the value column. With a PDF link the value cell shrinks to
             // 3683 so that it plus the 3116 link cell gives 6799, close to the 6939 used without a
             // link. Change 3683 and 3116 together.
-            HyperLw = 6939;
+            valueWidth = 6939;
 
             if (Options.Word.PDFLink)
             {
-                HyperLw = 3683;
+                valueWidth = 3683;
             }
             else
             {
-                HyperLw = 6939;
+                valueWidth = 6939;
             }
 
             string[] appls = null;
@@ -70,7 +70,7 @@ namespace WordExport.CreateWordDocument
                     table.Append(
                         new Word.TableRow( /* Link instead of two cells for doc no */
                             TblCell(WordStrings.PubNoDate, tblCeLWidth, true, true),
-                            TblCell(dsRead.CCDocNoKD + " (" + dsRead.Published.ToShortDateString() + ") ", HyperLw),
+                            TblCell(dsRead.CCDocNoKD + " (" + dsRead.Published.ToShortDateString() + ") ", valueWidth),
                             TblCellLink("", 3116, mdp, pdfLink, id, dsRead.CC, dsRead.No, dsRead.KD)
                             )
                         );
@@ -80,7 +80,7 @@ namespace WordExport.CreateWordDocument
                     table.Append(
                         new Word.TableRow(
                             TblCell(WordStrings.PubNoDate, tblCeLWidth, true),
-                            TblCell(dsRead.CCDocNoKD + " (" + dsRead.Published.ToShortDateString() + ")", HyperLw)
+                            TblCell(dsRead.CCDocNoKD + " (" + dsRead.Published.ToShortDateString() + ")", valueWidth)
                             )
                         );
                 }
@@ -91,7 +91,7 @@ namespace WordExport.CreateWordDocument
                 table.Append(
                     new Word.TableRow(
                         TblCell(WordStrings.AppNoDate, tblCeLWidth, true),
-                        TblCell(dsRead.ApplicationNo + " (" + dsRead.Filed.ToShortDateString() + ")", HyperLw)
+                        TblCell(dsRead.ApplicationNo + " (" + dsRead.Filed.ToShortDateString() + ")", valueWidth)
                         )
                     );
             }
@@ -100,7 +100,7 @@ namespace WordExport.CreateWordDocument
                 table.Append(
                         new Word.TableRow(
                             TblCell(WordStrings.PrioNoDate, tblCeLWidth, true),
-                            TblCell(dsRead.PrioNo + " (" + dsRead.PrioDate.ToShortDateString() + ")", HyperLw)
+                            TblCell(dsRead.PrioNo + " (" + dsRead.PrioDate.ToShortDateString() + ")", valueWidth)
                             )
                         );
             }
@@ -112,7 +112,7 @@ namespace WordExport.CreateWordDocument
                 table.Append(
                         new Word.TableRow( 
                             TblCell(WordStrings.LegalStatus, tblCeLWidth, true),
-                            TblCell(dsRead.LegalStatus, HyperLw)
+                            TblCell(dsRead.LegalStatus, valueWidth)
                             )
                         );
                 // "-" marks a document with no opposition date, and then the row is left out.
@@ -121,7 +121,7 @@ namespace WordExport.CreateWordDocument
                     table.Append(
                         new Word.TableRow( 
                             TblCell(WordStrings.OppositionDate, tblCeLWidth, true),
-                            TblCell(dsRead.OppositionDate, HyperLw)
+                            TblCell(dsRead.OppositionDate, valueWidth)
                             )
                         );
                 }
@@ -147,7 +147,7 @@ namespace WordExport.CreateWordDocument
                         table.Append(
                             new Word.TableRow( 
                                 TblCell(plural, tblCeLWidth, true),
-                                TblCell(appl, HyperLw)
+                                TblCell(appl, valueWidth)
                                 )
                             );
                     }
@@ -156,7 +156,7 @@ namespace WordExport.CreateWordDocument
                         table.Append(
                             new Word.TableRow( 
                                 TblCell(header, tblCeLWidth, true),
-                                TblCell(appl, HyperLw)
+                                TblCell(appl, valueWidth)
                             )
                         );
                     }
@@ -170,7 +170,7 @@ namespace WordExport.CreateWordDocument
                     table.Append(
                         new Word.TableRow( 
                             TblCell(WordStrings.Applicant, tblCeLWidth, true),
-                            TblCell("-", HyperLw)
+                            TblCell("-", valueWidth)
                         )
                     );
             }
@@ -193,7 +193,7 @@ namespace WordExport.CreateWordDocument
                         table.Append(
                             new Word.TableRow( 
                                 TblCell(sPlural, tblCeLWidth, true),
-                                TblCell(inventor, HyperLw)
+                                TblCell(inventor, valueWidth)
                                 )
                             );
                     }
@@ -202,7 +202,7 @@ namespace WordExport.CreateWordDocument
                         table.Append(
                             new Word.TableRow( 
                                 TblCell(sHeader, tblCeLWidth, true),
-                                TblCell(inventor, HyperLw)
+                                TblCell(inventor, valueWidth)
                             )
                         );
                     }
@@ -214,7 +214,7 @@ namespace WordExport.CreateWordDocument
                     table.Append(
                         new Word.TableRow( 
                             TblCell(WordStrings.Inventor, tblCeLWidth, true),
-                            TblCell("-", HyperLw)
+                            TblCell("-", valueWidth)
                         )
                     );
                 }
@@ -305,7 +305,7 @@ namespace WordExport.CreateWordDocument
                     table.Append(
                             new Word.TableRow(
                                 TblCell(WordStrings.IPC, tblCeLWidth, true),
-                                IPCCPCTableCell(para_IPC, HyperLw)
+                                IPCCPCTableCell(para_IPC, valueWidth)
                             )
                         );
                 }
@@ -315,7 +315,7 @@ namespace WordExport.CreateWordDocument
                     table.Append(
                             new Word.TableRow(
                                 TblCell(WordStrings.CPC, tblCeLWidth, true),   
-                                IPCCPCTableCell(para_CPC, HyperLw)
+                                IPCCPCTableCell(para_CPC, valueWidth)
                             )
                         );
                 }
