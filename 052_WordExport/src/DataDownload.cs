@@ -978,58 +978,58 @@ namespace WordExport
         {
             try
             {
-                DownloadParameter tmpDp = 0;
-                tmpDp |= DownloadParameter.Title;
-                tmpDp |= DownloadParameter.Translation;
-                tmpDp |= DownloadParameter.Biblio;
+                DownloadParameter fieldMask = 0;
+                fieldMask |= DownloadParameter.Title;
+                fieldMask |= DownloadParameter.Translation;
+                fieldMask |= DownloadParameter.Biblio;
                 if (Options.Word.exportFields.Length  > 0)
                 {
-                    tmpDp |= DownloadParameter.AddFldVal;
+                    fieldMask |= DownloadParameter.AddFldVal;
                 }
-                tmpDp |= DownloadParameter.Family;
+                fieldMask |= DownloadParameter.Family;
 
                 // Abstract and claim are requested together when either one is exported.
                 if (Options.Word.ExportAbstract | Options.Word.ExportClaims)
                 {
-                    tmpDp |= DownloadParameter.Abstract;
-                    tmpDp |= DownloadParameter.Claims;
+                    fieldMask |= DownloadParameter.Abstract;
+                    fieldMask |= DownloadParameter.Claims;
                 }
                 if (Options.Word.ExportDescription)
                 {
-                    tmpDp |= DownloadParameter.Description;
+                    fieldMask |= DownloadParameter.Description;
                 }
                 if (Options.Word.ExportFigures | Options.Word.ExportImage)
                 {
-                    tmpDp |= DownloadParameter.Image;
+                    fieldMask |= DownloadParameter.Image;
                 }
                 if (Options.Word.ExportApplicants)
                 {
-                    tmpDp |= DownloadParameter.Applicant;
+                    fieldMask |= DownloadParameter.Applicant;
                 }
                 if (Options.Word.ExportInventors)
                 {
-                    tmpDp |= DownloadParameter.Inventor;
+                    fieldMask |= DownloadParameter.Inventor;
                 }
                 if (Options.Word.ExportCorporateAbstract)
                 {
-                    tmpDp |= DownloadParameter.Comment;
+                    fieldMask |= DownloadParameter.Comment;
                 }
                 if (Options.Word.ExportDocumentComment)
                 {
-                    tmpDp |= DownloadParameter.DocCmtStat;
+                    fieldMask |= DownloadParameter.DocCmtStat;
                 }
                 if (Options.Word.ExportSegment)
                 {
-                    tmpDp |= DownloadParameter.Segment;
+                    fieldMask |= DownloadParameter.Segment;
                 }
                 if (Options.Word.ExportIpc || Options.Word.ExportCpc)
                 {
-                    tmpDp |= DownloadParameter.IPC;
+                    fieldMask |= DownloadParameter.IPC;
                 }
                 // Only ExportFigures turns on the full figure download in Next. ExportImage alone
                 // relies on the DocFigure value.
                 m_downloadImg = Options.Word.ExportFigures;
-                return tmpDp;
+                return fieldMask;
             }
             catch (Exception e)
             {
