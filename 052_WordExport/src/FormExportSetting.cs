@@ -735,42 +735,42 @@ namespace WordExport
         private void LoadOptFrmSvr()
         {
             ServerUserOptions sUsrOpt = new ServerUserOptions(m_usr.Id);
-            String m_OptArr = sUsrOpt.get_ValStr("NewWordExp_Opt");
+            String sOptStr = sUsrOpt.get_ValStr("NewWordExp_Opt");
             // The saved string holds one '0'/'1' character per setting: indexes 0 to 20 for the
             // fixed check boxes and template flags, then one per ddbFlags entry from index 21 on.
             // A string shorter than 21 plus the entry count is ignored, and the designer defaults
             // stay. With 5 status entries it must hold at least 26 characters.
-            if (m_OptArr.Length < 21+ddbFlags.Items.Count)
+            if (sOptStr.Length < 21+ddbFlags.Items.Count)
             {
                 return;
             }
 
             //load CheckBoxes value 
-            chkTitle.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[0])));
+            chkTitle.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[0])));
             // Each character goes through Convert.ToInt32, so "0" gives false and any other digit
             // gives true. A non-digit throws FormatException.
-            chkAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[1])));
-            chkImage.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[2])));
-            chkApp.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[3])));
-            chkInv.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[4])));
-            chkLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[5])));
-            chkIPC.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[6])));
-            chkPatFam.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[7])));
-            chkDocNoLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[8])));
-            chkCorpAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[9])));
-            chkClaims.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[10])));
-            chkDescription.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[11])));
-            chkFigures.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[12])));
-            chkDocCmt.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[13])));
-            chkDirectory.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[14])));
-            chkEnableHighlighting.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[15])));
-            chkCpc.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[16])));
-            chkPdfLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[17])));
+            chkAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[1])));
+            chkImage.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[2])));
+            chkApp.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[3])));
+            chkInv.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[4])));
+            chkLegalStat.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[5])));
+            chkIPC.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[6])));
+            chkPatFam.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[7])));
+            chkDocNoLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[8])));
+            chkCorpAbst.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[9])));
+            chkClaims.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[10])));
+            chkDescription.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[11])));
+            chkFigures.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[12])));
+            chkDocCmt.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[13])));
+            chkDirectory.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[14])));
+            chkEnableHighlighting.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[15])));
+            chkCpc.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[16])));
+            chkPdfLink.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[17])));
             // Indexes 18 to 20 go straight into Options.Word rather than onto a control.
             // btnTemplate_Click later shows them in the template dialog.
-            Options.Word.CreateDirectory = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[18])));
-            Options.Word.CreateHeader = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[19])));
-            Options.Word.CreateFooter = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[20])));
+            Options.Word.CreateDirectory = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[18])));
+            Options.Word.CreateHeader = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[19])));
+            Options.Word.CreateFooter = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[20])));
             // i starts at 1, so the first ddbFlags entry reads index 21. That is why this method
             // must run after FormExportSetting_Load has filled ddbFlags: the item count decides
             // both the length check and the indexes.
@@ -778,7 +778,7 @@ namespace WordExport
             foreach (ToolStripMenuItem mi in ddbFlags.Items)
             {
 
-                mi.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(m_OptArr[20 + i])));
+                mi.Checked = Convert.ToBoolean(Convert.ToInt32(Convert.ToString(sOptStr[20 + i])));
                 i = (Int16)(i + 1);
             }
             // NumericUpDown throws if the stored number lies outside 0..65000, the range set in
@@ -791,7 +791,7 @@ namespace WordExport
         private void SveOptToSvr()
         {
             ServerUserOptions sUsrOpt = new ServerUserOptions(m_usr.Id);
-            String m_OptArr = null;
+            String sOptStr = null;
             string sCmtStr = "";
             foreach (ToolStripMenuItem mi in ddbFlags.Items)
             {
@@ -800,8 +800,8 @@ namespace WordExport
             // The order of this concatenation must match the indexes in LoadOptFrmSvr exactly. The
             // flag characters come last, in ddbFlags order. With 3 status entries the string is 21
             // + 3 = 24 characters long.
-            m_OptArr = Convert.ToInt32(chkTitle.Checked).ToString() + Convert.ToInt32(chkAbst.Checked).ToString() + Convert.ToInt32(chkImage.Checked).ToString() + Convert.ToInt32(chkApp.Checked).ToString() + Convert.ToInt32(chkInv.Checked).ToString() + Convert.ToInt32(chkLegalStat.Checked).ToString() + Convert.ToInt32(chkIPC.Checked).ToString() + Convert.ToInt32(chkPatFam.Checked).ToString() + Convert.ToInt32(chkDocNoLink.Checked).ToString() + Convert.ToInt32(chkCorpAbst.Checked).ToString() + Convert.ToInt32(chkClaims.Checked).ToString() + Convert.ToInt32(chkDescription.Checked).ToString() + Convert.ToInt32(chkFigures.Checked).ToString() + Convert.ToInt32(chkDocCmt.Checked).ToString() + Convert.ToInt32(chkDirectory.Checked).ToString() + Convert.ToInt32(chkEnableHighlighting.Checked).ToString() + Convert.ToInt32(chkCpc.Checked).ToString() + Convert.ToInt32(chkPdfLink.Checked).ToString() + Convert.ToInt32(Options.Word.CreateDirectory).ToString() + Convert.ToInt32(Options.Word.CreateHeader).ToString() + Convert.ToInt32(Options.Word.CreateFooter).ToString() + sCmtStr;; ;
-            sUsrOpt.set_ValStr("NewWordExp_Opt",m_OptArr);
+            sOptStr = Convert.ToInt32(chkTitle.Checked).ToString() + Convert.ToInt32(chkAbst.Checked).ToString() + Convert.ToInt32(chkImage.Checked).ToString() + Convert.ToInt32(chkApp.Checked).ToString() + Convert.ToInt32(chkInv.Checked).ToString() + Convert.ToInt32(chkLegalStat.Checked).ToString() + Convert.ToInt32(chkIPC.Checked).ToString() + Convert.ToInt32(chkPatFam.Checked).ToString() + Convert.ToInt32(chkDocNoLink.Checked).ToString() + Convert.ToInt32(chkCorpAbst.Checked).ToString() + Convert.ToInt32(chkClaims.Checked).ToString() + Convert.ToInt32(chkDescription.Checked).ToString() + Convert.ToInt32(chkFigures.Checked).ToString() + Convert.ToInt32(chkDocCmt.Checked).ToString() + Convert.ToInt32(chkDirectory.Checked).ToString() + Convert.ToInt32(chkEnableHighlighting.Checked).ToString() + Convert.ToInt32(chkCpc.Checked).ToString() + Convert.ToInt32(chkPdfLink.Checked).ToString() + Convert.ToInt32(Options.Word.CreateDirectory).ToString() + Convert.ToInt32(Options.Word.CreateHeader).ToString() + Convert.ToInt32(Options.Word.CreateFooter).ToString() + sCmtStr;; ;
+            sUsrOpt.set_ValStr("NewWordExp_Opt",sOptStr);
             sUsrOpt.set_ValNum("NewWordExp_OptFamCnt",Convert.ToInt32(nudMaxPatfamCnt.Value));
             sUsrOpt.set_ValStr("NewWordExp_Footer", txtExportTitleInfo.Text);
             sUsrOpt.set_ValStr("NewWordExp_TemplatePath",Options.Word.TemplatePath);
