@@ -61,12 +61,12 @@ namespace WordExport.CreateWordDocument
 
             // Only the first entry opens the TOC field, so the begin, code and separate characters
             // appear exactly once before all hyperlinks.
-            bool level = true;
+            bool firstEntry = true;
 
             foreach (var dirEntryRowData in patentTitle)
             {
-                m_contentBlock.Append(SetDirecoriesEntries(dirEntryRowData, level));
-                level = false;
+                m_contentBlock.Append(SetDirecoriesEntries(dirEntryRowData, firstEntry));
+                firstEntry = false;
             }
 
             // Closes the field opened by the first entry; with an empty list no begin was written,
@@ -80,11 +80,11 @@ namespace WordExport.CreateWordDocument
             return m_body;
         }
 
-        private Paragraph SetDirecoriesEntries(string title, bool level)
+        private Paragraph SetDirecoriesEntries(string title, bool firstEntry)
         {
             var lstPara = new Paragraph(DirectoryProps());
 
-            if (level)
+            if (firstEntry)
             {
                 //<Field Directory>
                 var m_run = new Run(
