@@ -177,12 +177,10 @@ namespace WordExport.CreateWordDocument
             // Font size is in half-points, so "18" means 9 pt.
             FontSize fontSize = new FontSize() { Val = "18" };
 
-            RunProperties runPara = new RunProperties(
+            return new RunProperties(
                                 fontSize
                                 , runFonts
             );
-
-            return runPara;
         }
     }
 }
