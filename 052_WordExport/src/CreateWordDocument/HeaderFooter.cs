@@ -64,11 +64,11 @@ namespace WordExport.CreateWordDocument
 
         public SectionProperties SectionHeaderFooter(string txtHead, string txtFoot, MainDocumentPart mdp)
         {
-            SectionProperties sectPrOld = new SectionProperties() { RsidR = "00977549" };
+            SectionProperties sectPrA4 = new SectionProperties() { RsidR = "00977549" };
             // Sizes are in twentieths of a point: 11906 / 1440 * 25.4 is about 210 mm and 16838
             // gives about 297 mm, i.e. A4 portrait.
             PageSize pageSize1 = new PageSize() { Width = (UInt32Value)11906U, Height = (UInt32Value)16838U };
-            sectPrOld.Append(pageSize1);
+            sectPrA4.Append(pageSize1);
             SectionProperties sectPr;
 
 
@@ -81,7 +81,7 @@ namespace WordExport.CreateWordDocument
                 sectProbsSame = false;
             }
             else
-                sectPr = sectPrOld;
+                sectPr = sectPrA4;
 
             // Without a template path a header is always created, even when the header option is
             // off.
