@@ -1335,17 +1335,17 @@ namespace InAdmin
         {
             try
             {
-                long tmpSgtId = (long)iSgtId;
+                long sgtId = (long)iSgtId;
                 foreach (DataGridViewRow R in usrLst.Rows)
                 {
-                    Segment s = Segment.GetSegmentById(tmpSgtId);
+                    Segment s = Segment.GetSegmentById(sgtId);
                     long usrId = Convert.ToInt32(R.Cells[6].Value);
                     Person P = Person.GetPersonById(usrId);
                     long Pms = 0;
                     long viewer = 0;
                     foreach (Group G in P.groups)
                     {
-                        Permission p = Permission.GetPermissionBySegAndGrp(tmpSgtId, G.id);
+                        Permission p = Permission.GetPermissionBySegAndGrp(sgtId, G.id);
                         p.LoadInheritedPermissions();
                         if (p.perm > Pms)
                         {
