@@ -111,16 +111,16 @@ namespace InAdmin
         /// recurses.
         /// </summary>
         public static TreeNode AddSegmentToTreeView(
-            Segment sgt, TreeNode topNde, TreeView treeCtrl)
+            Segment sgt, TreeNode parNde, TreeView treeCtrl)
         {
             if(sgt == null)
                 return null;
 
             TreeNode curNde;
-            if(topNde == null)
+            if(parNde == null)
                 curNde = treeCtrl.Nodes.Add(sgt.id.ToString(), sgt.ToString());
             else
-                curNde = topNde.Nodes.Add(sgt.id.ToString(), sgt.ToString());
+                curNde = parNde.Nodes.Add(sgt.id.ToString(), sgt.ToString());
 
             ArrayList childSgts = sgt.GetChildSgt();
             childSgts.Sort();
