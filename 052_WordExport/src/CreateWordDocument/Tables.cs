@@ -671,7 +671,7 @@ namespace WordExport.CreateWordDocument
         private Word.TableProperties TableProps()
         {
             Word.TableProperties tblProps = new Word.TableProperties();
-            Word.TablePositionProperties tblStyle = new Word.TablePositionProperties()
+            Word.TablePositionProperties tblPos = new Word.TablePositionProperties()
             {
                 LeftFromText = 141,
                 RightFromText = 141,
@@ -681,7 +681,7 @@ namespace WordExport.CreateWordDocument
             Word.TableOverlap tblOverlap = new Word.TableOverlap() { Val = Word.TableOverlapValues.Never };
 
             tblProps.Append(tblOverlap);
-            tblProps.Append(tblStyle);
+            tblProps.Append(tblPos);
             
             return tblProps;
         }
