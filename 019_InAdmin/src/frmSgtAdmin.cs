@@ -71,8 +71,7 @@ namespace InAdmin
         {
             MyXml x = new MyXml();
             // Laden der users
-            string s = SvrComm.GetInfo(SvrComm.RequestType.pms);
-            x.SetSource(s);
+            x.SetSource(SvrComm.GetInfo(SvrComm.RequestType.pms));
             x.SetTable("usr");
             while (!x.EOF)
             {
@@ -143,8 +142,7 @@ namespace InAdmin
         {
             MyXml x = new MyXml();
             // Laden der Segmente
-            string s = SvrComm.GetInfo(SvrComm.RequestType.tree);
-            x.SetSource(s);
+            x.SetSource(SvrComm.GetInfo(SvrComm.RequestType.tree));
             x.SetTable("sgt");
             while (!x.EOF)
             {
