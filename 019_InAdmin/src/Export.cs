@@ -82,8 +82,6 @@ namespace InAdmin
                 
                     if(expType < 3)
                     {
-                        int lev = 0;
-
                         // A kind that is not exported cannot be inherited, and with users hidden
                         // groups are forced on, so each line names something.
                         inheritAdmin &= exportAdmin;
@@ -104,7 +102,7 @@ namespace InAdmin
                                 expCsvQuot+"Permission"+expCsvQuot+expCsvSep+"\n");
                         }
 			
-                        RecursiveTextExport(sgt, lev);
+                        RecursiveTextExport(sgt, 0);
                     }
                     else
                     {
