@@ -119,10 +119,10 @@ namespace InAdmin
             if (toStr.Contains("%MEMBER%"))
             {
                 ArrayList prsn = GetMember();
-                String member = " ";
+                String memberTxt = " ";
                 foreach(Person prs in prsn)
-                    member += prs.ToString()+" ";
-                toStr = toStr.Replace("%MEMBER%", member);
+                    memberTxt += prs.ToString()+" ";
+                toStr = toStr.Replace("%MEMBER%", memberTxt);
             }
 
             if (toStr.Contains("%MEMBERCNT%"))
