@@ -244,18 +244,18 @@ namespace WordExport.CreateWordDocument
             // major font, Accent1 shade and 16 pt. Runs can take the heading look without the
             // heading's paragraph properties.
             Style s = new Style() { Type = StyleValues.Character, StyleId = "berschrift1Zchn", CustomStyle = true };
-            StyleRunProperties styles = new StyleRunProperties();
+            StyleRunProperties styleRunProperties = new StyleRunProperties();
             RunFonts runFonts = new RunFonts() { AsciiTheme = ThemeFontValues.MajorHighAnsi, HighAnsiTheme = ThemeFontValues.MajorHighAnsi, EastAsiaTheme = ThemeFontValues.MajorEastAsia, ComplexScriptTheme = ThemeFontValues.MajorBidi };
             Color color = new Color() { Val = "2E74B5", ThemeColor = ThemeColorValues.Accent1, ThemeShade = "BF" };
             FontSize fontSize = new FontSize() { Val = "32" };
             FontSizeComplexScript fontSizeComplexScript = new FontSizeComplexScript() { Val = "32" };
-            styles.Append(runFonts);
-            styles.Append(color);
-            styles.Append(fontSize);
-            styles.Append(fontSizeComplexScript);
+            styleRunProperties.Append(runFonts);
+            styleRunProperties.Append(color);
+            styleRunProperties.Append(fontSize);
+            styleRunProperties.Append(fontSizeComplexScript);
 
 
-            s.Append(styles);
+            s.Append(styleRunProperties);
             return s;
         }
     }
