@@ -65,7 +65,7 @@ namespace WordExport.CreateWordDocument
 
 
               //markierter code wird zeichenweise aufgerufen//
-              int section = 1; //zum abgleich letztes element in der teilliste
+              int nextIdx = 1; //zum abgleich letztes element in der teilliste
               if (Options.Word.TemplatePath == "")
               {
                      // This run holds the text before the first section. When the first section
@@ -98,10 +98,10 @@ namespace WordExport.CreateWordDocument
                       );
 
 
-                  // section is one ahead of sec, so sections[section] is the next section.
+                  // nextIdx is one ahead of sec, so sections[nextIdx] is the next section.
                   // Example: with 3 sections, gaps are written after the first and second, and the
                   // tail after the third.
-                  if (section < sections.Count()) //wird für jedes element bis zum vorletzten einmal aufgerufen
+                  if (nextIdx < sections.Count()) //wird für jedes element bis zum vorletzten einmal aufgerufen
                   {
                       //kommandos zum formatieren zwischen den stilen//
                       if (Options.Word.TemplatePath == "")
@@ -112,7 +112,7 @@ namespace WordExport.CreateWordDocument
                           para.Append(
                               new Run(
                               (runProps()),
-                              new Text(txt.Substring(sec.End, sections[section].Start - sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
+                              new Text(txt.Substring(sec.End, sections[nextIdx].Start - sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
                               );
 
                       }
@@ -120,11 +120,11 @@ namespace WordExport.CreateWordDocument
                       {
                           para.Append(
                               new Run(
-                              new Text(txt.Substring(sec.End, sections[section].Start - sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
+                              new Text(txt.Substring(sec.End, sections[nextIdx].Start - sec.End)) { Space = SpaceProcessingModeValues.Preserve }) //funktioniert!
                               );
 
                       }
-                      section++; //wenn kommando durchlaufen und Text formatiert wurde
+                      nextIdx++; //wenn kommando durchlaufen und Text formatiert wurde
                   }
                   else //wird für das letzte element aufgerufen
                   {
