@@ -52,8 +52,7 @@ namespace WPFControls
                 if (e.NewValue == selectedItem)
                 {
                     this.Focus();
-                    RoutedEventArgs args = new RoutedEventArgs(SelectionCancelledEvent);
-                    this.RaiseEvent(args);
+                    this.RaiseEvent(new RoutedEventArgs(SelectionCancelledEvent));
                 }
                 else
                 {
