@@ -189,12 +189,9 @@ namespace RtfHighlighter
               oFormat = getRandomFormat();
             }
 
-            bool bold = oFormat.bBold;
-            System.Drawing.Color fc = oFormat.oForeColor; 
-            System.Drawing.Color bc = oFormat.oBackColor;
             // A new term is returned so the hit list and term text are never attached to the
             // shared preset entry.
-            return new GenericHighlightTerm(term, bold, fc, bc);
+            return new GenericHighlightTerm(term, oFormat.bBold, oFormat.oForeColor, oFormat.oBackColor);
         }
 
         // return a formatting with randomly chosen colors,
