@@ -153,10 +153,9 @@ namespace BrisaTor
 
     public long getIntValue(string sAtbName)
     {
-      string sVal = getValue(sAtbName);
       long lVal = 0;
       // A value that does not parse gives 0.
-      Int64.TryParse(sVal, out lVal);
+      Int64.TryParse(getValue(sAtbName), out lVal);
       return lVal;
     }
 
