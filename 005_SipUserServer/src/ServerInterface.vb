@@ -120,9 +120,9 @@ Public Class ServerInterface
             m_BadRequests += 1
             xmlStr = "This was a bad request! Probably you try to attack the UserServer! Your Ip-Address is: " + (ipaddress) + ". The Administrator will be informed!!"
             Return -1005
-        Else ' if user id provided in xml - check if equals userid provided deduced from sessionstr (to check who sends the request)
+        Else ' if user id provided in xml - check if every one equals userid provided deduced from sessionstr (to check who sends the request)
             If xmlStr.ToLower.Contains("usrid") Then
-                If Not xmlStr.ToLower.Contains("<usrid>" & CStr(userid) & "</usrid>") Then
+                If Not xmlStr.ToLower.Contains("<usrid>" & CStr(userid) & "</usrid>") OrElse xmlStr.ToLower.Replace("<usrid>" & CStr(userid) & "</usrid>", "").Contains("<usrid") Then
                     Glob.Log("Bad Request (XML UsrId and Session UsrId do not match)! Ip-Address: " + ipaddress)
                     m_BadRequests += 1
                     xmlStr = "This was a bad request! Probably you try to attack the UserServer! Your Ip-Address is: " + (ipaddress) + ". The Administrator will be informed!"

@@ -214,6 +214,14 @@ Public Class UserServerTests
     End Sub
 
     <Fact>
+    Public Sub K_RequestNamingAnotherUserBesideTheCaller_IsRefused()
+        Dim x As Manager = Request("info", "action", 9, "usrid", 99, "docId", 101)
+        AddTable(x, "caller", "usrid", fx.User.Id)
+        Dim answer As String = ""
+        Assert.Equal(-1005, fx.Send(127, x.Source, answer))
+    End Sub
+
+    <Fact>
     Public Sub Z_Stop_ClosesTheService()
         fx.Service.Close()
 
