@@ -6,7 +6,7 @@ Imports System.ServiceModel
 Public Class ServerInterface
     Implements IServerInterface
 
-    Private Shared m_BadRequests As Int64 = 0
+    Private Shared m_BadRequests As New System.Collections.Concurrent.ConcurrentDictionary(Of String, Int64) ' bad requests per ip address
 
     Public Function SendSvrObjMessage(ByVal typStr As String, ByRef xmlStr As String, ByVal procNo As Int64, ByRef retCode As Int64, ByVal snId As Int32, Optional ByVal svrAdrIn As String = "") As Integer
         ' request network info udpates / patent info updates
@@ -94,10 +94,10 @@ Public Class ServerInterface
     ' Here, the client sends his publickey and the server encrypts the answer with that key
     ' EncryptByKey and DecryptByKey are used for the whole process here, by doing so I can be shure that only the possessor of the private key can encrypt/decrypt the messages
     ' Each Request has to contain a userid of the sender. This is checked, moreover we check if sessionStr matches this userid. 
-    ' Furthermore wrong requests are counted and filtered, therefore no Brute-force attack to find valid userids is possible
+    ' Furthermore wrong requests are counted per ip address and filtered, therefore no Brute-force attack to find valid userids is possible
     Public Function SyncEncRequestUserServer(ByVal typStr As String, ByRef xmlStr As String, ByVal procNo As Int64, ByRef retCode As Int64, ByVal pubKeyClient As String, ByVal sessionStr As String) As Integer Implements IServerInterface.SyncEncRequestUserServer
 
-        If m_BadRequests >= 10 Then
+        If m_BadRequests.GetOrAdd(GetIpAddress(), 0) >= 10 Then
             Glob.Log("Too many bad requests")
             Return -1006 ' too many bad request hide server from "lost" brute force attacker (this only to save Cpu-Power)
         End If
@@ -117,14 +117,14 @@ Public Class ServerInterface
 
         If userid = 0 Then ' check if provided session matches userid
             Glob.Log("Bad Request (Wrong Session)! Ip-Address: " + ipaddress)
-            m_BadRequests += 1
+            m_BadRequests.AddOrUpdate(ipaddress, 1, Function(ip, n) n + 1)
             xmlStr = "This was a bad request! Probably you try to attack the UserServer! Your Ip-Address is: " + (ipaddress) + ". The Administrator will be informed!!"
             Return -1005
         Else ' if user id provided in xml - check if every one equals userid provided deduced from sessionstr (to check who sends the request)
             If xmlStr.ToLower.Contains("usrid") Then
                 If Not xmlStr.ToLower.Contains("<usrid>" & CStr(userid) & "</usrid>") OrElse xmlStr.ToLower.Replace("<usrid>" & CStr(userid) & "</usrid>", "").Contains("<usrid") Then
                     Glob.Log("Bad Request (XML UsrId and Session UsrId do not match)! Ip-Address: " + ipaddress)
-                    m_BadRequests += 1
+                    m_BadRequests.AddOrUpdate(ipaddress, 1, Function(ip, n) n + 1)
                     xmlStr = "This was a bad request! Probably you try to attack the UserServer! Your Ip-Address is: " + (ipaddress) + ". The Administrator will be informed!"
                     Return -1005
                 End If

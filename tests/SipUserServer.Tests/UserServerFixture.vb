@@ -72,12 +72,12 @@ Public Class UserServerFixture
     ''' does, sends it with the tester's session (or the one given), and unpacks the answer with
     ''' the client's key.
     ''' </summary>
-    Public Function Send(ByVal procNo As Long, ByVal xml As String, ByRef answer As String, Optional ByVal sessnStr As String = Nothing) As Integer
+    Public Function Send(ByVal procNo As Long, ByVal xml As String, ByRef answer As String, Optional ByVal sessnStr As String = Nothing, Optional ByVal channel As SipUserServer.IServerInterface = Nothing) As Integer
         Dim crypt As New MsgCompClient.Cryption, tools As New MsgCompClient.Tools
         Dim xmlStr As String = crypt.EncryptByKey(tools.ComprssStrng(xml), ServerPubKey)
         Dim pubKey As String = crypt.EncryptByKey(tools.ComprssStrng(PubKeyClient), ServerPubKey)
         Dim retCode As Long = 0
-        Dim ret As Integer = Channel.SyncEncRequestUserServer("", xmlStr, procNo, retCode, pubKey, If(sessnStr, MsgCompClient.Session.snStr))
+        Dim ret As Integer = If(channel, Me.Channel).SyncEncRequestUserServer("", xmlStr, procNo, retCode, pubKey, If(sessnStr, MsgCompClient.Session.snStr))
         answer = If(ret > 0, tools.DecomprssStrng(crypt.DecryptByKey(xmlStr, PvtKeyClient)), xmlStr)
         Return ret
     End Function

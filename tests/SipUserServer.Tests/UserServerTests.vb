@@ -1,3 +1,4 @@
+Imports System.Net
 Imports System.Net.Sockets
 Imports IxsaLix.Data.XML
 
@@ -219,6 +220,25 @@ Public Class UserServerTests
         AddTable(x, "caller", "usrid", fx.User.Id)
         Dim answer As String = ""
         Assert.Equal(-1005, fx.Send(127, x.Source, answer))
+    End Sub
+
+    ''' <summary>
+    ''' Another client (from 127.0.0.2) keeps sending with an expired session; the tester, from
+    ''' 127.0.0.1, is still served.
+    ''' </summary>
+    <Fact>
+    Public Sub L_AnotherClientsBadRequests_DoNotLockOutTheTester()
+        ServicePointManager.FindServicePoint(New Uri("http://localhost:" & fx.Port)).BindIPEndPointDelegate = Function(sp, remote, retry) New IPEndPoint(IPAddress.Parse("127.0.0.2"), 0)
+        Dim other As SipUserServer.IServerInterface = New ServiceModel.ChannelFactory(Of SipUserServer.IServerInterface)(IxsaLix.WCF.Tools.GetHTTPBinding(),
+            New ServiceModel.EndpointAddress("http://localhost:" & fx.Port & "/MsgCompWCFSvc")).CreateChannel()
+        Dim answer As String = ""
+        For i As Integer = 1 To 10
+            Assert.Equal(-1005, fx.Send(127, Request("info", "action", 9, "usrid", fx.User.Id, "docId", 101).Source, answer, "expired", other))
+        Next
+        Assert.Contains("Ip-Address: 127.0.0.2", fx.LogText())
+
+        ' The tester's own request is still served (Send checks the result 1).
+        Send(127, Request("info", "action", 9, "usrid", fx.User.Id, "docId", 101))
     End Sub
 
     <Fact>
