@@ -40,12 +40,21 @@ Public Class ServerMemStat
 
         If syncIdList.Count > 0 Then
             Dim reqType As Integer = ServerObject.Type.SBOSetMemberStats
-            ' No ids are passed because the set request is built from syncIdList.
-            Dim xml As String = CreateXml(New Int64() {}, False)
+            Dim xml As String
+            Dim sentStats As New Dictionary(Of Int64, Int64)
+            ' The request is built under the lock that every change takes, and the values sent
+            ' are kept, so an id changed while the request is on its way stays queued.
+            SyncLock syncIdList
+                ' No ids are passed because the set request is built from syncIdList.
+                xml = CreateXml(New Int64() {}, False)
+                For Each memId As Int64 In syncIdList
+                    If Me.ContainsKey(memId) Then sentStats.Add(memId, MyBase.Item(memId))
+                Next
+            End SyncLock
             Dim outXml As String = ""
 
             If SimpleInterface.ExecuteProcessF(reqType, xml, outXml, reqId, False) Then
-                Me.ClearSyncList()
+                Me.ClearSyncList(sentStats)
             End If
         End If
     End Sub
@@ -59,14 +68,16 @@ Public Class ServerMemStat
     ''' server are. Otherwise it goes through Item and is queued.
     ''' </summary>
     Public Overloads Sub Add(ByVal memId As Int64, ByVal stat As Int64, ByVal onlyAdd As Boolean)
-        If onlyAdd Then
-            If ContainsKey(memId) Then
-                Me.Remove(memId)
+        SyncLock syncIdList
+            If onlyAdd Then
+                If ContainsKey(memId) Then
+                    Me.Remove(memId)
+                End If
+                MyBase.Add(memId, stat)
+            Else
+                Me.Item(memId) = stat
             End If
-            MyBase.Add(memId, stat)
-        Else
-            Me.Item(memId) = stat
-        End If
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -74,9 +85,11 @@ Public Class ServerMemStat
     ''' the id is queued by another change. Unknown ids are ignored without a download.
     ''' </summary>
     Public Sub Subtract(ByVal memId As Int64, ByVal stat As Int64)
-        If ContainsKey(memId) Then
-            MyBase.Item(memId) -= stat
-        End If
+        SyncLock syncIdList
+            If ContainsKey(memId) Then
+                MyBase.Item(memId) -= stat
+            End If
+        End SyncLock
     End Sub
 
     Public Overloads Sub Add(ByVal memIds() As Int64, ByVal stat As Int64)
@@ -88,27 +101,31 @@ Public Class ServerMemStat
 
     Default Public Overloads Property Item(ByVal memId As Int64) As Int64
         Get
-            ' Id 0 request will always return an empty comment
-            If memId = 0 Then
-                If Not MyBase.ContainsKey(memId) Then
-                    MyBase.Add(memId, 0)
+            SyncLock syncIdList
+                ' Id 0 request will always return an empty comment
+                If memId = 0 Then
+                    If Not MyBase.ContainsKey(memId) Then
+                        MyBase.Add(memId, 0)
+                    End If
                 End If
-            End If
 
-            If MyBase.ContainsKey(memId) Then
-                Return MyBase.Item(memId)
-            Else
-                Return GetValueFromServer(memId)
-            End If
+                If MyBase.ContainsKey(memId) Then
+                    Return MyBase.Item(memId)
+                Else
+                    Return GetValueFromServer(memId)
+                End If
+            End SyncLock
         End Get
         Set(ByVal value As Int64)
-            If MyBase.ContainsKey(memId) Then
-                MyBase.Item(memId) = value
-            Else
-                MyBase.Add(memId, value)
-            End If
+            SyncLock syncIdList
+                If MyBase.ContainsKey(memId) Then
+                    MyBase.Item(memId) = value
+                Else
+                    MyBase.Add(memId, value)
+                End If
 
-            Me.AddIdToSyncList(memId)
+                Me.AddIdToSyncList(memId)
+            End SyncLock
 
         End Set
     End Property
@@ -124,8 +141,14 @@ Public Class ServerMemStat
 
     End Sub
 
-    Private Sub ClearSyncList()
-        syncIdList.Clear()
+    ''' <summary>
+    ''' Ids whose sent value is still the current one leave the list, as do ids no longer in the
+    ''' dictionary (they are never sent).
+    ''' </summary>
+    Private Sub ClearSyncList(ByVal sentStats As Dictionary(Of Int64, Int64))
+        SyncLock syncIdList
+            syncIdList.RemoveAll(Function(m As Int64) Not Me.ContainsKey(m) OrElse (sentStats.ContainsKey(m) AndAlso sentStats(m) = Me.Item(m)))
+        End SyncLock
 
     End Sub
 
@@ -149,13 +172,15 @@ Public Class ServerMemStat
         Dim outXml As String
         outXml = SimpleInterface.GetServerResponse(ServerObject.Type.InAdditionalField, reqXml)
 
-        AddFromXml(outXml)
-        For Each itm As Int64 In memIds
-            If Not Me.ContainsKey(itm) Then
-                ' Ids missing from the response are cached as 0, so they are not requested again.
-                MyBase.Add(itm, 0)
-            End If
-        Next
+        SyncLock syncIdList
+            AddFromXml(outXml)
+            For Each itm As Int64 In memIds
+                If Not Me.ContainsKey(itm) Then
+                    ' Ids missing from the response are cached as 0, so they are not requested again.
+                    MyBase.Add(itm, 0)
+                End If
+            Next
+        End SyncLock
     End Sub
 
     Private Sub AddFromXml(ByVal inXml As String)

@@ -17,19 +17,25 @@ Public Class SipServerCommTests
 
     ''' <summary>
     ''' An intern server for the tests: answers every request with its own XML and keeps the
-    ''' number, or fails when asked to.
+    ''' number and the request, or fails when asked to; given Hold, it waits for it before it answers.
     ''' </summary>
     Private Class InternServer
         Implements IMessageComp
 
         Public LastProcNo As Integer = -1
+        Public LastXML As String = ""
         Public Fail As Boolean = False
+        Public Hold As Threading.ManualResetEvent = Nothing
+        Public ReadOnly Entered As New Threading.ManualResetEvent(False)
 
         Public Property UserId As Integer Implements IMessageComp.UserId
 
         Public Function ExecuteProcess(ByVal procNo As Integer, ByVal inXML As String) As MessageCompResponse Implements IMessageComp.ExecuteProcess
             If Fail Then Throw New InvalidOperationException("intern server failed")
             LastProcNo = procNo
+            LastXML = inXML
+            Entered.Set()
+            If Hold IsNot Nothing Then Hold.WaitOne()
             Return New MessageCompResponse With {.ReturnStr = "<intern/>"}
         End Function
     End Class
@@ -81,6 +87,36 @@ Public Class SipServerCommTests
         Assert.Equal("secret", usr.PW)
         ' The key exchange has taken place: the client keeps the server's public key.
         Assert.NotEqual("", New MsgCompClient.MySettings().LoadPubKeySvr())
+    End Sub
+
+    ''' <summary>
+    ''' A status set while the upload of the earlier ones is on its way stays queued and goes with
+    ''' the next upload.
+    ''' </summary>
+    <Fact>
+    Public Sub MemStat_SetDuringAnUpload_GoesWithTheNextOne()
+        Dim intern As New InternServer With {.Hold = New Threading.ManualResetEvent(False)}
+        SimpleInterface.SetInternServerObject(intern)
+        SimpleInterface.SetInternServerServices(New Integer() {ServerObject.Type.SBOSetMemberStats})
+        Try
+            Dim stat As New ServerMemStat(5)
+            stat.Add(101, 1)
+            Dim upload As New Threading.Thread(AddressOf stat.Upload)
+            upload.Start()
+            Assert.True(intern.Entered.WaitOne(10000))
+            stat.Add(102, 3)
+            intern.Hold.Set()
+            upload.Join()
+
+            intern.LastXML = ""
+            stat.Upload()
+            Dim req As New IxsaLix.Data.XML.Manager(intern.LastXML)
+            Assert.True(req.SetTable("statList"))
+            Assert.Equal(102L, CLng(req.ValNum("memid")))
+            Assert.Equal(3L, CLng(req.ValNum("stat")))
+        Finally
+            SimpleInterface.SetInternServerServices(New Integer() {})
+        End Try
     End Sub
 
     <Fact>
