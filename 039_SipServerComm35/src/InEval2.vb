@@ -131,7 +131,7 @@ Public Class InEval2
             Throw New InvalidOperationException("Description exceeds 4000 B")
         End If
 
-        Dim xml As IxsaLix.Data.XML.Manager = GetXml(102)
+        Dim xml As IxsaLix.Data.XML.Manager = GetXml(202)
 
         xml.AddField("rid")
         xml.AddField("evid")

@@ -119,6 +119,30 @@ Public Class SipServerCommTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A new rating value is sent with an action of its own, not with the one that creates an
+    ''' evaluation.
+    ''' </summary>
+    <Fact>
+    Public Sub EvalValue_IsCreatedWithItsOwnAction()
+        Dim intern As New InternServer
+        SimpleInterface.SetInternServerObject(intern)
+        SimpleInterface.SetInternServerServices(New Integer() {ServerObject.Type.InEvaluation2})
+        Try
+            Dim ev As New InEval2 With {.UserId = 5}
+            Assert.ThrowsAny(Of IndexOutOfRangeException)(Function() ev.CreateEval("rating", "", False))
+            Dim evalReq As New IxsaLix.Data.XML.Manager(intern.LastXML)
+            ev.CreateEvalvalue(7, "high", "")
+            Dim valueReq As New IxsaLix.Data.XML.Manager(intern.LastXML)
+
+            Assert.True(evalReq.SetTable("info"))
+            Assert.True(valueReq.SetTable("info"))
+            Assert.NotEqual(CLng(evalReq.ValNum("action")), CLng(valueReq.ValNum("action")))
+        Finally
+            SimpleInterface.SetInternServerServices(New Integer() {})
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Options_UserAndNetworkOptionsAreRead()
         Dim usr As IxsaLix.Types.User = ServerLogin.GetUserInfo("tester", "secret", 1)
