@@ -108,4 +108,25 @@ Public Class ControlTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SipRTFCell_PaintKeepsTheValueOfACopiedRow()
+        RunOnUiThread(
+            Sub()
+                Using frm As New Form With {.Width = 400, .Height = 300}
+                    Dim view As New SipExtendedView With {.Bounds = New Rectangle(5, 5, 380, 200)}
+                    view.Columns.Add(New SipRTFColumn With {.Name = "title", .Width = 300})
+                    frm.Controls.Add(view)
+                    Dim doc As New IxsaLix.Data.RTF.Document
+                    doc.Elements.Add(New IxsaLix.Data.RTF.Text("Brake disc", IxsaLix.Data.RTF.Color.Red, True))
+                    view.Rows.Add(1, New Object() {doc.RTF}, "")
+                    view.Rows.Add(2, CType(view.RowsOrg(0).Clone(), DataGridViewRow))
+                    frm.Show()
+                    frm.Refresh()
+                    Application.DoEvents()
+                    Assert.Equal("Brake disc", view.RowsOrg(0).Cells(0).Value)
+                    Assert.Equal("Brake disc", view.RowsOrg(1).Cells(0).Value)
+                End Using
+            End Sub)
+    End Sub
+
 End Class

@@ -180,6 +180,7 @@ Public Class SipRTFCell
 
         Dim wholeBolded As Boolean = Me.OwningColumn.WholeTextBold
 
+        Dim rtfWasSet As Boolean = meMustInitRtf
         If meMustInitRtf Then
             meRTFDoc.RTF = meRTF
             meMustInitRtf = False
@@ -215,9 +216,11 @@ Public Class SipRTFCell
             Next
         End If
 
-        ' Every paint rewrites the value with the text actually drawn. In design mode the loop is
-        ' skipped, so this writes an empty string.
-        MyBase.SetValue(Me.RowIndex, sb.ToString)
+        ' The first paint after meRTF is set rewrites the value with the text actually drawn. A
+        ' value that came without meRTF (data binding, a cloned row) is left alone, and a repaint
+        ' caused by this write does not write again. In design mode the loop is skipped, so this
+        ' writes an empty string.
+        If rtfWasSet Then MyBase.SetValue(Me.RowIndex, sb.ToString)
 
     End Sub
 
