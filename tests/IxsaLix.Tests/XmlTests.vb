@@ -71,4 +71,13 @@ Public Class XmlTests
         Assert.Equal("Brake disc", XML.EntityConverter.RemoveXMLTags("<b>Brake</b> <i>disc</i>"))
     End Sub
 
+    <Fact>
+    Public Sub Manager_AddNewOnALoadedTableWithoutFields()
+        Dim x As New XML.Manager("<SipRoot SipVersion=""1""><Docs TabVersion=""1""><Row><docno>EP1</docno></Row></Docs></SipRoot>")
+        Assert.True(x.SetTable("Docs"))
+        x.AddNew()
+        Assert.Equal(2L, x.Count)
+        Assert.False(x.EOF)
+    End Sub
+
 End Class

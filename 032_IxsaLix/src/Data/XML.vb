@@ -296,6 +296,8 @@ Public Class XML
 
             'Spalten einfügen je nach Version
             list = meFieldList(meActTab.Name)
+            ' A table with no AddField call, such as one loaded from Source, gets a row without fields.
+            If list Is Nothing Then list = New ArrayList
 
             For Each field In list
                 ' With notSet neither branch applies, and the row gets no fields.
