@@ -35,6 +35,7 @@ Public Class CMLSEval : Inherits ConditionMaker
 				prs.xmlSrch.AddBrk(pos, "lsEval")
 				prs.xmlSrch.AddCol("rs", 0, xmlSearch.compareType.xsDefault)
 				prs.xmlSrch.AddVal(strState, 0, xmlSearch.compareType.xsIn)
+				prs.xmlSrch.CloseCol()
 				prs.xmlSrch.CloseBrk()
 			End If
 			

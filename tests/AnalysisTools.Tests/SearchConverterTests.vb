@@ -26,13 +26,15 @@ Public Class SearchConverterTests
             "create table SrchFld4_1 (idx integer, assIdx integer, asstxt text)",
             "create table SrchFld8 (idx integer, OptAnd integer, OptOr integer, OptNot integer, OptLcl integer, txt text)",
             "create table SrchFld14 (idx integer, seq integer, OptAnd integer, OptOr integer, OptNot integer, SrchIdx integer, Srch text)",
+            "create table SrchFld12 (idx integer, OptAnd integer, OptOr integer, OptNot integer, ChkNotSpec integer, ChkPub integer, ChkGrant integer, ChkDead integer, ChkUtil integer)",
             "insert into SrchIdx values (1, 'Motors', 0, '2020-03-15 10:00:00', 0, 0, 0)",
             "insert into SrchIdx values (2, 'Sub', 0, '2020-03-15 10:00:00', 0, 0, 0)",
             "insert into SrchIdx values (3, 'Empty', 1, '2020-03-15 10:00:00', 0, 0, 0)",
             "insert into SrchType values (1, 1, 4), (1, 2, 8), (1, 3, 14), (2, 1, 8), (3, 1, 8), (3, 2, 14)",
             "insert into SrchFld4 values (1, 1, 0, 0, 1, 0, 0, 'Siemens AG or (Bosch and not ""Bosch Rexroth"")')",
             "insert into SrchFld8 values (1, 0, 1, 0, 1, 'check later'), (2, 1, 0, 0, 0, 'x'), (3, 1, 0, 0, 1, '')",
-            "insert into SrchFld14 values (1, 3, 0, 0, 1, 2, 'Sub'), (3, 2, 1, 0, 0, 99, 'gone')"}
+            "insert into SrchFld14 values (1, 3, 0, 0, 1, 2, 'Sub'), (3, 2, 1, 0, 0, 99, 'gone')",
+            "insert into SrchFld12 values (4, 0, 1, 0, 0, 1, 0, 1, 0)"}
             Assert.True(cn.Execute(sql), sql)
         Next
         cn.Close()
@@ -86,6 +88,21 @@ Public Class SearchConverterTests
         Dim unknown As Search.Object = itf.ConvertSearch(42)
         Assert.Equal(0, unknown.id)
         Assert.Equal(0, unknown.fields.Count)
+    End Sub
+
+    <Fact>
+    Public Sub LegalStatusFlagsCloseTheirColumnAndBracket()
+        ' published and dead: the states go into one column "rs", after which writing goes on at the field's root again
+        Dim prs As New cSearchConverter.Common.Parse
+        prs.CreateXmlEty("Cnd")
+        Dim cm As New cSearchConverter.CMLSEval With {.dbPath = SearchDb, .srchId = 4}
+        cm.CreateXML(prs, 1)
+
+        Assert.Equal("or", cm.op)
+        Assert.Equal("Cnd", prs.xmlSrch.actNde.Name)
+        Assert.Equal("<search><Cnd><brk val=""lsEval"" idx=""1"" pos=""1"" cmp=""0"">" &
+                     "<col val=""rs"" idx=""2"" pos=""0"" cmp=""0""><val val=""2,8"" idx=""3"" pos=""0"" cmp=""8"" /></col>" &
+                     "</brk></Cnd></search>", prs.GetSource)
     End Sub
 
 End Class
