@@ -402,7 +402,7 @@ Public Class DataDownloader
                         mem.PrioFiled = x.ValDate("priofiled")
                         mem.PrioCC = x.ValStr("Priocc")
                         mem.PrioAppNo = x.ValStr("Priono")
-                        mem.PrioKD = x.ValStr("appkd")
+                        mem.PrioKD = x.ValStr("priokd")
                     End If
                 End If
             End If

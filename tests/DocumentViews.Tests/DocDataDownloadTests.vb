@@ -61,6 +61,27 @@ Public Class DocDataDownloadTests
     End Sub
 
     ''' <summary>
+    ''' A family member takes its priority kind from the Biblio row (P), not the application kind of
+    ''' its Family row (A).
+    ''' </summary>
+    <Fact>
+    Public Sub FamilyMemberTakesPriorityKind()
+        InternServer.Register(Function(p, req)
+                                  Dim x As New Manager
+                                  InternServer.AddTable(x, "Family", {"docId", "memId", "famId", "cc", "docNo", "kd", "filed", "pubDat", "rs", "appcc", "appno", "appkd"},
+                                                        New Object() {"501", "101", "9", "EP", "1234567", "A1", #2/1/2019#, #3/1/2020#, "4", "EP", "19150001", "A"})
+                                  InternServer.AddTable(x, "Biblio", {"docId", "pubDat", "filed", "rs", "priocc", "priono", "priokd", "priofiled"},
+                                                        New Object() {"501", #3/1/2020#, #2/1/2019#, "4", "US", "62555222", "P", #1/1/2018#})
+                                  Return x.Source
+                              End Function, CInt(SipServerComm.ServerObject.Type.C_DATADOWNLOAD))
+        Dim d As New Document(501, 101, DownloadParameter.Family Or DownloadParameter.Biblio)
+
+        Assert.True(DataDownloader.Download({d}, usr, "en"))
+        Dim mem As SipServerComm.SipPatentMember = CType(d.Values(DownloadParameter.Family), FamilyValue).List(501)
+        Assert.Equal("US 62555222 P", mem.PrioCC & " " & mem.PrioAppNo & " " & mem.PrioKD)
+    End Sub
+
+    ''' <summary>
     ''' A document the server does not know gets empty texts and nothing else; an error reply (no
     ''' XML) fails the download and leaves the values empty.
     ''' </summary>
