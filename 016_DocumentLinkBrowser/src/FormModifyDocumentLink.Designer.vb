@@ -38,7 +38,7 @@ Partial Class FormModifyDocumentLink
         'cmdOK
         '
         Me.cmdOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.cmdOK.DialogResult = System.Windows.Forms.DialogResult.None
         Me.cmdOK.Font = New System.Drawing.Font("Verdana", 9.0!)
         Me.cmdOK.LngId = CType(1981,Long)
         Me.cmdOK.Location = New System.Drawing.Point(282, 252)

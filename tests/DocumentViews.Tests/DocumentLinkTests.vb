@@ -87,4 +87,27 @@ Public Class DocumentLinkTests
         f.Hide()
     End Sub
 
+    ''' <summary>
+    ''' A changed link that cannot be saved (a title over 1000 characters) is reported, and the
+    ''' dialog stays open without a result, so the change is neither lost nor shown as saved.
+    ''' </summary>
+    <Fact>
+    Public Sub FailedModifyKeepsTheDialogOpen()
+        Dim f As New FormModifyDocumentLink(7, 501, 1, New String("x"c, 1001), "https://example.org/report", "first")
+        f.Show()
+        Dim msg As Timer = InternServer.Answering(Function(dlg) dlg IsNot f,
+            Sub(dlg)
+                Dim b As Button = dlg.Controls.OfType(Of Button).FirstOrDefault(Function(c) c.Text = "OK")
+                If b IsNot Nothing Then b.PerformClick()
+            End Sub)
+        Try
+            CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+        Finally
+            msg.Stop()
+        End Try
+        Assert.Equal(DialogResult.None, f.DialogResult)
+        Assert.True(f.Visible)
+        f.Close()
+    End Sub
+
 End Class
