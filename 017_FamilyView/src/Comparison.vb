@@ -33,7 +33,7 @@ Public Class Comparison
                 Next
             Next
 
-            Return Date.Compare(filed_x, filed_y)
+            Return Date.Compare(filed_y, filed_x)
         End Function
     End Class
 
@@ -72,7 +72,7 @@ Public Class Comparison
 
             ' The arguments are swapped relative to FamilyFiledComparerDescending, which reverses
             ' the resulting order.
-            Return Date.Compare(filed_y, filed_x)
+            Return Date.Compare(filed_x, filed_y)
         End Function
     End Class
 
@@ -301,7 +301,7 @@ Public Class Comparison
                 Next
             Next
 
-            Return Date.Compare(published_x, published_y)
+            Return Date.Compare(published_y, published_x)
         End Function
     End Class
 
@@ -338,7 +338,7 @@ Public Class Comparison
                 Next
             Next
 
-            Return Date.Compare(published_y, published_x)
+            Return Date.Compare(published_x, published_y)
         End Function
     End Class
 

@@ -74,4 +74,27 @@ Public Class FamilyViewTests
         Assert.Equal({501L}, ids)
     End Sub
 
+    <Fact>
+    Public Sub DateComparersSortAsTheirNamesSay()
+        ' family 301 filed and published before family 302
+        Dim fams As New List(Of Family)
+        For Each f In {New With {.Id = 301, .Doc = 501, .Filed = #1/1/2018#, .Published = #7/1/2019#},
+                       New With {.Id = 302, .Doc = 502, .Filed = #1/1/2020#, .Published = #7/1/2021#}}
+            Dim mem As New Member(f.Id)
+            mem.Documents.Add(New Document(f.Doc, "EP", f.Doc.ToString(), "A1") With {.Filed = f.Filed, .Published = f.Published})
+            Dim fam As New Family(f.Id) With {.RepraesentDocId = f.Doc}
+            fam.Members.Add(mem)
+            fams.Add(fam)
+        Next
+
+        fams.Sort(New Comparison.FamilyFiledComparerDescending)
+        Assert.Equal({302, 301}, fams.Select(Function(fm) CInt(fm.FamId)).ToArray())
+        fams.Sort(New Comparison.FamilyFiledComparerAscending)
+        Assert.Equal({301, 302}, fams.Select(Function(fm) CInt(fm.FamId)).ToArray())
+        fams.Sort(New Comparison.FamilyPublishedComparerDescending)
+        Assert.Equal({302, 301}, fams.Select(Function(fm) CInt(fm.FamId)).ToArray())
+        fams.Sort(New Comparison.FamilyPublishedComparerAscending)
+        Assert.Equal({301, 302}, fams.Select(Function(fm) CInt(fm.FamId)).ToArray())
+    End Sub
+
 End Class
