@@ -137,12 +137,12 @@ namespace InAdmin
         }
 
         /// <summary>
-        /// Runs on a timer thread, not the UI thread. It re-enters Init with the references saved
-        /// on the previous call.
+        /// Runs on a timer thread, so it queues Init to the grid's UI thread. Init re-enters with
+        /// the references saved on the previous call.
         /// </summary>
         private void tmr_Elapsed(object sender, System.Timers.ElapsedEventArgs e)
         {
-            Init(grpLst,usrLst,ctrlDsc,tLst,txtUsrFlt,rbShowAll,rbShowGroup,rbShowPerm,txtGrpFlt);
+            grpLst.BeginInvoke(new MethodInvoker(delegate { Init(grpLst,usrLst,ctrlDsc,tLst,txtUsrFlt,rbShowAll,rbShowGroup,rbShowPerm,txtGrpFlt); }));
         }
 
 

@@ -247,6 +247,34 @@ namespace InAdmin.Tests
         }
 
         [Fact]
+        public void GroupsThatCouldNotBeClearedAreLoadedAgainOnTheWindowsThread()
+        {
+            frmSgtAdmin adm = Admin(1);
+            DataGridView groups = Get<DataGridView>(adm, "lstGrp");
+            int uiThread = fx.Ui(() => System.Threading.Thread.CurrentThread.ManagedThreadId);
+            int loadThread = 0;
+            int clears = 0;
+            // The reload clears the group grid, loads, and clears it again in UserGroup.Init. That
+            // second clearing fails once, so the screen tries Init again later.
+            DataGridViewRowsRemovedEventHandler failOnce = (s, e) => { if (++clears == 2) throw new InvalidOperationException("busy"); };
+            DataGridViewRowsAddedEventHandler added = (s, e) => loadThread = System.Threading.Thread.CurrentThread.ManagedThreadId;
+            fx.Ui(() =>
+            {
+                groups.RowsRemoved += failOnce;
+                Get<Button>(adm, "btnReload").PerformClick();
+                groups.RowsAdded += added;
+            });
+            Assert.True(fx.WaitFor(() => loadThread != 0));
+            fx.Ui(() =>
+            {
+                groups.RowsRemoved -= failOnce;
+                groups.RowsAdded -= added;
+            });
+            Assert.True(clears > 2);
+            Assert.Equal(uiThread, loadThread);
+        }
+
+        [Fact]
         public void SegmentExportsToTextAndCsv()
         {
             frmSgtAdmin adm = Admin(1);
