@@ -429,7 +429,7 @@ Public Class ResultListData
             If d.Values.ContainsKey(DownloadParameter.FAMILY) Then
                 Dim fv As FamilyValue = d.Values(DownloadParameter.FAMILY)
                 For idx As Integer = 0 To fv.List.Count - 1
-                    If fv.List.ContainsKey(d.DocId) Then
+                    If fv.List.Keys(idx) = d.DocId Then
                         Dim pm As SipPatentMember = fv.List(fv.List.Keys(idx))
                         For Each fld As AdditionalFieldData In pm.AddFldData
                             row.Item(GetColIdx(fld.FldId)) = fld.Value

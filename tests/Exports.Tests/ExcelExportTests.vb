@@ -99,4 +99,36 @@ Public Class ExcelExportTests
         Assert.Equal("0100111100100000000000000", optStr)
     End Sub
 
+    <Fact>
+    Public Sub EachRowTakesTheAdditionalFieldOfItsOwnDocument()
+        ' the user's field "Status", with a value for each of the two members of the family
+        Dim fields As New Manager
+        InternServer.AddTable(fields, "FieldList", {"id", "name"}, {New Object() {"5000", "Status"}})
+        InternServer.AddTable(fields, "FieldValues", {"id", "value", "docId", "memId", "lModUserId", "lModUserName", "lModTime"},
+                              {New Object() {"5000", "open", "501", "101", "7", "anna", #1/1/2020#},
+                               New Object() {"5000", "granted", "502", "102", "7", "anna", #1/1/2020#}})
+        InternServer.Register(
+            Function(p, req) If(p = ServerObject.Type.C_DATADOWNLOAD, DataReply(), If(p = ServerObject.Type.InAddFldNew, fields.Source, "")),
+            ServerObject.Type.C_DATADOWNLOAD, ServerObject.Type.UserOption, ServerObject.Type.InAddFldNew)
+        Dim path As String = TempFile("exports_fields.xlsx")
+        Dim frm As New InExport.FormExcelExport({501, 502}, {101L, 102L}, Anna)
+        frm.Show()
+        ' the user clears every column, ticks the title and the field, and saves
+        InternServer.ClickControl(InternServer.Find(Of System.Windows.Forms.Control)(frm, "btnChkAll"))
+        InternServer.Find(Of CheckBox)(frm, "chkBxTitle").Checked = True
+        InternServer.Find(Of DataGridView)(frm, "lstAddFlds").Rows(0).Cells(0).Value = True
+        Dim tm As Timer = FileDialogs.SavingAs(path)
+        Try
+            InternServer.ClickControl(InternServer.Find(Of System.Windows.Forms.Control)(frm, "btnOk"))
+        Finally
+            tm.Stop()
+            frm.Dispose()
+        End Try
+
+        Dim rows As List(Of String()) = ReadSheet(path)
+        Assert.Equal({"DocNo", "Title", "Status"}, rows(0))
+        Assert.Equal({"US 7654321 B2", "Valve", "granted"}, rows(1))
+        Assert.Equal({"EP 1234567 A1", "Pump", "open"}, rows(2))
+    End Sub
+
 End Class
