@@ -44,16 +44,11 @@ Public Class FormTopAppUserClass
             ' Column 0 holds the tick box. With Option Strict Off, the comparison with True is
             ' resolved at run time.
             If row.Cells(0).Value = True Then
-                Dim id As Long = 0
-                ' The applicant id is found by name in the global list. If several entries share
-                ' the name, the last one wins. If none matches, id stays 0.
-                For Each k As ApplicantEntry In MeGlob.Glob.appLstUserClass
-                    If k.Name = row.Cells(2).Value Then
-                        id = k.ApplicantId
-                    End If
-                Next
-                ' Add throws if two ticked rows map to the same id, for example two unmatched
-                ' names that both give 0. The click handler catches this and reports it.
+                ' The applicant id is taken from the global list at the row's rank, which is its
+                ' position there, so applicants that share a name keep their own ids.
+                Dim id As Long = MeGlob.Glob.appLstUserClass(row.Cells(1).Value - 1).ApplicantId
+                ' Add throws only if the list holds an id twice. The click handler catches this and
+                ' reports it.
                 lst.Add(id, CType(row.Cells(2).Value, String))
             End If
         Next

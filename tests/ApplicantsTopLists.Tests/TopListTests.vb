@@ -88,6 +88,26 @@ Public Class TopListTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TwoUserClassesOfOneNameKeepTheirOwnIds()
+        InternServer.Register(Function(procNo, req) TopAppReply({1, "Pumps", 12}, {2, "Pumps", 30}), CInt(ServerObject.Type.AnlTopApp))
+        Dim itf As New TopApplicants.Itf(Nothing)
+        Dim added As Dictionary(Of Long, String) = Nothing
+        AddHandler itf.addUsrClsToSearch, Sub(lst) added = lst
+
+        itf.start(Anna, 55, True)
+        Dim frm As TopApplicants.FormTopAppUserClass = Application.OpenForms.OfType(Of TopApplicants.FormTopAppUserClass).Single()
+        Try
+            For Each r As DataGridViewRow In InternServer.Find(Of SipExtendedView)(frm, "lstTopApp").RowsOrg
+                r.Cells(0).Value = True
+            Next
+            frm.AddSelectedToSearch()
+            Assert.Equal(New Dictionary(Of Long, String) From {{2, "Pumps"}, {1, "Pumps"}}, added)
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The ticked top applicants go into the group picked in the group dialog (010).
     ''' </summary>
