@@ -37,20 +37,15 @@ Public Class FormTopAppAutoClass
 
         Dim list As New Dictionary(Of Long, String)()
         For Each row As IxsaLix.Controls.SipViewRow In lstTopApp.Rows
-            ' Column 0 holds the tick box and column 2 the applicant name. A ticked row is matched
-            ' to its atid by name only: if several applicants share the name, the last one wins,
-            ' and if none matches, 0 is used.
+            ' Column 0 holds the tick box, column 1 the rank and column 2 the applicant name. A
+            ' ticked row takes the atid at its rank's position in the list, so applicants that
+            ' share a name keep their own atids.
             If row.Cells(0).Value = True Then
 
-                Dim atId = 0L
-                For Each app In MeGlob.Glob.appLstAutoClass
-                    If (app.Name = row.Cells(2).Value) Then
-                        atId = app.ApplicantId
-                    End If
-                Next
+                Dim atId = MeGlob.Glob.appLstAutoClass(row.Cells(1).Value - 1).ApplicantId
 
                 ' Only the first ticked row for each atid is kept when two rows resolve to the
-                ' same atid, including two unmatched rows that both give 0.
+                ' same atid.
                 If Not list.ContainsKey(atId) Then
                     list.Add(atId, CStr(row.Cells(2).Value))
                 End If
@@ -140,13 +135,8 @@ Public Class FormTopAppAutoClass
         For Each row As IxsaLix.Controls.SipViewRow In lstTopApp.Rows
             If row.Cells(0).Value = True Then
 
-                Dim atId As Long = 0
-                ' find atid
-                For Each app In MeGlob.Glob.appLstAutoClass
-                    If (app.Name = row.Cells(2).Value) Then
-                        atId = app.ApplicantId
-                    End If
-                Next
+                ' find atid at the row's rank
+                Dim atId As Long = MeGlob.Glob.appLstAutoClass(row.Cells(1).Value - 1).ApplicantId
 
                 atIds.Add(atId)
             End If
