@@ -13,4 +13,18 @@ Public Class CommonMendTests
         Assert.Equal({"A1", "A2", "A3", "A4", "A8", "A9", "B1", "B2", "B8", "B9", "B3"}, kinds)
     End Sub
 
+    <Fact>
+    Public Sub MoveFirstGoesBackToTheFirstRow()
+        Dim x As New myXml
+        x.AddTable("Docs")
+        x.AddAttribute("cc")
+        x.AddNew()
+        x.SetValue("cc", "EP")
+        x.AddNew()
+        x.SetValue("cc", "US")
+        x.MoveFirst()
+        Assert.False(x.isEOF())
+        Assert.Equal("EP", x.GetValue("cc"))
+    End Sub
+
 End Class

@@ -128,7 +128,7 @@ Namespace Common
         ''''''''''''''''''''''''''''''''
         ' Move to First Element
         '
-        m_actRow = m_actTab.FirstChild.firstchild
+        m_actRow = m_actTab.FirstChild
         ChkEof()
     End Sub
 
