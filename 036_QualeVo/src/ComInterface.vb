@@ -555,7 +555,7 @@ Public Class ComInterface
 
     '- @since cachng_v2_api  1.5
     '-  Returns the page or fails. No download done, so no events fired
-    Public Function getCachedPage(ByVal sCc As String, ByVal sDocno As String, ByVal sKd As String, ByVal iPgNo As Integer, ByVal lTyp As Integer, ByRef bData() As Byte, ByRef lRot As Integer, ByRef lZoom As Integer) As Boolean
+    Public Function getCachedPage(ByVal sCc As String, ByVal sDocno As String, ByVal sKd As String, ByVal iPgNo As Integer, ByRef lTyp As Integer, ByRef bData() As Byte, ByRef lRot As Integer, ByRef lZoom As Integer) As Boolean
         Dim bFound As Boolean
         Dim bImageData() As Byte = Nothing
         ' The document is registered for events before the cache check, so this happens even when
