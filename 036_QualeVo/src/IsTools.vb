@@ -87,12 +87,13 @@ L0:
   Public Sub SaveToFile(ByRef fName As String, ByRef buf As String)
     Dim i As Short, sName As String
     Dim fileTools As New DataBase.Common.FileTools
-    ' Errors are ignored from here on, so a failed delete or write is not reported to the caller.
+    ' Errors of the delete are ignored; a failed open or write is raised to the caller.
     On Error Resume Next
     sName = fName
     ' Binary mode does not truncate an existing file, so it is deleted first; otherwise a shorter
     ' buffer would leave old bytes at the end.
     fileTools.KillFile(sName)
+    On Error GoTo 0
     i = FreeFile()
     FileOpen(i, sName, OpenMode.Binary, OpenAccess.Write)
     FilePut(i, buf)
