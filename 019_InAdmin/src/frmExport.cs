@@ -938,10 +938,12 @@ namespace InAdmin
 		private void cmdAccept_Click(object sender, System.EventArgs e)
 		{
 			// The dialog stays open when the file exists and the answer is No or Cancel, or when
-			// the existence check throws.
+			// the max viewer is no number or the existence check throws.
 			bool ok = false;
+			long maxViewer = 0;
 			try
 			{
+				maxViewer = Int64.Parse(txtMaxViewer.Text);
 				//====== test if file exists ==========
 				if (System.IO.File.Exists(txtFileName.Text))
 				{
@@ -986,7 +988,7 @@ namespace InAdmin
 				InAdmin.Export.exportAssign = cbExportAssign.Checked;
 				InAdmin.Export.exportRead = cbExportRead.Checked;
 				InAdmin.Export.exportView = cbExportView.Checked;
-				InAdmin.Export.maxSugView = Int64.Parse(txtMaxViewer.Text);
+				InAdmin.Export.maxSugView = maxViewer;
 				InAdmin.Export.inheritAdmin = cbInheritAdmin.Checked;
 				InAdmin.Export.inheritWrite = cbInheritWrite.Checked;
 				InAdmin.Export.inheritAssign = cbInheritAssign.Checked;

@@ -295,6 +295,22 @@ namespace InAdmin.Tests
             Directory.Delete(dir, true);
         }
 
+        [Fact]
+        public void ExportDialogWithAMaxViewerThatIsNoNumberChangesNoSetting()
+        {
+            string file = (string)Static("Export", "fileName").GetValue(null);
+            bool ok = fx.Ui(() =>
+            {
+                frmExport dlg = new frmExport();
+                Get<TextBox>(dlg, "txtFileName").Text = Path.Combine(Path.GetTempPath(), "InAdmin.Tests.none.txt");
+                Get<TextBox>(dlg, "txtMaxViewer").Text = "";
+                dlg.GetType().GetMethod("cmdAccept_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(dlg, new object[] { null, EventArgs.Empty });
+                return dlg.DialogResult == DialogResult.OK;
+            });
+            Assert.False(ok);
+            Assert.Equal(file, Static("Export", "fileName").GetValue(null));
+        }
+
         /// <summary>
         /// The tree's "Text export" on the selected segment, with frmExport preset to the given
         /// kind and file and accepted.
