@@ -937,8 +937,9 @@ namespace InAdmin
         }
 
         /// <summary>
-        /// User rights are computed on a background thread. Any earlier run is aborted first, so
-        /// that results for the previously clicked segment do not overwrite the new ones.
+        /// User rights are started on a background thread, which queues them to the user grid's
+        /// thread. Any earlier run is aborted first, so that results for the previously clicked
+        /// segment do not overwrite the new ones.
         /// </summary>
         void RefreshUsrPms(long sgtId)
         {
@@ -1335,6 +1336,11 @@ namespace InAdmin
         {
             try
             {
+                if (usrLst.InvokeRequired)
+                {
+                    usrLst.BeginInvoke(new ParameterizedThreadStart(ShowUsrPms), iSgtId);
+                    return;
+                }
                 long sgtId = (long)iSgtId;
                 foreach (DataGridViewRow R in usrLst.Rows)
                 {

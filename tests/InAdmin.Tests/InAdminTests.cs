@@ -275,6 +275,25 @@ namespace InAdmin.Tests
         }
 
         [Fact]
+        public void UserRightsOfAClickedSegmentAreShownOnTheWindowsThread()
+        {
+            frmSgtAdmin adm = Admin(1);
+            DataGridView users = Get<DataGridView>(adm, "lstUsr");
+            int uiThread = fx.Ui(() => System.Threading.Thread.CurrentThread.ManagedThreadId);
+            int shownThread = 0;
+            DataGridViewCellEventHandler changed = (s, e) => { if (e.ColumnIndex == 5) shownThread = System.Threading.Thread.CurrentThread.ManagedThreadId; };
+            fx.Ui(() =>
+            {
+                users.CellValueChanged += changed;
+                TreeView tree = Get<TreeView>(adm, "tcLst");
+                tree.SelectedNode = tree.Nodes.Find("2", true)[0];
+            });
+            Assert.True(fx.WaitFor(() => shownThread != 0));
+            fx.Ui(() => users.CellValueChanged -= changed);
+            Assert.Equal(uiThread, shownThread);
+        }
+
+        [Fact]
         public void SegmentExportsToTextAndCsv()
         {
             frmSgtAdmin adm = Admin(1);
