@@ -389,12 +389,12 @@ namespace InAdmin
                 if (SvrComm.SetGrpNme(gId, "", true) == 1)
                 {
                     // Walks backwards so that removing an entry does not skip the next one.
-                    for (int i = Segment.allSegments.Count - 1; i > -1; i--)
+                    for (int i = Permission.allPermissions.Count - 1; i > -1; i--)
                     {
-                        Segment s = (Segment)Segment.allSegments[i];
-                        if (s.id == gId)
+                        Permission p = (Permission)Permission.allPermissions[i];
+                        if (p.grp.id == gId)
                         {
-                            s.Destroy();
+                            p.Destroy();
                         }
                     }
                     for (int i = Group.allGroups.Count - 1; i > -1; i--)

@@ -294,6 +294,23 @@ namespace InAdmin.Tests
         }
 
         [Fact]
+        public void RemovedGroupLeavesTheSegmentWithTheSameId()
+        {
+            // The segment Cells has the id 22 of the group Engineers.
+            frmSgtAdmin adm = Admin(1);
+            DataGridView groups = Get<DataGridView>(adm, "lstGrp");
+            fx.Ui(() =>
+            {
+                Row(groups, 0, "Engineers").Selected = true;
+                Get<Button>(adm, "btnDelGrp").PerformClick();
+                TreeView tree = Get<TreeView>(adm, "tcLst");
+                tree.SelectedNode = tree.Nodes.Find("22", true)[0];
+            });
+            Assert.Contains("isdrop=\"true\"", fx.Server.Sent(68).Last());
+            Assert.Equal("Battery cells", fx.Ui(() => Get<RichTextBox>(adm, "ctrlDsc").Text));
+        }
+
+        [Fact]
         public void SegmentExportsToTextAndCsv()
         {
             frmSgtAdmin adm = Admin(1);

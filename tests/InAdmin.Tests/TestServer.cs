@@ -51,6 +51,7 @@ namespace InAdmin.Tests
                         "<COL id=\"1\" parid=\"100000001\" famcnt=\"10\" txt=\"All\" dsc=\"Every family\" cmt=\"\" />" +
                         "<COL id=\"2\" parid=\"1\" famcnt=\"4\" txt=\"Motors\" dsc=\"Electric motors\" cmt=\"\" />" +
                         "<COL id=\"3\" parid=\"1\" famcnt=\"2500\" txt=\"Batteries\" dsc=\"\" cmt=\"\" />" +
+                        "<COL id=\"22\" parid=\"3\" famcnt=\"1\" txt=\"Cells\" dsc=\"Battery cells\" cmt=\"\" />" +
                         "</sgt></Search>";
                 case 61:
                     return "<Search><usr>" +
