@@ -65,8 +65,7 @@ Public Class SipRTFCell
         End If
         SetRTF(CStr(inVal))
         ' The grid stores the plain text, while the source stays in meRTF for painting.
-        MyBase.SetValue(rowIndex, GetTextFromRtf(CStr(inVal)))
-        Return Nothing
+        Return MyBase.SetValue(rowIndex, GetTextFromRtf(CStr(inVal)))
     End Function
 
     Private Sub SetRTF(ByVal inVal As String)
