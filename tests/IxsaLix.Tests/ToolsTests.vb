@@ -35,4 +35,17 @@ Public Class ToolsTests
         Assert.Equal({"DE3000000", "EP1000000", "US2000000"}, docs)
     End Sub
 
+    <Fact>
+    Public Sub Thread_TimedLockTellsWhetherItGotTheMutex()
+        Dim m As New System.Threading.Mutex(True)
+        Dim gotIt As Boolean = True
+        Dim other As New System.Threading.Thread(Sub() gotIt = IxsaLix.Threading.Thread.LockThread(m, 100))
+        other.Start()
+        other.Join()
+        Assert.False(gotIt)
+        m.ReleaseMutex()
+        Assert.True(IxsaLix.Threading.Thread.LockThread(m, 100))
+        IxsaLix.Threading.Thread.ReleaseThread(m)
+    End Sub
+
 End Class

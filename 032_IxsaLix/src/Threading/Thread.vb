@@ -53,13 +53,15 @@ Public Class Thread
     End Try
   End Sub
 
-  Public Shared Sub LockThread(ByRef inMutex As Mutex, ByVal ms As Long)
+  Public Shared Function LockThread(ByRef inMutex As Mutex, ByVal ms As Long) As Boolean
     Try
-      inMutex.WaitOne(ms, True)
+      Return inMutex.WaitOne(ms, True)
     Catch ex As Exception
       Diagnostics.ErrorReporting.ReportError(ex)
+      ' The wait that meets an abandoned mutex acquires it all the same.
+      Return TypeOf ex Is AbandonedMutexException
     End Try
-  End Sub
+  End Function
 
   Public Shared Sub ReleaseThread()
     ReleaseThread(Mutex)
