@@ -80,4 +80,14 @@ Public Class XmlTests
         Assert.False(x.EOF)
     End Sub
 
+    <Fact>
+    Public Sub Manager_LoadsANewSourceAfterClear()
+        Dim x As New XML.Manager("<SipRoot><Docs><Row docno=""EP1""/></Docs></SipRoot>")
+        x.Clear()
+        x.Source = "<SipRoot><Docs><Row docno=""EP2""/></Docs></SipRoot>"
+        Assert.True(x.IsValid)
+        Assert.True(x.SetTable("Docs"))
+        Assert.Equal("EP2", x.ValStr("docno"))
+    End Sub
+
 End Class

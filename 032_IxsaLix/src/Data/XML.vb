@@ -73,10 +73,9 @@ Public Class XML
         '   Beschreibung:   Löscht den internen XML-Stream
         '---------------------------------------------------------------------------------------------------------------
         Public Sub Clear()
-            ' No member of this class assigns meXDoc again. After Clear the instance cannot load
-            ' or build a document: calls that reach meXDoc throw, or report an error and set
-            ' IsValid to False when they go through SetSource.
-            meXDoc = Nothing
+            ' A new empty document replaces the old one, so Source can load another XML. Until
+            ' then there is no root node, so AddTable has nothing to build on.
+            meXDoc = New System.Xml.XmlDocument
             meRootNode = Nothing
             meActTab = Nothing
             meActRow = Nothing
