@@ -394,10 +394,11 @@ Public Class DataDownloader
                 ' relies on the Family table being handled earlier in the flag order.
                 If fam.List.ContainsKey(x.ValNum("docId")) Then
                     mem = fam.List(x.ValNum("docId"))
-                    ' An unset (default) date gives 0 from ToOADate and counts as empty.
-                    ' Otherwise a member takes a row's priority data only if that date is
-                    ' older than the one it holds.
-                    If mem.PrioFiled.ToOADate = 0 Or (DateTime.Compare(mem.PrioFiled, x.ValDate("priofiled")) > 0) Then
+                    ' An unset (default) date gives 0 from ToOADate and counts as empty, as does
+                    ' the 1899-01-01 that ValDate gives for an empty field. Otherwise a member
+                    ' takes a row's priority data only if that row has a date that is older than
+                    ' the one it holds, or it holds an empty one.
+                    If mem.PrioFiled.ToOADate = 0 Or (x.ValDate("priofiled") <> #1/1/1899# And (mem.PrioFiled = #1/1/1899# Or DateTime.Compare(mem.PrioFiled, x.ValDate("priofiled")) > 0)) Then
                         'assign to the priodate the oldest date which is not empty
                         mem.PrioFiled = x.ValDate("priofiled")
                         mem.PrioCC = x.ValStr("Priocc")

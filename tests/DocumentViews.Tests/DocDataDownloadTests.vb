@@ -82,6 +82,31 @@ Public Class DocDataDownloadTests
     End Sub
 
     ''' <summary>
+    ''' A member keeps its dated priority when another Biblio row of it has no priority date, in
+    ''' either order of the rows.
+    ''' </summary>
+    <Fact>
+    Public Sub FamilyMemberKeepsDatedPriority()
+        For Each first As Boolean In {True, False}
+            Dim datedFirst As Boolean = first
+            InternServer.Register(Function(p, req)
+                                      Dim x As New Manager
+                                      Dim withDate As Object() = {"501", #3/1/2020#, #2/1/2019#, "4", "US", "62555222", "P", #1/1/2018#}
+                                      Dim noDate As Object() = {"501", #3/1/2020#, #2/1/2019#, "4", "DE", "1000", "A", ""}
+                                      InternServer.AddTable(x, "Family", {"docId", "memId", "famId", "cc", "docNo", "kd"}, New Object() {"501", "101", "9", "EP", "1234567", "A1"})
+                                      InternServer.AddTable(x, "Biblio", {"docId", "pubDat", "filed", "rs", "priocc", "priono", "priokd", "priofiled"},
+                                                            If(datedFirst, withDate, noDate), If(datedFirst, noDate, withDate))
+                                      Return x.Source
+                                  End Function, CInt(SipServerComm.ServerObject.Type.C_DATADOWNLOAD))
+            Dim d As New Document(501, 101, DownloadParameter.Family Or DownloadParameter.Biblio)
+
+            Assert.True(DataDownloader.Download({d}, usr, "en"))
+            Dim mem As SipServerComm.SipPatentMember = CType(d.Values(DownloadParameter.Family), FamilyValue).List(501)
+            Assert.Equal("US 62555222 P 20180101", mem.PrioCC & " " & mem.PrioAppNo & " " & mem.PrioKD & " " & mem.PrioFiled.ToString("yyyyMMdd"))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' A document the server does not know gets empty texts and nothing else; an error reply (no
     ''' XML) fails the download and leaves the values empty.
     ''' </summary>
