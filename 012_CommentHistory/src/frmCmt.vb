@@ -35,6 +35,8 @@ Public Class frmCmt
     Private meCC As String = ""
     Private meDocNo As String = ""
     Private meKD As String = ""
+    ' The family note as loaded or last saved, which a cancel restores.
+    Private meFamCmt As String = ""
 
     Private meDataDownload As DataDownload = Nothing
     Private meCallHandler As New IxsaLix.Threading.MultipleCallHandler
@@ -223,6 +225,7 @@ Public Class frmCmt
         End Try
     End Sub
     Public Sub SetFamComment(ByVal inCmt As String)
+        meFamCmt = inCmt
         rTxtBxAbst.SetText(inCmt, True)
     End Sub
     Private Sub cmdNewCmt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNewCmt.Click
@@ -277,9 +280,10 @@ Public Class frmCmt
             If corpAbst Is Nothing Then
                 corpAbst = New CorporateAbstract
             End If
-            rTxtBxAbst.Text = corpAbst.Text
+            rTxtBxAbst.Text = meFamCmt
 
             docCmtChanged = False
+            famCmtChanged = False
 
             SetCtrlEnabledOnCancelClick()
 
@@ -334,6 +338,7 @@ Public Class frmCmt
             ' on every edit.
             If (corpAbst IsNot Nothing) And famCmtChanged Then
                 SendFamCmtToSvr()
+                meFamCmt = corpAbst.Text
                 RaiseEvent FamCommentChanged(corpAbst.FamId, corpAbst.MemId, corpAbst.Text)
                 famCmtChanged = False
             End If

@@ -89,4 +89,34 @@ Public Class CommentTests
         f.Hide()
     End Sub
 
+    ''' <summary>
+    ''' An edit of the family note that the user cancels is undone, and a comment saved afterwards
+    ''' uploads no family note.
+    ''' </summary>
+    <Fact>
+    Public Sub CancelledFamilyNoteEditIsUndone()
+        Dim svr As InternServer = InternServer.Register(AddressOf Answer, CInt(ServerObject.Type.InDocComment), CInt(ServerObject.Type.InCmt),
+                                                        CInt(ServerObject.Type.InAddFldNew), CInt(ServerObject.Type.SetLeadFamData), CInt(ServerObject.Type.InSetFields))
+        Dim usr As New IxsaLix.Types.User(7, "tester")
+        Dim f As frmCmt = frmComment
+        f.Init(usr)
+        f.Show()
+        f.SetData("EP", "1234567", "A1", "", 501, 101, 301, usr)
+        Dim stat As IxsaLix.Controls.SipDropDownButton = f.Controls.Find("cmboBoxStat", True)(0)
+        Dim note As IxsaLix.Controls.SipFlatTextBox = f.Controls.Find("rTxtBxAbst", True)(0)
+        InternServer.WaitFor(Function() stat.Items.Count = 2 AndAlso note.Text = "Watch this family")
+
+        note.Text = "Dropped note"
+        InternServer.ClickControl(f.Controls.Find("cmdCancel", True)(0))
+        Assert.Equal("Watch this family", note.Text)
+
+        InternServer.ClickControl(f.Controls.Find("cmdNewCmt", True)(0))
+        stat.SelectItem(stat.Items(0))
+        CType(f.Controls.Find("rTxtBxCmt", True)(0), IxsaLix.Controls.SipFlatTextBox).Text = "Seen"
+        InternServer.ClickControl(f.Controls.Find("cmdSveCmt", True)(0))
+        Assert.Equal({"1", "Seen"}, comments(0))
+        Assert.DoesNotContain(svr.Requests, Function(r) r.Contains("setnetcmt"))
+        f.Hide()
+    End Sub
+
 End Class
