@@ -21,8 +21,8 @@ Public Class ServerOptions
     ''' </summary>
     Private mServerProcess As ServerObject.Type = ServerObject.Type.SBOUserOptions
     ''' <summary>
-    ''' Becomes True after any successful InitOptions call, even one for a few names. From then on,
-    ''' a missing option gets its default without a server call.
+    ''' Becomes True after a successful InitOptions call for all options. From then on, a missing
+    ''' option gets its default without a server call.
     ''' </summary>
     Private mInitAllDone As Boolean = False
 
@@ -99,8 +99,8 @@ Public Class ServerOptions
     ''' <returns>Eigenschaftswert</returns>
     ''' =======================================================================================================
     Public Function GetValBool(ByVal name As String, ByVal defVal As Boolean) As Boolean
-        ' The first lookup of a missing name fixes the entry. It comes from the server until a
-        ' successful init, otherwise from defVal. The result is cached, so later calls ignore
+        ' The first lookup of a missing name fixes the entry. It comes from the server until all
+        ' options were loaded, otherwise from defVal. The result is cached, so later calls ignore
         ' their defVal and never download again.
         If Not ContainsKey(name.Trim.ToLower) Then
             Dim temp As ServerOption = Nothing
@@ -274,7 +274,7 @@ Public Class ServerOptions
         If svr.ExecuteProcess(mServerProcess, CreateXml(name, True, all), xmlAnser) Then
             ' Initialisierung der einzelnen Optionen
             InitFromXml(xmlAnser)
-            mInitAllDone = True
+            If all Then mInitAllDone = True
         End If
         ' Für gewünschten Optionen Instanzen vorbereiten
         For Each key As String In name

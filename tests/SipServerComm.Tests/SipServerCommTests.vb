@@ -159,6 +159,21 @@ Public Class SipServerCommTests
     End Sub
 
     ''' <summary>
+    ''' After a few options were loaded by name, another stored option still comes from the server.
+    ''' </summary>
+    <Fact>
+    Public Sub Options_AfterSomeAreLoadedByName_AnotherIsStillDownloaded()
+        Dim usr As IxsaLix.Types.User = ServerLogin.GetUserInfo("tester", "secret", 1)
+        Dim stored As New ServerUserOptions(usr.Id)
+        stored.ValStr("ExportFolder") = "/data/export"
+        stored.Upload()
+
+        Dim usrOpt As New ServerUserOptions(usr.Id)
+        usrOpt.InitOptions(New String() {"Language"})
+        Assert.Equal("/data/export", usrOpt.GetValStr("ExportFolder", ""))
+    End Sub
+
+    ''' <summary>
     ''' The segment details of a segment whose group has no filter: the filter list offers "none".
     ''' </summary>
     <Fact>
