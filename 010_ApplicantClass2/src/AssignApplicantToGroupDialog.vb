@@ -323,6 +323,7 @@ Public Class AssignApplicantToGroupDialog
                 For Each foundNode As UserAssGrpNode In m_groupView.LoadSearch(searchText)
                     searchResults.Add(foundNode)
                 Next
+                groupTree.RebuildAndReloadRows()
 
                 groupTree.SetSelected(searchResults.ToArray())
 

@@ -125,6 +125,7 @@ Public Class SelectUserAssGroupDialog
                 For Each g As UserAssGrpNode In m_groupView.LoadSearch(search)
                     l.Add(g)
                 Next
+                m_groupTree.RebuildAndReloadRows()
                 m_groupTree.SetSelected(l.ToArray)
                 If String.IsNullOrWhiteSpace(search) Then
                     m_groupTree.ApplyFilterEnabled(Nothing)

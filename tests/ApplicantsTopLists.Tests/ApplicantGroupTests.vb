@@ -10,8 +10,9 @@ Imports ApplicantClass2
 Public Class ApplicantGroupTests
 
     ''' <summary>
-    ''' The user's group 1 "Pumps" (private); in result set 55 ACME CORP (atid 301), BETA AG (302,
-    ''' already in group 1) and GAMMA SA (303); a new group gets id 9.
+    ''' The user's group 1 "Pumps" (private), and 3 "Pump sets" found by a search; in result set 55
+    ''' ACME CORP (atid 301), BETA AG (302, already in group 1) and GAMMA SA (303); a new group gets
+    ''' id 9.
     ''' </summary>
     Friend Shared Function UserAssAnswer(ByVal req As String) As String
         Dim r As New Manager(req)
@@ -29,6 +30,9 @@ Public Class ApplicantGroupTests
                 InternServer.AddTable(x, "status", {"status"}, New Object() {"OK"})
             Case 10
                 InternServer.AddTable(x, "status", {"status"}, New Object() {"RENAMED"})
+            Case 19
+                InternServer.AddTable(x, "groups", {"id", "name", "pms"}, New Object() {1, "Pumps", 0}, New Object() {3, "Pump sets", 0})
+                InternServer.AddTable(x, "assa", {"agid", "auid", "assa"})
         End Select
         Return x.Source
     End Function
@@ -123,6 +127,36 @@ Public Class ApplicantGroupTests
             tm.Stop()
             dlg.Close()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Enter in the group search box of either group dialog selects the groups that the server
+    ''' finds, also "Pump sets", made since the dialog loaded its groups.
+    ''' </summary>
+    <Fact>
+    Public Sub EnterInTheGroupSearchSelectsTheFoundGroups()
+        Dim shown As New Threading.ManualResetEvent(False)
+        InternServer.Register(Function(procNo, req)
+                                  shown.WaitOne(20000)
+                                  Return UserAssAnswer(req)
+                              End Function, CInt(ServerObject.Type.UserAss))
+        For Each dlg As Form In {New SelectUserAssGroupDialog(7), AssignApplicantToGroupDialog.OpenDialog(7, 55)}
+            dlg.Show()
+            shown.Set()
+            Try
+                InternServer.WaitFor(Function() TreeIn(dlg, "panelAssGroups") IsNot Nothing)
+                Dim tree As SipControls2.Tree = TreeIn(dlg, "panelAssGroups")
+                Dim search As TextBox = InternServer.Find(Of TextBox)(dlg, "txtSearchGroups")
+                search.Text = "Pump"
+                GetType(TextBox).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(
+                    search, New Object() {New KeyEventArgs(Keys.Enter)})
+                Assert.Equal({"Pump sets", "Pumps"}, GridOf(tree).SelectedRows.Cast(Of DataGridViewRow).Select(
+                             Function(r) Rows(tree)(r.Index).Split("|"c).Last()).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray())
+            Finally
+                shown.Reset()
+                dlg.Close()
+            End Try
+        Next
     End Sub
 
     ''' <summary>
