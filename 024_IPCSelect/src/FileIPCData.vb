@@ -25,6 +25,7 @@ Public Class FileIPCData
     Private meSortedKeyList As New Dictionary(Of Integer, Integer)
     Private meBuffer As FileByteStream
     Private meFilePath As String = ""
+    Private meIPCSelectPath As String = ""
 
 #Region "Create IPC List"
     ''' <summary>
@@ -47,6 +48,7 @@ Public Class FileIPCData
         meItemList.Add(newItem.Id, newItem)
 
         err = Nothing
+        meIPCSelectPath = inIPCSelectPath
         If read.Connect(inIPCSelectPath, "", True, err) = False Then
             If err IsNot Nothing Then
                 MsgBox(err.Message)
@@ -73,6 +75,7 @@ Public Class FileIPCData
                 End If
             End While
         Next
+        read.Close()
 
         'get all the childs
         For Each itm As IPCItem In meItemList.Values
@@ -93,7 +96,7 @@ Public Class FileIPCData
         Dim read As New Connector
         Dim rs As RecordSet = Nothing
 
-        read.Connect("C:\Users\Administrator\Documents\Developement\dot.Net\InvNav\iNavInstallDir\const\UsrData\IpcSelect.db")
+        read.Connect(meIPCSelectPath)
         rs = read.GetRecordSet("select id, ipckey from SgtTerm")
         read.BeginTransaction()
 

@@ -39,4 +39,26 @@ Public Class IPCSelectTests
         Assert.Empty(ipc.GetItemsByTerm("no such words"))
     End Sub
 
+    ''' <summary>
+    ''' UpdateIpcKey writes each class's key into the IpcSelect database that CreateIPCList read.
+    ''' </summary>
+    <Fact>
+    Public Sub KeysAreWrittenIntoTheLoadedDatabase()
+        Dim dbPath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ipckeys.db")
+        If IO.File.Exists(dbPath) Then IO.File.Delete(dbPath)
+        Dim cn As New IxsaLix.Data.Database.Connector
+        cn.CreateDb(dbPath)
+        cn.Execute("create table sgtterm (id integer primary key, parid integer, txt text, c1 text, c2 text, c3 text, c4 text, c5 text, c6 text, c7 text, c8 text, " &
+                   "c9 text, c10 text, c11 text, c12 text, c13 text, c14 text, c15 text, isIpc integer, isEcla integer, isIco integer, isCPC integer, ipckey text)")
+        cn.Execute("insert into sgtterm values (100001, 100000, 'A01B 5/00', 'A','1','B','5','0','-','-','-','-','-','-','-','-','-','-', 1,0,0,0, '')")
+        cn.Close()
+
+        Dim data As New IPCSelect.FileIPCData
+        data.CreateIPCList(dbPath)
+        data.UpdateIpcKey()
+        cn.Connect(dbPath)
+        Assert.Equal("A1B5/00", cn.GetRecordSet("select ipckey from sgtterm").ValStr("ipckey"))
+        cn.Close()
+    End Sub
+
 End Class
