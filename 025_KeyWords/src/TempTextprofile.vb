@@ -61,7 +61,10 @@ Public Class TempTextprofile
     Protected Sub MergeWords(ByVal bigword As WordAnonymous, ByVal smallword As WordAnonymous)
         bigword.Count(smallword.WordCount, smallword.Score)
         For Each version As WordVersion In smallword.GetVersions()
-            bigword.AddVersion(version)
+            Dim copy As New WordVersion(version.Version)
+            copy.AddCount(version.Count, version.Score)
+            copy.Lng = version.Lng
+            bigword.AddVersion(copy)
         Next
     End Sub
 

@@ -114,6 +114,23 @@ Public Class KeyWordsTests
         Assert.False(Itf.Visible)
     End Sub
 
+    ''' <summary>
+    ''' Merging contained stems: "valv" feeds "valve" and "valves", and "valve" feeds "valves";
+    ''' the entry of "valv" keeps its own count of its form.
+    ''' </summary>
+    <Fact>
+    Public Sub MergedStemsKeepTheCountsOfTheShorterOne()
+        Dim tmp As New TempTextprofile
+        For Each w As String In {"valv", "valve", "valves"}
+            tmp.CountWord(w, w, 1)
+        Next
+        tmp.MergeWords()
+        Dim valv As Word = tmp.GetWords()(0)
+        Assert.Equal("valv", valv.Word)
+        Assert.Equal(1, valv.WordCount)
+        Assert.Equal(1, valv.GetVersions().Single().Count)
+    End Sub
+
     ''' <summary>A full-text reply table: a row of docId, text and orgLg for each document.</summary>
     Private Shared Sub AddTable(ByVal x As Manager, ByVal table As String, ByVal field As String, ByVal ParamArray rows As String()())
         x.AddTable(table)
