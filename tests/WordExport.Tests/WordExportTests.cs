@@ -90,6 +90,8 @@ namespace WordExport.Tests
                 paras = doc.MainDocumentPart.Document.Body.Descendants<Word.Paragraph>().Select(p => p.InnerText).ToList();
                 // the margin row above the applicants is a row of the table, not one inside another row
                 Assert.DoesNotContain(doc.MainDocumentPart.Document.Body.Descendants(), e => e.LocalName == "tr" && e.Parent.LocalName == "tr");
+                // a run's properties, where it has any, are its first child (the heading's run too)
+                Assert.All(doc.MainDocumentPart.Document.Body.Descendants<Word.Run>().Where(r => r.Elements<Word.RunProperties>().Any()), r => Assert.IsType<Word.RunProperties>(r.FirstChild));
             }
             Assert.Contains("EP 1234567 A1 - Pump", paras);
             Assert.Contains("A pump that moves water.", paras);

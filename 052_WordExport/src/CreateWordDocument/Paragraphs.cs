@@ -173,12 +173,12 @@ namespace WordExport.CreateWordDocument
             runProp.Append(color);
             runProp.Append(fontsize);
 
-            // LastRenderedPageBreak comes before the run properties, so when they are attached
-            // they are not the first child of the run.
+            // The run properties, when attached, go in front of the LastRenderedPageBreak, as they
+            // must be the first child of the run.
             var lastRenPageBreak = new LastRenderedPageBreak();
             run.Append(lastRenPageBreak);
             if (Options.Word.TemplatePath == "")
-                run.Append(runProp);
+                run.PrependChild(runProp);
             run.Append(GetText(docNo));
 
             return run;
