@@ -90,20 +90,20 @@ Public Class ContentHandlerImpl
         strLocalName = QuickXmlGlob.pfx & strLocalName
 
         ' An element without attributes opens a table. An element with attributes is one record,
-        ' with one column per attribute.
+        ' with one column per attribute; the records of a table that xmlTblNme leaves out are skipped.
         If oAttributes.length = 0 Then
             If Len(xmlTblNme) = 0 Then
                 dbAcc.OpenTab(strLocalName)
                 actTab = strLocalName
                 writeToDb = True
-            ElseIf Len(xmlTblNme) > 0 Or LCase(xmlTblNme) = LCase(strLocalName) Then
+            ElseIf Len(xmlTblNme) > 0 And LCase(xmlTblNme) = LCase(strLocalName) Then
                 dbAcc.OpenTab(dbTblNme)
                 actTab = strLocalName
                 writeToDb = True
             Else
                 writeToDb = False
             End If
-        Else
+        ElseIf writeToDb Then
             dbAcc.AddNew()
 
             Dim i As Long
@@ -174,7 +174,7 @@ Public Class ContentHandlerImpl
         If isOld Then
             If strLocalName.ToLower.Trim.Equals("rn") Or strLocalName.ToLower.Trim.Equals("search") Or strLocalName.ToLower.Trim.Equals("v") Then
             Else
-                dbAcc.CloseTab(QuickXmlGlob.pfx & strLocalName)
+                dbAcc.CloseTab(If(Len(xmlTblNme) > 0, dbTblNme, QuickXmlGlob.pfx & strLocalName))
             End If
         Else
             ' Clearing isField makes the next element name a table again.

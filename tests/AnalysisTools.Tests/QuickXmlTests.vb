@@ -66,6 +66,21 @@ Public Class QuickXmlTests
     End Sub
 
     <Fact>
+    Public Sub OneTableOfTheXmlIsLoadedIntoTheGivenTable()
+        Dim dbPath As String = CreateQuickXmlDb("onetable")
+        Dim xml As String = "<Search><title><v an=""7"" tt=""Kolben""/></title><bib><v an=""1"" cc=""DE""/></bib></Search>"
+        Dim itf As New QuickXml.Itf()
+        itf.Init(dbPath)
+
+        Assert.True(itf.XmlTableToDb(xml, dbPath, Nothing, "tmp_title", "title"))
+
+        ' the title rows go into tmp_title, the bib rows nowhere
+        Assert.Equal({"7|Kolben"}, Rows(dbPath, "select an, tt from tmp_title order by an"))
+        Assert.Empty(Rows(dbPath, "select an from title"))
+        Assert.Empty(Rows(dbPath, "select an from bib"))
+    End Sub
+
+    <Fact>
     Public Sub MalformedXmlIsReportedAndNothingIsWritten()
         Dim dbPath As String = CreateQuickXmlDb("malformed")
         Dim messageBoxes As Integer = 0
