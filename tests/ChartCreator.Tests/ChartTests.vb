@@ -3,9 +3,6 @@ Imports IxsaLix.Controls
 Imports IxsaLix.Data.Database
 Imports IxsaLix.Types.Analyse
 
-' The chart windows, the owner in ChartCreator's Glob and the IPC data file are process-wide.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' 011's charts as 034 opens them through ChartCreator.Itf: drawn from the server's analysis
 ''' reply, drilled down by a double click on a point, the top classes picked and charted, the
@@ -163,6 +160,42 @@ Public Class ChartTests
                 chrt.Close()
             End Try
         Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Apply, clicked as soon as the first rows show and the button takes a click, reloads the list
+    ''' once, from the server's new reply, without a second fill running into the first.
+    ''' </summary>
+    <Fact>
+    Public Sub ApplyWhileTheListFillsReloadsItOnce()
+        CreateIpcDataFile()
+        Dim reply As New IxsaLix.Data.XML.Manager
+        InternServer.AddTable(reply, "topcls", {"clsid", "cnt", "maxcnt"}, New Object() {"100004", "25", "25"})
+        Dim svr As InternServer = InternServer.Register(Function(p, req) reply.Source, SipServerComm.ServerObject.Type.AnlTopIpcNew)
+        Dim itf As New Global.ChartCreator.Itf(Nothing, Anna)
+        itf.CreateTopIpc(Anna, 55, Enumerable.Range(1, 300).Select(Function(i) New ClassEty With {.IpcId = i, .Cnt = 1}).ToList(), False, True, Nothing)
+
+        WaitFor(Function() Application.OpenForms.OfType(Of Global.ChartCreator.Classification.FormTopClass).Any(Function(f) f.Visible))
+        Dim frm As Global.ChartCreator.Classification.FormTopClass = Application.OpenForms.OfType(Of Global.ChartCreator.Classification.FormTopClass).Single()
+        Dim lst As SipExtendedView = Find(Of SipExtendedView)(frm, "lstClass")
+        Dim apply As Control = Find(Of Control)(frm, "cmdChange")
+        Dim tm As New Timer With {.Interval = 1}
+        AddHandler tm.Tick, Sub()
+                                If lst.RowsOrg.Count > 0 AndAlso apply.Enabled Then
+                                    tm.Stop()
+                                    InternServer.ClickControl(apply)
+                                End If
+                            End Sub
+        tm.Start()
+        Try
+            WaitFor(Function() svr.Requests.Count = 1 AndAlso lst.Visible AndAlso Not Find(Of Control)(frm, "lblLoading").Visible)
+            Assert.Equal(5, lst.Columns.Count)
+            Assert.Equal({"1|A01B 5/00|25"}, lst.RowsOrg.Cast(Of DataGridViewRow).Select(
+                         Function(r) String.Join("|", {r.Cells(1).Value, r.Cells(2).Value, r.Cells(4).Value})).ToArray())
+        Finally
+            tm.Stop()
             frm.Close()
         End Try
     End Sub

@@ -158,6 +158,8 @@ Namespace Classification
             End If
 
             _topClassFrm.cmdChange.Visible = True
+            ' Apply takes no click until HideLoading, so no reload runs into the fill.
+            _topClassFrm.cmdChange.Enabled = False
 
             ' CPC has no level selection, so the level controls are hidden. The change button is
             ' moved up and resized to sit in line with cmbTop.
@@ -696,6 +698,7 @@ Namespace Classification
 
             _topClassFrm.progressbar.Visible = False
             _topClassFrm.lblLoading.Visible = False
+            _topClassFrm.cmdChange.Enabled = True
 
         End Sub
 
