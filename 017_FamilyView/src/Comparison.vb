@@ -374,12 +374,12 @@ Public Class Comparison
             '******************************
 
             If index_y > index_x Then
-                ' A positive result puts x after y, so the family with the higher list index comes
+                ' A negative result puts x before y, so the family with the lower list index comes
                 ' first.
-                Return 1
+                Return -1
             End If
             If index_x > index_y Then
-                Return -1
+                Return 1
             End If
             Return 0
         End Function

@@ -97,4 +97,17 @@ Public Class FamilyViewTests
         Assert.Equal({301, 302}, fams.Select(Function(fm) CInt(fm.FamId)).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub DocIdComparerSortsFamiliesInTheGivenOrder()
+        ' the documents given as 503, 501, 502: their families come in that order
+        Dim itf As New Itf(New IxsaLix.Types.User(7, "tester"), {}, {503, 501, 502})
+        Dim fams As New List(Of Family)
+        For Each d In {501, 502, 503}
+            fams.Add(New Family(d - 200) With {.RepraesentDocId = d})
+        Next
+
+        fams.Sort(New Comparison.FamilyComparerDocId)
+        Assert.Equal({303, 301, 302}, fams.Select(Function(fm) CInt(fm.FamId)).ToArray())
+    End Sub
+
 End Class
