@@ -72,6 +72,13 @@ Public Class XmlTests
     End Sub
 
     <Fact>
+    Public Sub GetValueFromTab_DecodesAReferenceAboveTheBasicPlane()
+        ' The field's text holds "&#x1F600;", a character that takes two UTF-16 code units.
+        Dim src As String = "<SipRoot><Title><Row title=""Brake &amp;#x1F600; disc""/></Title></SipRoot>"
+        Assert.Equal("Brake " & Char.ConvertFromUtf32(&H1F600) & " disc", XML.Manager.GetValueFromTab(src, "Title", "title"))
+    End Sub
+
+    <Fact>
     Public Sub Manager_AddNewOnALoadedTableWithoutFields()
         Dim x As New XML.Manager("<SipRoot SipVersion=""1""><Docs TabVersion=""1""><Row><docno>EP1</docno></Row></Docs></SipRoot>")
         Assert.True(x.SetTable("Docs"))

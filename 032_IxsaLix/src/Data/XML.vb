@@ -890,9 +890,10 @@ Public Class XML
                 ' none, so the string gets shorter and the loop ends. A decoded "&" can form a new
                 ' entity with the text after it: "&#38;#65;" becomes "&#65;" and then "A".
                 ascCode = GetEntityAscCode(entity)
-                If ascCode > 0 Then
-                    ' Codes above &HFFFF do not fit a Char, and System.Convert.ToChar then throws
-                    ' OverflowException to the caller.
+                If ascCode > &HFFFF Then
+                    ' Codes above &HFFFF do not fit a Char and become a surrogate pair.
+                    inStr = inStr.Replace(entity, Char.ConvertFromUtf32(ascCode))
+                ElseIf ascCode > 0 Then
                     lcChar = System.Convert.ToChar(ascCode)
                     ' Replace changes every copy of this entity at once, not only the one found.
                     inStr = inStr.Replace(entity, lcChar.ToString)
