@@ -129,4 +129,11 @@ Public Class ControlTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SipRTFCell_TakesReadOnlyBeforeItIsInAGrid()
+        Dim cell As New SipRTFCell
+        cell.ReadOnly = True
+        Assert.True(cell.ReadOnly)
+    End Sub
+
 End Class

@@ -84,8 +84,8 @@ Public Class SipRTFCell
     End Property
 
     Public Sub Refresh()
-        ' Needs the cell to be attached to a grid, and ReadOnly calls this too.
-        DataGridView.InvalidateCell(Me)
+        ' A cell not yet in a grid has nothing to repaint; ReadOnly calls this too.
+        If DataGridView IsNot Nothing Then DataGridView.InvalidateCell(Me)
     End Sub
 
     Public Overloads Overrides Property [ReadOnly]() As Boolean
