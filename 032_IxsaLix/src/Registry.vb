@@ -64,15 +64,16 @@ Public Class Registry
         Return GetSetting(startClassType, GetProcessName(), key)
     End Function
     ''' <summary>
-    ''' Settings live under a fixed Software path plus the application name. Even a read opens the
-    ''' key writable and creates it when it is missing.
+    ''' Settings live under a fixed Software path plus the application name. A read opens the key
+    ''' read-only and creates none, so it needs no write access; a missing key reads as "".
     ''' </summary>
     Public Shared Function GetSetting(ByVal startClassType As Classes, ByVal applicationName As String, ByVal key As String) As String
         Dim settingsKey As String = "Software\ValteTor\Settings\" & applicationName
 
         Dim startClass As RegistryKey = GetStartClass(startClassType)
 
-        Dim cKey As RegistryKey = OpenSubKey(startClass, settingsKey)
+        Dim cKey As RegistryKey = startClass.OpenSubKey(settingsKey)
+        If cKey Is Nothing Then Return ""
 
         Dim value As String = CStr(cKey.GetValue(key))
         cKey.Close()

@@ -23,4 +23,18 @@ Public Class RegistryTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub GetSetting_OfAnApplicationWithNoSettingsReadsEmptyAndWritesNothing()
+        Dim app As String = "IxsaLixTests_" & Guid.NewGuid.ToString("N")
+        Dim settingsKey As String = "Software\ValteTor\Settings\" & app
+        Try
+            Assert.Equal("", Registry.GetSetting(Registry.Classes.CURRENT_USER, app, "Theme"))
+            ' A read needs no write access, so it leaves no key behind.
+            Assert.Null(Microsoft.Win32.Registry.CurrentUser.OpenSubKey(settingsKey))
+        Finally
+            Dim settings As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\ValteTor\Settings", True)
+            If settings IsNot Nothing Then settings.DeleteSubKeyTree(app, False)
+        End Try
+    End Sub
+
 End Class
