@@ -78,4 +78,21 @@ Public Class DatabaseTests
         db.Close()
     End Sub
 
+    <Fact>
+    Public Sub ArrayInsert_TellsTheCallerWhenTheDatabaseRefusesARow()
+        Dim db As New Connector
+        Assert.True(db.CreateDb(Path.Combine(meDir, "members.db")))
+        Assert.True(db.Execute("create table mem (memId integer primary key, docno text)"))
+        Assert.True(db.Execute("insert into mem (memId, docno) values (101, 'EP1000001')"))
+        Dim row As New RSValueList
+        row.Add("memId", New RSKeyValue("memId", 101L))
+        row.Add("docno", New RSKeyValue("docno", "EP1000002"))
+
+        ' The member 101 is stored already, so the insert breaks the primary key.
+        Dim rs As RecordSet = db.GetRecordSet("select memId, docno from mem")
+        Assert.ThrowsAny(Of Exception)(Sub() rs.ArrayInsert("mem", {row}))
+        rs.Close()
+        db.Close()
+    End Sub
+
 End Class

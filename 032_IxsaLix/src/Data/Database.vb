@@ -787,7 +787,7 @@ Namespace Data
                             Try
                                 Update()
                             Catch ex As Exception
-
+                                Throw
                             End Try
                             actUpdCnt = 0
                         End If
@@ -798,8 +798,9 @@ Namespace Data
 
 
                 Try
-                    If actUpdCnt > 0 Then Update(True)
+                    If actUpdCnt > 0 Then Update()
                 Catch ex As Exception
+                    Throw
                 End Try
 
                 mePrimaryKeys.Clear()
