@@ -177,13 +177,15 @@ Public Class ContentHandlerImpl
                 dbAcc.CloseTab(If(Len(xmlTblNme) > 0, dbTblNme, QuickXmlGlob.pfx & strLocalName))
             End If
         Else
+            ' Text after any end tag, such as indentation, belongs to no column; SetValue leaves "" out.
+            actAttr = ""
             ' Clearing isField makes the next element name a table again.
             If LCase(strLocalName) = "row" Then
                 isField = False
             End If
 
             If strLocalName.Trim.Length <> 0 Then
-                ' Only the currently open table's end tag closes it. Column end tags are ignored.
+                ' Only the currently open table's end tag closes it. Column end tags close nothing.
                 If Not isField And strLocalName.Trim.ToLower.Equals(actTab.ToLower.Trim) Then
                     dbAcc.CloseTab(strLocalName)
                 End If

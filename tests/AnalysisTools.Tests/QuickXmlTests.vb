@@ -53,6 +53,24 @@ Public Class QuickXmlTests
     End Sub
 
     <Fact>
+    Public Sub IndentedServerXmlKeepsEachRowsValues()
+        Dim dbPath As String = CreateQuickXmlDb("indented")
+        ' new layout written one element a line: the indentation between the columns is no value
+        Dim xml As String = "<Search SipVersion=""1"">" & vbLf &
+            "  <bib TabVersion=""1"">" & vbLf &
+            "    <Row>" & vbLf & "      <an>1</an>" & vbLf & "      <cc>DE</cc>" & vbLf & "      <pd>20200315</pd>" & vbLf & "    </Row>" & vbLf &
+            "    <Row>" & vbLf & "      <an>2</an>" & vbLf & "      <cc>EP</cc>" & vbLf & "      <pd>20210101</pd>" & vbLf & "    </Row>" & vbLf &
+            "  </bib>" & vbLf &
+            "</Search>"
+        Dim itf As New QuickXml.Itf()
+        itf.Init(dbPath)
+
+        Assert.True(itf.XmlToDb(xml, Nothing, dbPath))
+
+        Assert.Equal({"1|DE|2020-03-15", "2|EP|2021-01-01"}, Rows(dbPath, "select an, cc, date(pd) from bib order by an"))
+    End Sub
+
+    <Fact>
     Public Sub OldLayoutTakesRowsFromAttributesIntoPrefixedTables()
         Dim dbPath As String = CreateQuickXmlDb("old")
         Dim xml As String = "<Search><title><v an=""7"" tt=""Kolben""/><v an=""8"" tt=""Zylinder""/></title></Search>"
