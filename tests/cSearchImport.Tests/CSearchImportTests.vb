@@ -87,6 +87,17 @@ Public Class CSearchImportTests
     End Sub
 
     <Fact>
+    Public Sub FailedQueryGivesItsErrorNumber()
+        Dim cn As New DbConnect()
+        Assert.True(cn.Connect(MakeDb(NewDir()), True, True))
+        Dim errNo As Integer = 0
+        Assert.Null(cn.GetRs("SELECT id FROM ftNothing", False, 0, False, errNo))
+        ' The provider's number for a missing table.
+        Assert.Equal(&H80040E37, errNo)
+        cn.CloseCn()
+    End Sub
+
+    <Fact>
     Public Sub EmptyTablesGiveNoRowsAndNoFiles()
         Dim dir As String = NewDir()
         Dim db As String = MakeDb(dir)

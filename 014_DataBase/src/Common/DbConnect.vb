@@ -195,7 +195,7 @@ Namespace Common
                         Optional ByVal asWrite As Boolean = False, _
                         Optional ByVal cacheSize As Integer = 0, _
                         Optional ByVal asyncExec As Boolean = False, _
-                        Optional ByVal errNo As Integer = 0, _
+                        Optional ByRef errNo As Integer = 0, _
                         Optional ByVal hideError As Boolean = False, _
                         Optional isBatch As Boolean = False) As SipRecordset
 
