@@ -22,7 +22,7 @@ Friend Class ImgDwnldAccessCache
   '  Aclive directory und Access Datenbank wie in IsiNav.
   '
 
-  Private m_oFileAccess As System.Threading.Mutex
+  Private m_oFileAccess As New System.Threading.Mutex
 
   'ConnectionsSchreib/Leserechtprobleme
   Private m_RootFld As String
@@ -128,7 +128,7 @@ Friend Class ImgDwnldAccessCache
     Public iReps As Integer
     Public dDate As Date
   End Class
-  Private m_oDocCache As Dictionary(Of String, tDocCacheItem)
+  Private m_oDocCache As New Dictionary(Of String, tDocCacheItem)
   ''' <summary>
   ''' An entry with zero counts marks a deleted document, so getDocFromCache reports a miss for it.
   ''' Eviction runs only once 200 or more entries are held. It drops entries older than two seconds
